@@ -196,7 +196,7 @@ Public Class BrowserSelectData
     Public Function CreateXML(ByVal oProcess As K2Studio.Process) As String
         Dim strXSD As String = ""
         Dim nLoop As Integer
-        Dim oField As DataField
+        Dim oField As K2Studio.DataField
 
         strXSD = strXSD & "<xs:schema id=""Process"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"" xmlns:msdata=""urn:schemas-microsoft-com:xml-msdata"" attributeFormDefault=""qualified"" elementFormDefault=""qualified"">"
         strXSD = strXSD & vbTab & "<xs:element name=""Process"">"
@@ -250,7 +250,7 @@ Public Class BrowserSelectData
     Public Function CreateXML(ByVal oActivity As K2Studio.Activity) As String
         Dim strXSD As String = ""
         Dim nLoop As Integer
-        Dim oField As DataField
+        Dim oField As K2Studio.DataField
 
         strXSD = strXSD & "<xs:schema id=""Activity"" xmlns:xs=""http://www.w3.org/2001/XMLSchema"" xmlns:msdata=""urn:schemas-microsoft-com:xml-msdata"" attributeFormDefault=""qualified"" elementFormDefault=""qualified"">"
         strXSD = strXSD & vbTab & "<xs:element name=""Activity"">"

@@ -528,7 +528,7 @@ Public Class DSHelper
 		Dim retVal As New Collection()
 		Try
 			Dim oGroup As New DirectoryEntry(psDomainReference)
-			Dim oProperties As PropertyCollection = oGroup.Properties
+			Dim oProperties As System.DirectoryServices.PropertyCollection = oGroup.Properties
 			Dim l_Members As Integer = CType(oProperties("member"), System.Collections.CollectionBase).Count
 			Dim l_MembersIndex As Integer
 
@@ -560,7 +560,7 @@ Public Class DSHelper
 		Dim retVal As New Collection()
 		Try
 			Dim oGroup As New DirectoryEntry(psDomainReference)
-			Dim oProperties As PropertyCollection = oGroup.Properties
+			Dim oProperties As System.DirectoryServices.PropertyCollection = oGroup.Properties
 			Dim l_Members As Integer = CType(oProperties("member"), System.Collections.CollectionBase).Count
 			Dim l_MembersIndex As Integer
 

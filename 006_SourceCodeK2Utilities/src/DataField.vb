@@ -419,19 +419,19 @@ Friend Class SelectData
     ''' </summary>
     Private Function GetDataType(ByVal iDataType As Integer) As String
         Select Case iDataType
-            Case CInt(Common.VariableTypeEnum.Bool)
+            Case CInt(K2Studio.EnumDataType.Bool)
                 Return "boolean"
-            Case CInt(Common.VariableTypeEnum.DateTime)
+            Case CInt(K2Studio.EnumDataType.DateTime)
                 Return "date"
-            Case CInt(Common.VariableTypeEnum.Decimal)
+            Case CInt(K2Studio.EnumDataType.Decimal)
                 Return "decimal"
-            Case CInt(Common.VariableTypeEnum.Float)
+            Case CInt(K2Studio.EnumDataType.Float)
                 Return "double"
-            Case CInt(Common.VariableTypeEnum.Int)
+            Case CInt(K2Studio.EnumDataType.Int)
                 Return "integer"
-            Case CInt(Common.VariableTypeEnum.Long)
+            Case CInt(K2Studio.EnumDataType.Long)
                 Return "long"
-            Case CInt(Common.VariableTypeEnum.String)
+            Case CInt(K2Studio.EnumDataType.String)
                 Return "string"
             Case Else
                 Return ""

@@ -226,7 +226,7 @@ Public Class DataFieldImportObject
         Try
             Dim oDataField As DictionaryEntry
             For Each oDataField In Me.DataFieldsToBeImported
-                Dim dfNew As DataField
+                Dim dfNew As K2Studio.DataField
                 ' This name is the final one, after any rename in ValidateFieldsToBeImported.
                 dfNew = oActivity.DataFields.Add(oDataField.Value.Name.ToString.Trim)
                 dfNew.Type = oDataField.Value.Type
@@ -248,7 +248,7 @@ Public Class DataFieldImportObject
         Try
             Dim oDataField As DictionaryEntry
             For Each oDataField In Me.DataFieldsToBeImported
-                Dim dfNew As DataField
+                Dim dfNew As K2Studio.DataField
                 dfNew = oProcess.DataFields.Add(oDataField.Value.Name.ToString.Trim)
                 dfNew.Type = oDataField.Value.Type
                 dfNew.MetaData = oDataField.Value.MetaData

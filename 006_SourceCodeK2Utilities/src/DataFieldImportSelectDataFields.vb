@@ -100,7 +100,7 @@ Public Class DataFieldImportSelectDataFields
     Public Sub PopulateFields(ByVal oProcAct As Object, ByVal ParentNode As System.Windows.Forms.TreeNode)
         Try
             Dim iLoop As Integer
-            Dim oDataField As DataField
+            Dim oDataField As K2Studio.DataField
             Dim oChildNode As TreeNode
             Dim oXMLField As XmlField
             Dim oParentNode As TreeNode
@@ -116,7 +116,7 @@ Public Class DataFieldImportSelectDataFields
                     oParentNode = ParentNode.Nodes.Add("DataFields")
                     oParentNode.ImageIndex = 1
                     For iLoop = 0 To CInt(oProcAct.DataFields.Count - 1)
-                        oDataField = CType(oSourceLinkDataFields.Item(iLoop), DataField)
+                        oDataField = CType(oSourceLinkDataFields.Item(iLoop), K2Studio.DataField)
                         If Not IsNothing(oDataField) Then
                             oDropDown.Items.Add(oDataField.Name)
                             ' A duplicate name makes Add throw. The catch below then shows the

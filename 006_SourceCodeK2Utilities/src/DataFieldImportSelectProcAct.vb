@@ -35,7 +35,7 @@ Public Class DataFieldImportSelectProcAct
         End Set
     End Property
 
-    Public Overloads Function PopulateFields() As Object Implements SourceCode.K2Utilities.TemplateController.ITemplateItem.PopulateFields
+    Public Overloads Function PopulateFields() As Object
     End Function
 
     Public Function IsValid(ByRef ErrorMessage As String) As Boolean Implements SourceCode.K2Utilities.TemplateController.ITemplateItem.IsValid

@@ -25,7 +25,7 @@ Public Class GeneralFunctions
 			' body with ContentLength 0.
 			If data <> Nothing Then
 				' Encode a string and send it to the requester.
-				Dim Bytes As Byte() = Encoding.ASCII.GetBytes(data)
+				Dim Bytes As Byte() = System.Text.Encoding.ASCII.GetBytes(data)
 
 				' If you are using HTTP protocol for example,
 				' POST method data is sent to server as usual,

@@ -6,7 +6,6 @@ Imports System
 Imports System.Collections
 Imports System.IO
 Imports System.Security.Cryptography
-Imports K2Studio = SourceCode.K2.Build.Studio.Interop
 Imports System.Windows.Forms
 Imports System.Text
 Imports System.Runtime.InteropServices

@@ -16,7 +16,7 @@ Public Class NameSpacePrefix
         End Set
     End Property
 
-    Public Property NameSpacePrefix() As String
+    Public Property Prefix() As String
         Get
             Return mNameSpacePrefix
         End Get

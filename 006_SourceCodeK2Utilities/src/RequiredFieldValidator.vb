@@ -557,3 +557,17 @@ Public Class RequiredFieldValidator
 
 #End Region
 End Class
+
+' The types a control's text is checked against; each value is the position of its type in
+' GetErrorMessage's SupportedTypes array.
+Public Enum DataTypeConstants
+    [String]
+    [Byte]
+    Int16
+    Int32
+    Int64
+    [Single]
+    [Double]
+    [Decimal]
+    DateTime
+End Enum

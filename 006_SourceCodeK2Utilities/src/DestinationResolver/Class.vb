@@ -236,4 +236,18 @@ Public Class DestinationItemCollection
 
 End Class
 
+' Who an item routes to: the value is the position of its container under the destination.
+Public Enum ItemBehaviourEnum
+    SendTo = 0
+    SendToManagerOf = 1
+    SendToPeersOf = 2
+    Exclude = 3
+End Enum
+
+' How far a container item is searched; the values are those of System.DirectoryServices.SearchScope.
+Public Enum ResolveDepthEnum
+    OneLevel = 1
+    SubTree = 2
+End Enum
+
 End Namespace

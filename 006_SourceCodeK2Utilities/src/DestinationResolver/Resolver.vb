@@ -38,7 +38,7 @@ Public Class Resolver
     ''' </summary>
     Public Function ResolveDestination(ByVal poDestination As DestinationResolver.Destination) As Collection
 
-        Dim loADHelper As DirectoryServices.DSHelper
+        Dim loADHelper As SourceCode.K2Utilities.DSHelper
         Dim loItem As DestinationResolver.DestinationItem
         Dim loSendToItems As Collection
         Dim loExcludeItems As Collection
@@ -53,7 +53,7 @@ Public Class Resolver
 
         loSendToItems = New Collection
         loExcludeItems = New Collection
-        loADHelper = New DirectoryServices.DSHelper(DirectoryServices.DSHelper.DSHelperNewOptionsEnum.None)
+        loADHelper = New SourceCode.K2Utilities.DSHelper(SourceCode.K2Utilities.DSHelper.DSHelperNewOptionsEnum.None)
         loADHelper.ADServer = "corp.example"
         ' Item "path" values are stored without this prefix; it is added when binding entries.
         loADHelper.ADPath = "LDAP://"

@@ -1,7 +1,7 @@
 Option Strict Off
 Option Explicit On 
 
-Friend Class ListViewItemComparer
+Public Class ListViewItemComparer
     Implements IComparer
 
     Private col As Integer
@@ -23,7 +23,7 @@ Friend Class ListViewItemComparer
     End Function
 End Class
 
-Friend Class ListViewItemComparerAsc
+Public Class ListViewItemComparerAsc
     Implements IComparer
 
     Private col As Integer
@@ -45,7 +45,7 @@ Friend Class ListViewItemComparerAsc
     End Function
 End Class
 
-Friend Class ListViewItemComparerDesc
+Public Class ListViewItemComparerDesc
     Implements IComparer
 
     Private col As Integer

@@ -1,0 +1,20 @@
+#!/bin/bash
+# Builds every project, then runs the xunit tests under Mono and Xvfb and prints "N passed, N failed".
+set -e
+cd "$(dirname "$0")/.."
+dotnet build K2.slnx -nologo -v q -clp:ErrorsOnly
+export MONO_IOMAP=all
+runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+set +e
+xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Debug/net48/K2Tests.dll -noshadow -xml tests/bin/results.xml "$@"
+set -e
+python3 - <<'PY'
+import xml.etree.ElementTree as ET, sys
+try:
+    a = ET.parse('tests/bin/results.xml').getroot().find('assembly')
+    p, f = int(a.get('passed')), int(a.get('failed')) + int(a.get('errors', 0))
+except Exception:
+    p, f = 0, 1
+print(f'{p} passed, {f} failed')
+sys.exit(1 if f or not p else 0)
+PY
