@@ -4,7 +4,8 @@ set -e
 cd "$(dirname "$0")/.."
 dotnet build K2.slnx -nologo -v q -clp:ErrorsOnly
 export MONO_IOMAP=all
-runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+packages=$(dotnet nuget locals global-packages -l | sed 's/^[^:]*: *//')
+runner="$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 set +e
 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Debug/net48/K2Tests.dll -noshadow -xml tests/bin/results.xml "$@"
 set -e
