@@ -22,6 +22,62 @@ Public Class IPCEvent
 		Return New System.Drawing.Icon(Me.GetType(), "ipc.ico")
 	End Function
 
+	''' <summary>
+	''' Blank settings in the code item's property template mark a new event. The settings are kept
+	''' there and the data links in the event's own property template. Cancel removes a new event and
+	''' leaves an existing one as it was.
+	''' </summary>
+	Public Function Execute(ByVal K2Obj As K2Studio.Event) As Boolean Implements ITEvent.Execute
+		Dim data As New cIpcData
+		Dim links As New cIpcDataLinks
+		Dim oCode As New IPCCode
+
+		Try
+			oControl = New SourceCode.K2Utilities.TemplateController.Controller
+			myForm = New frmIPC
+			goControl = oControl
+			bAction = False
+			bFirstRun = K2Obj.CodeItem.PropertyTemplate.Data.Trim.Length = 0
+
+			If bFirstRun Then
+				K2Obj.Template = New SetTemplate().SetTemplate(K2Obj.Application, GetType(IPCEvent).FullName, SetTemplate.TypeEnum.EEvent)
+			Else
+				DeSerialzeIpcData(data, K2Obj.CodeItem.PropertyTemplate.Data)
+				If K2Obj.PropertyTemplate.Data.Trim.Length > 0 Then DeSerialzeIpcDataLinks(links, K2Obj.PropertyTemplate.Data)
+			End If
+			data.K2Event = K2Obj
+
+			oControl.ContainerForm = myForm
+			oControl.BackButton = myForm.cmdBack
+			oControl.NextButton = myForm.cmdNext
+			oControl.CancelButton = myForm.cmdCancel
+			oControl.TemplateItemTop = myForm.picHeader.Height + 1
+			oControl.TemplateItemLeft = 0
+			oControl.Title = "K2.net IPC Wizard"
+			oControl.TemplateItems.Add(New ucIPC1)
+			oControl.TemplateItems.Add(New ucIPC2(data))
+			oControl.TemplateItems.Add(New ucIPCAuth(data))
+			oControl.TemplateItems.Add(New ucIPC3(data, links))
+			oControl.Start()
+
+			If bAction Then
+				K2Obj.CodeItem.PropertyTemplate.Data = SerialzeIpcData(data)
+				K2Obj.PropertyTemplate.Data = SerialzeIpcDataLinks(links)
+				If K2Obj.Project.Language = K2Studio.EnumLanguage.CSharp Then
+					K2Obj.CodeItem.Code = oCode.GetScriptCSharp(data, links)
+				Else
+					K2Obj.CodeItem.Code = oCode.GetScriptVB(data, links)
+				End If
+			ElseIf bFirstRun Then
+				'User cancelled, delete the event
+				K2Obj.Activity.Events.Remove(K2Obj.Name)
+			End If
+		Catch ex As Exception
+			MsgBox(ex.Message, MsgBoxStyle.Exclamation, "K2.net Studio")
+		End Try
+		Return bAction
+	End Function
+
 	Private Sub oControl_ValidationFailed(ByVal Index As Integer, ByVal ErrorMessage As String) Handles oControl.ValidationFailed
 		' Blank validation messages show no box.
 		If ErrorMessage.Trim <> "" Then

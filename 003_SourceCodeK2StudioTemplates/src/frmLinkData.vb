@@ -1,7 +1,6 @@
 Option Strict On
 Option Explicit On 
 
-Imports K2Pti.K2Client
 
 ''' <summary>
 ''' Dialog for one link between a field of this process and a field of the called process. The link

@@ -150,7 +150,7 @@ Partial Public Class ucIPC2
         End Set
     End Property
 
-    Public Sub PopulateUserControl() Implements SourceCode.K2Utilities.TemplateController.ITemplateItem.PopulateUserControl
+    Public Sub PopulateUserControl()
 
         'This method will be called by the Template Controller when you are
         'suppose to populate the UserControl 

@@ -46,7 +46,7 @@ Partial Public Class ucIPC3
         SaveData()
         Return True
     End Function
-    Public Sub SaveData() Implements ITemplateItem.SaveData
+    Public Sub SaveData()
         myData.Folio = txtFolio.Text
     End Sub
 
@@ -130,7 +130,7 @@ Partial Public Class ucIPC3
         Next
     End Sub
 
-    Public Sub PopulateUserControl() Implements ITemplateItem.PopulateUserControl
+    Public Sub PopulateUserControl()
         Try
             ' Errors while listing the links are swallowed, so the field and folder lookups still
             ' run.
@@ -343,7 +343,7 @@ Partial Public Class ucIPC3
         myData.Folio = txtFolio.Text
     End Sub
 
-    Public Sub ToggleMe(ByVal Enable As Boolean) Implements ITemplateItem.ToggleMe
+    Public Sub ToggleMe(ByVal Enable As Boolean)
         txtFolio.Enabled = Enable
         cmdAdd.Enabled = Enable
         cmdAutoLink.Enabled = Enable

@@ -27,7 +27,7 @@ Partial Public Class ucIPCAuth
     ''' Returns False with ErrorMessage set and focus on the blank field; success saves first. Only
     ''' user name and domain are required, and only for Windows clear text.
     ''' </summary>
-    Public Function IsValid(ByRef ErrorMessage As String) As Boolean
+    Public Function IsValid(ByRef ErrorMessage As String) As Boolean Implements SourceCode.K2Utilities.TemplateController.ITemplateItem.IsValid
 
         If Me.optClearText.Checked = True And Me.optAuthWindows.Checked = True Then
 

@@ -13,6 +13,8 @@ Public Module Host
         Console.WriteLine("Studio host: solution '" & oApp.Solution.Name & "', project '" & SampleProject(oApp).Name & "'")
         Dim strVerb As String = If(args.Length > 0, args(0).ToLower, "")
         Select Case strVerb
+            Case "event" : Return EventVerbs.RunEvent(oApp, args)
+            Case "escalation" : Return EventVerbs.RunEscalation(oApp, args)
             Case Else
                 Console.WriteLine("Verbs: " & String.Join(", ", Verbs))
                 Return If(strVerb = "", 0, 2)
