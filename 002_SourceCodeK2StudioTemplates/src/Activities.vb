@@ -177,7 +177,7 @@ Public Class EMailEscalation
 		Try
 			'Try to detect if it is the second time through the designer
 			If bIsCodeEmpty Then
-                K2Obj.Template = SetTemplate.SetTemplate(K2Obj.Application, GetType(EmptyEscalation).FullName, SetTemplate.TypeEnum.Escalation)
+                K2Obj.Template = SetTemplate.SetTemplate(K2Obj.Application, GetType(EMailEscalation).FullName, SetTemplate.TypeEnum.Escalation)
                 K2Obj.Rule.PropertyTemplate = SetTemplate.SetPropertyTemplate(K2Obj.Application, GetType(SourceCode.K2StudioPropertyTemplates.EscalationRule).FullName, SetTemplate.TypeEnum.EscalationRule)
                 K2Obj.Action.PropertyTemplate = SetTemplate.SetPropertyTemplate(K2Obj.Application, GetType(SourceCode.K2StudioPropertyTemplates.EscalationMail).FullName, SetTemplate.TypeEnum.EscalationAction)
 
