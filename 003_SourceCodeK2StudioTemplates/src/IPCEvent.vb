@@ -28,7 +28,7 @@ Public Class IPCEvent
 	''' leaves an existing one as it was.
 	''' </summary>
 	Public Function Execute(ByVal K2Obj As K2Studio.Event) As Boolean Implements ITEvent.Execute
-		Dim data As New cIpcData
+		Dim data As New cIpcData With {.Version = 1}
 		Dim links As New cIpcDataLinks
 		Dim oCode As New IPCCode
 

@@ -60,7 +60,7 @@ Public Module EventVerbs
         End If
         Console.WriteLine("Event: " & oEvent.Name & " (" & oEvent.Type.ToString & ", template " & oEvent.Template.Type & ")")
         PrintTemplateData("Event property template", oEvent.PropertyTemplate)
-        PrintCodeItem("Code", oEvent.CodeItem)
+        PrintCodeItem("Event", oEvent.CodeItem)
     End Sub
 
     Public Sub PrintEscalation(ByVal oEscalation As K2Studio.Escalation)
@@ -77,12 +77,12 @@ Public Module EventVerbs
     Private Sub PrintCodeItem(ByVal strTitle As String, ByVal oCodeItem As K2Studio.CodeItem)
         Console.WriteLine("--- " & strTitle & " code ---")
         Console.WriteLine(oCodeItem.Code.Replace(vbCr & vbLf, vbLf).Replace(vbCr, vbLf))
-        PrintTemplateData(strTitle & " property template", oCodeItem.PropertyTemplate)
+        PrintTemplateData(strTitle & " code property template", oCodeItem.PropertyTemplate)
     End Sub
 
     Private Sub PrintTemplateData(ByVal strTitle As String, ByVal oTemplate As K2Studio.PropertyTemplate)
         If oTemplate.Type = "" And oTemplate.Data = "" Then Return
-        Console.WriteLine("--- " & strTitle & " " & oTemplate.Type & " ---")
+        Console.WriteLine("--- " & strTitle & If(oTemplate.Type = "", "", " (" & oTemplate.Type & ")") & " ---")
         If oTemplate.Data <> "" Then Console.WriteLine(oTemplate.Data)
     End Sub
 

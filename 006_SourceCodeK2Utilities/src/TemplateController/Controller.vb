@@ -399,6 +399,8 @@ Namespace TemplateController
 
             ContainerForm.AcceptButton = NextButton
             ContainerForm.CancelButton = CancelButton
+            ' The Click handler asks and closes; Mono would close the modal form as soon as the button set its DialogResult.
+            CancelButton.DialogResult = DialogResult.None
             m_ContainerForm.Controls.Add(CType(m_TemplateItems(m_CurrentIndex), Control))
             SetTemplatePostion()
             SetTitle()
