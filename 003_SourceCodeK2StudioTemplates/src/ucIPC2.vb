@@ -70,7 +70,7 @@ Partial Public Class ucIPC2
 
             ' Set before DesignValue is read below and before ProcessExist walks it.
             myData.ProcessDesignTime.K2Process = CType(myData.K2Event, K2Studio.IEvent).Activity.Process
-            If myData.ProcessDesignTime.DesignValue <> txtProcess.Text Then
+            If myData.Process.Display <> txtProcess.Text Then
                 If Me.txtProcess.Text.IndexOf("[{") < 0 Then
                     Dim Temp() As String = txtProcess.Text.Split("\")
                     myData.Process.Project = Temp(0)
@@ -83,8 +83,8 @@ Partial Public Class ucIPC2
                     For i = 1 To Temp.GetUpperBound(0) - 1
                         myData.Process.ProcessFolder += Temp(i) & "\"
                     Next
-                    myData.Process.Display = txtProcess.Text
                 End If
+                myData.Process.Display = txtProcess.Text
             End If
 
             Try

@@ -1,0 +1,251 @@
+Imports StudioHost
+
+' The WinForms tests share one UI thread's worth of Mono's X11 driver: run them one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+' The event and escalation templates (parts 002 and 003) run as the studio host runs them: the
+' verb adds an event or escalation to the sample activity and calls the template's Execute; the
+' test drives the modal wizard the template opens and checks the code and data written.
+Public Class TemplateTests
+
+    ' Drives the modal dialogs: a timer ticking inside their message loops hands the newest open
+    ' form to the next step once it is that step's form (a form or a wizard page by Name).
+    Private Class Driver
+        Private ReadOnly m_Steps As New Queue(Of KeyValuePair(Of String, Action(Of Form)))
+        Private WithEvents m_Timer As New Timer With {.Interval = 100}
+        Private m_Waited As Integer
+        Private m_Posted As Boolean
+        Public Stuck As String
+
+        Public Function [On](ByVal strName As String, ByVal oAction As Action(Of Form)) As Driver
+            m_Steps.Enqueue(New KeyValuePair(Of String, Action(Of Form))(strName, oAction))
+            Return Me
+        End Function
+
+        Public Sub Run(ByVal oStart As Action)
+            m_Timer.Start()
+            Try
+                oStart()
+            Finally
+                m_Timer.Stop()
+            End Try
+            Assert.Null(Stuck)
+            Assert.Empty(m_Steps)
+        End Sub
+
+        Private Shared Function TopForm() As Form
+            For i As Integer = Application.OpenForms.Count - 1 To 0 Step -1
+                If Application.OpenForms(i).Visible Then Return Application.OpenForms(i)
+            Next
+            Return Nothing
+        End Function
+
+        Private Shared Function IsStep(ByVal oForm As Form, ByVal strName As String) As Boolean
+            If oForm.Name = strName Or oForm.Text = strName Then Return True
+            Dim oFound As Control() = oForm.Controls.Find(strName, False)
+            Return oFound.Length > 0 AndAlso oFound(0).Visible
+        End Function
+
+        Private Sub m_Timer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles m_Timer.Tick
+            Dim oForm As Form = TopForm()
+            If oForm Is Nothing Then Return
+            If m_Posted Then Return
+            If Stuck Is Nothing AndAlso m_Steps.Count > 0 AndAlso IsStep(oForm, m_Steps.Peek.Key) Then
+                ' Posted, not run here: Mono does not tick a timer again while its Tick handler
+                ' waits in a dialog the step opened.
+                m_Waited = 0
+                m_Posted = True
+                Dim oStep As KeyValuePair(Of String, Action(Of Form)) = m_Steps.Dequeue
+                oForm.BeginInvoke(New MethodInvoker(Sub()
+                                                        m_Posted = False
+                                                        Try
+                                                            oStep.Value.Invoke(oForm)
+                                                        Catch ex As Exception
+                                                            Stuck = oStep.Key & ": " & ex.Message
+                                                        End Try
+                                                    End Sub))
+            ElseIf Stuck IsNot Nothing Then
+                ' Close whatever is open so the test ends: answer boxes Yes/OK, cancel the rest.
+                If Not Press(oForm, "Yes") AndAlso Not Press(oForm, "OK") Then oForm.Close()
+            ElseIf m_Steps.Count > 0 Then
+                m_Waited += 1
+                If m_Waited > 100 Then Stuck = "waiting for " & m_Steps.Peek.Key & ", found " & oForm.Name & " '" & oForm.Text & "'"
+            End If
+        End Sub
+    End Class
+
+    Private Shared Function Find(ByVal oForm As Form, ByVal strName As String) As Control
+        Dim oFound As Control() = oForm.Controls.Find(strName, True)
+        Assert.True(oFound.Length > 0, strName & " on " & oForm.Name)
+        Return oFound(0)
+    End Function
+
+    Private Shared Sub Type(ByVal oForm As Form, ByVal strName As String, ByVal strText As String)
+        Dim oControl As Control = Find(oForm, strName)
+        If TypeOf oControl Is ComboBox AndAlso CType(oControl, ComboBox).DropDownStyle = ComboBoxStyle.DropDownList Then
+            With CType(oControl, ComboBox)
+                .SelectedIndex = .FindStringExact(strText)
+                Assert.True(.SelectedIndex >= 0, strText & " in " & strName)
+            End With
+        Else
+            oControl.Text = strText
+        End If
+    End Sub
+
+    Private Shared Sub Check(ByVal oForm As Form, ByVal strName As String, Optional ByVal bChecked As Boolean = True)
+        Dim oControl As Control = Find(oForm, strName)
+        If TypeOf oControl Is RadioButton Then CType(oControl, RadioButton).Checked = bChecked Else CType(oControl, CheckBox).Checked = bChecked
+    End Sub
+
+    Private Shared Sub Click(ByVal oForm As Form, ByVal strName As String)
+        CType(Find(oForm, strName), Button).PerformClick()
+    End Sub
+
+    ' Presses the button of a message box by its caption; False when the form has none.
+    Private Shared Function Press(ByVal oForm As Form, ByVal strCaption As String) As Boolean
+        For Each oControl As Control In oForm.Controls
+            If TypeOf oControl Is Button AndAlso oControl.Text.Replace("&", "") = strCaption Then
+                CType(oControl, Button).PerformClick()
+                Return True
+            End If
+        Next
+        Return False
+    End Function
+
+    ' Picks a field in the data browser a picker opened and presses OK.
+    Private Shared Sub Pick(ByVal oBrowser As Form, ByVal strField As String)
+        Dim oTree As TreeView = CType(Find(oBrowser, "DataTree"), TreeView)
+        oTree.SelectedNode = FindNode(oTree.Nodes, strField)
+        Assert.NotNull(oTree.SelectedNode)
+        Click(oBrowser, "cmdOK")
+    End Sub
+
+    Private Shared Function FindNode(ByVal oNodes As TreeNodeCollection, ByVal strText As String) As TreeNode
+        For Each oNode As TreeNode In oNodes
+            If oNode.Text = strText Then Return oNode
+            Dim oFound As TreeNode = FindNode(oNode.Nodes, strText)
+            If oFound IsNot Nothing Then Return oFound
+        Next
+        Return Nothing
+    End Function
+
+    Private Shared Function NewEvent(ByVal oApp As K2Studio.Application) As K2Studio.Event
+        Return Host.SampleActivity(oApp).Events(0)
+    End Function
+
+    ' IPC pages up to the data links: process, asynchronous start, clear-text login.
+    Private Shared Function IpcPages(ByVal oDriver As Driver) As Driver
+        Return oDriver.On("ucIPC1", Sub(f) Click(f, "cmdNext")) _
+            .On("ucIPC2", Sub(f)
+                              Type(f, "txtServer", "k2server")
+                              Type(f, "txtPort", "5252")
+                              Type(f, "txtProcess", "SampleProject\Orders\Invoice")
+                              Check(f, "optASynchronous")
+                              Click(f, "cmdNext")
+                          End Sub) _
+            .On("ucIPCAuth", Sub(f)
+                                 Check(f, "optClearText")
+                                 Type(f, "txtUser", "ann")
+                                 Type(f, "txtPassword", "secret")
+                                 Type(f, "txtDomain", "CORP")
+                                 Type(f, "cboSecPac", "NTLM")
+                                 Click(f, "cmdNext")
+                             End Sub)
+    End Function
+
+    <Fact>
+    Public Sub IpcEventWizardWritesBindingCodeAndSettings()
+        Dim oApp As K2Studio.Application = Host.CreateApplication()
+        Call IpcPages(New Driver) _
+            .On("ucIPC3", Sub(f)
+                              Type(f, "txtFolio", "Activity.DataFields(""Comment"")")
+                              Click(f, "cmdAdd")
+                          End Sub) _
+            .On("frmLinkData", Sub(f)
+                                   Type(f, "cboProcData", "Process.XmlFields(""Order"")")
+                                   Type(f, "cboIpcData", "Process.XmlFields(""Order"")")
+                                   Type(f, "cboDirection", "Out")
+                                   Click(f, "cmdOK")
+                               End Sub) _
+            .On("ucIPC3", Sub(f) Click(f, "cmdNext")) _
+            .Run(Sub() EventVerbs.RunEvent(oApp, {"event", "IPCEvent"}))
+
+        Dim oEvent As K2Studio.Event = NewEvent(oApp)
+        Assert.Equal("SourceCode.K2StudioTemplates.IPCEvent", oEvent.Template.Type)
+        Dim strCode As String = oEvent.CodeItem.Code
+        Assert.StartsWith("Public sub Main(ByRef K2 As IPCEventContext)", strCode)
+        Assert.Contains("K2.Server = ""k2server""", strCode)
+        Assert.Contains("K2.Process = ""SampleProject\Orders\Invoice""", strCode)
+        Assert.Contains("K2.Synchronous = False", strCode)
+        Assert.Contains("K2.ConnectionString = ""[;];Authentication=Windows;user=ann;password=secret;domain=CORP;SecurityPackage=NTLM""", strCode)
+        Assert.Contains("K2.BindFolio(IPCBindType.ActData, ""Comment"")", strCode)
+        Assert.Contains("K2.BindField(IPCBindType.ProcXml, ""Order"", ""Order"", IPCBindDirection.Out)", strCode)
+        Assert.Contains("<AuthType>ClearText</AuthType>", oEvent.CodeItem.PropertyTemplate.Data)
+        Assert.Contains("<Direction>Out</Direction>", oEvent.PropertyTemplate.Data)
+    End Sub
+
+    <Fact>
+    Public Sub IpcEventEditReloadsSettingsAndRewritesCode()
+        Dim oApp As K2Studio.Application = Host.CreateApplication()
+        SampleProjectUses(oApp, K2Studio.EnumLanguage.CSharp)
+        Dim strSeen As New List(Of String)
+        Call IpcPages(New Driver) _
+            .On("ucIPC3", Sub(f)
+                              Click(f, "cmdAutoLink")
+                              Click(f, "cmdNext")
+                          End Sub) _
+            .On("ucIPC1", Sub(f) Click(f, "cmdNext")) _
+            .On("ucIPC2", Sub(f)
+                              strSeen.Add(Find(f, "txtProcess").Text)
+                              Type(f, "txtPort", "6000")
+                              Click(f, "cmdNext")
+                          End Sub) _
+            .On("ucIPCAuth", Sub(f)
+                                 strSeen.Add(Find(f, "txtUser").Text)
+                                 Click(f, "cmdNext")
+                             End Sub) _
+            .On("ucIPC3", Sub(f)
+                              strSeen.Add(CType(Find(f, "lvDataLink"), ListView).Items.Count.ToString)
+                              Click(f, "cmdNext")
+                          End Sub) _
+            .Run(Sub() EventVerbs.RunEvent(oApp, {"event", "IPCEvent", "--again"}))
+
+        Assert.Equal({"SampleProject\Orders\Invoice", "ann", "9"}, strSeen.ToArray)
+        Dim strCode As String = NewEvent(oApp).CodeItem.Code
+        Assert.StartsWith("public void Main(ref IPCEventContext K2) {", strCode)
+        Assert.Contains("iPort = ""6000"";", strCode)
+        Assert.Contains("K2.BindField(IPCBindType.ProcXml, ""Order"", ""Order"", IPCBindDirection.InOut);", strCode)
+    End Sub
+
+    <Fact>
+    Public Sub CancellingANewIpcEventRemovesIt()
+        Dim oApp As K2Studio.Application = Host.CreateApplication()
+        Call New Driver() _
+            .On("ucIPC1", Sub(f) Click(f, "cmdCancel")) _
+            .On("K2.net Studio", Sub(f) Press(f, "Yes")) _
+            .Run(Sub() EventVerbs.RunEvent(oApp, {"event", "IPCEvent"}))
+        Assert.Equal(0, Host.SampleActivity(oApp).Events.Count)
+    End Sub
+
+    <Fact>
+    Public Sub DataBrowserPutsThePickedFieldIntoTheBox()
+        Dim oApp As K2Studio.Application = Host.CreateApplication()
+        Dim strPort As String = ""
+        Call New Driver() _
+            .On("ucIPC1", Sub(f) Click(f, "cmdNext")) _
+            .On("ucIPC2", Sub(f) Click(f, "cmdPort")) _
+            .On("DataBrowser", Sub(f) Pick(f, "SMTPServer")) _
+            .On("ucIPC2", Sub(f)
+                              strPort = Find(f, "txtPort").Text
+                              Click(f, "cmdCancel")
+                          End Sub) _
+            .On("K2.net Studio", Sub(f) Press(f, "Yes")) _
+            .Run(Sub() EventVerbs.RunEvent(oApp, {"event", "IPCEvent"}))
+        Assert.Equal("[{K2.StringTable(""SMTPServer"")}]", strPort)
+    End Sub
+
+    Private Shared Sub SampleProjectUses(ByVal oApp As K2Studio.Application, ByVal eLanguage As K2Studio.EnumLanguage)
+        Host.SampleProject(oApp).Language = eLanguage
+    End Sub
+
+End Class
