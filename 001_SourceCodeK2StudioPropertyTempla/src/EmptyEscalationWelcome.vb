@@ -21,7 +21,7 @@ Public Class EmptyEscalationWelcome
     ''' Fails on the first broken rule, puts focus back in the name box, and returns that rule's
     ''' message through ErrorMessage. oActivity must be set before this is called.
     ''' </summary>
-    Public Function IsValid(ByRef ErrorMessage As String) As Boolean
+    Public Function IsValid(ByRef ErrorMessage As String) As Boolean Implements SourceCode.K2Utilities.TemplateController.ITemplateItem.IsValid
         ' A name made only of spaces counts as empty.
         If txtEscalationName.Text.Trim().Length = 0 Then
             ErrorMessage = "Please enter the Escalation Name"

@@ -28,7 +28,7 @@ Public Class EmtyEscalationSummary
     ''' <summary>
     ''' The page takes no input, so it always passes.
     ''' </summary>
-    Public Function IsValid(ByRef ErrorMessage As String) As Boolean
+    Public Function IsValid(ByRef ErrorMessage As String) As Boolean Implements SourceCode.K2Utilities.TemplateController.ITemplateItem.IsValid
         Return True
     End Function
 

@@ -20,7 +20,7 @@ Public Class RedirectRule
 #End Region
 
 #Region " Interface Functions "
-	Public Function GetControl() As System.Windows.Forms.UserControl
+	Public Function GetControl() As System.Windows.Forms.UserControl Implements SourceCode.K2PTI.IPTEscalationAction.GetControl
 		Return m_control
 	End Function
 
@@ -118,7 +118,7 @@ Public Class RedirectRule
 
        End Function
 
-	Public Sub Refresh(ByVal K2CodeItem As K2Studio.CodeItem)
+	Public Sub Refresh(ByVal K2CodeItem As K2Studio.CodeItem) Implements SourceCode.K2PTI.IPTEscalationAction.Refresh
 		
 	End Sub
 

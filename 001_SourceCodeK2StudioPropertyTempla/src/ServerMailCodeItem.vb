@@ -29,7 +29,7 @@ Public Class ServerMailCodeItem
     ''' Copies the saved object into the controls. Assigning chkAttachment.Checked raises its
     ''' CheckedChanged handler, which is not guarded by bFormLoaded.
     ''' </summary>
-    Public Function PopulateFields() As Object Implements SourceCode.K2Utilities.TemplateController.ITemplateItem.PopulateFields
+    Public Function PopulateFields() As Object
         oActivity = oK2CodeItem.Parent.Activity
         Me.txtFrom.Text = Me.oServerMailObj.FromAddress
         If Me.oServerMailObj.UseDestination = True Then

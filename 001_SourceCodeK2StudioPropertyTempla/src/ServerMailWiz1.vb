@@ -33,7 +33,7 @@ Public Class ServerMailWiz1
         End Set
     End Property
 
-    Function PopulateFields() Implements TemplateController.ITemplateItem.PopulateFields
+    Function PopulateFields()
         txtFrom.Text = oServerMailObject.FromAddress
         ' UseDestination wins over UseOriginator if both are set. The typed address is shown
         ' only when neither is set.

@@ -744,7 +744,7 @@ Public Class frmReferenceBrowser
 
                 Cursor = System.Windows.Forms.Cursors.WaitCursor
                 lstCom.BeginUpdate()
-                oPopulateCOMList.PopulateCOMList()
+                oPopulateCOMList.PopulateMyList()
                 lstCom.EndUpdate()
                 Cursor = System.Windows.Forms.Cursors.Default
             Catch ex As Exception

@@ -31,7 +31,7 @@ Public Class GotoEscalationItem
 
 #Region "ITemplateItem interface implementation"
 
-    Sub InitializeForm() Implements SourceCode.K2Utilities.TemplateController.ITemplateItem.InitializeForm
+    Sub InitializeForm()
         ' This method is called when the property template has to be displayed
         Me.PopulateActivities()
         Me.PopulateForm()

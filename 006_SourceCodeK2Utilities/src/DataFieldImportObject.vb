@@ -32,6 +32,7 @@ Public Class DataFieldImportObject
         DataFields = 1
         XMLFields = 2
         BothFields = 3
+        XMLFieldControl = XMLFields
     End Enum
 
     Public ImportType As DataImportType

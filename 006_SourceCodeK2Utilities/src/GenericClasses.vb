@@ -337,6 +337,11 @@ Public Class SetTemplate
         EStartRule
         EPrecedingRule
         EDestinationRule
+        [Event] = EEvent
+        EventEmpty = EEventCodeItem
+        Escalation = EEscalation
+        EscalationRule = EEscalationRule
+        EscalationAction = EEscalationAction
     End Enum
     Public Function SetPropertyTemplate(ByVal oApp As K2Studio.Application, _
                             ByVal strType As String, _

@@ -38,11 +38,20 @@ Public Class XMLObject
         dLong = 6
         dString = 7
         dUserDefined = 8
+        [Boolean] = dBoolean
+        [Date] = dDate
+        [Decimal] = dDecimal
+        [Double] = dDouble
+        [Integer] = dInteger
+        [Long] = dLong
+        [String] = dString
     End Enum
 
     Public Enum SchemaTypeEnum
         dElement = 0
         dAttribute = 1
+        Element = dElement
+        Attribute = dAttribute
     End Enum
 
 #End Region

@@ -1,0 +1,87 @@
+''' <summary>
+''' Wizard dialog for an empty escalation. The controller shows the pages in the order they are
+''' added: welcome, rule, summary. The action itself is an empty Main the template writes.
+''' </summary>
+Public Class EmptyEscalationParent
+
+    Public oEscalation As K2Studio.Escalation
+    Private WithEvents oController As SourceCode.K2Utilities.TemplateController.Controller = New SourceCode.K2Utilities.TemplateController.Controller
+    Private oSummary As EmtyEscalationSummary = New EmtyEscalationSummary
+    Private oWelcome As EmptyEscalationWelcome = New EmptyEscalationWelcome
+    Private oEscalationRuleItem As WizardEscalationRuleItem = New WizardEscalationRuleItem
+    Public oDefaultRuleObject As DefaultEscalationRuleObject = New DefaultEscalationRuleObject
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+    End Sub
+
+    Private Sub EmptyEscalationParent_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        InitializeParentForm()
+    End Sub
+
+    ''' <summary>
+    ''' oEscalation must be set before the form loads. If it is Nothing, the error is shown in a
+    ''' message box and the wizard never starts.
+    ''' </summary>
+    Public Function InitializeParentForm()
+
+        Try
+            ' The rule page needs its default rule object before PopulateForm runs.
+            oEscalationRuleItem.oDefaultRule = oDefaultRuleObject
+            oEscalationRuleItem.PopulateForm()
+
+            oWelcome.txtEscalationName.Text = oEscalation.Name.Trim
+            oWelcome.txtEscalationDescription.Text = oEscalation.Description
+            oWelcome.oActivity = oEscalation.Activity
+            oWelcome.CurrentName = oEscalation.Name
+
+            oController.ContainerForm = Me
+            oController.CancelButton = cmdCancel
+            oController.NextButton = cmdNext
+            oController.BackButton = cmdBack
+            oController.TemplateItemTop = PictureBox2.Height + 1
+            oController.TemplateItemLeft = 0
+            oController.Title = "K2.net Escalation Wizard"
+            oController.TemplateItems.Add(oWelcome)
+            oController.TemplateItems.Add(oEscalationRuleItem)
+            oController.TemplateItems.Add(oSummary)
+            oController.Start()
+            Me.Visible = True
+            oController.TemplateItems(0).Focus()
+            Me.Refresh()
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Information + MsgBoxStyle.OKOnly, "K2.net Studio")
+        End Try
+
+    End Function
+
+    Private Sub oController_ClickCancel(ByRef cancel As Boolean) Handles oController.ClickCancel
+        Me.DialogResult = Windows.Forms.DialogResult.Cancel
+        Me.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Errors during saving are shown but do not stop the dialog from closing with OK.
+    ''' </summary>
+    Private Sub oController_ClickFinish() Handles oController.ClickFinish
+        Try
+            oEscalationRuleItem.SaveForm()
+
+            oEscalation.Name = oWelcome.txtEscalationName.Text.Trim
+            oEscalation.Description = oWelcome.txtEscalationDescription.Text.Trim
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Information + MsgBoxStyle.OKOnly, "K2.net Studio")
+        End Try
+
+        Me.DialogResult = Windows.Forms.DialogResult.OK
+        Me.Close()
+    End Sub
+
+    Private Sub oController_ValidationFailed(ByVal Index As Integer, ByVal ErrorMessage As String) Handles oController.ValidationFailed
+        MsgBox(ErrorMessage, MsgBoxStyle.Information + MsgBoxStyle.OKOnly, "K2.net Studio")
+    End Sub
+End Class
