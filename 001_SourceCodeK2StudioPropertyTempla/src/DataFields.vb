@@ -180,7 +180,7 @@ Public Class DataFields
                         Case Is = K2Studio.EnumDataType.dtInteger
                             CType(oDataField, K2Studio.IDataField).Value = CInt(item.SubItems(2).Text)
                         Case Is = K2Studio.EnumDataType.dtLong
-                            CType(oDataField, K2Studio.IDataField).Value = CInt(item.SubItems(2).Text)
+                            CType(oDataField, K2Studio.IDataField).Value = CLng(item.SubItems(2).Text)
                         Case Is = K2Studio.EnumDataType.dtString
                             CType(oDataField, K2Studio.IDataField).Value = CStr(item.SubItems(2).Text)
                         Case Is = K2Studio.EnumDataType.dtBinary

@@ -42,6 +42,7 @@ Public Class OrganizationalForms
                 ' The list box is sorted, so the order GetFormNames returns does not matter.
                 lstOrgForms.Items.Clear()
                 Dim slOrgForms As Specialized.StringCollection = oK2OF.GetFormNames(cboProfiles.Items(cboProfiles.SelectedIndex).ToString)
+                ProfileName = cboProfiles.Items(cboProfiles.SelectedIndex).ToString
                 For iLoop = 0 To slOrgForms.Count - 1
                     lstOrgForms.Items.Add(slOrgForms(iLoop))
                 Next

@@ -54,9 +54,9 @@ Public Class RedirectEscalationWelcome
     End Property
 
     Private Sub txtEscalationDescription_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtEscalationDescription.Leave
-        ' The parent form is taken to be a GotoEscalationParent; any other form makes this
+        ' The parent form is taken to be a RedirectEscalationParent; any other form makes this
         ' conversion fail.
-        Dim oParent As GotoEscalationParent = Me.ParentForm
+        Dim oParent As RedirectEscalationParent = Me.ParentForm
         Me.ParentForm.AcceptButton = oParent.cmdNext
     End Sub
 

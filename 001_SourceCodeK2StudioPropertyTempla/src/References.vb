@@ -144,14 +144,14 @@ Public Class References
 #Region " Must Remove "
 
     ''' <summary>
-    ''' Compares against each control entry's ToString, not its Name. When the control's list is
-    ''' empty, every reference is reported for removal.
+    ''' Compares against each control entry's Name. When the control's list is empty, every
+    ''' reference is reported for removal.
     ''' </summary>
     Public Function MustRemove(ByVal strRefName As String) As Boolean
         Dim idx As Integer
 
         For idx = Me.m_control.oRefCollection.Count - 1 To 0 Step -1
-            If strRefName.Trim.ToUpper = Me.m_control.oRefCollection(idx).ToString.Trim.ToUpper Then
+            If strRefName.Trim.ToUpper = Me.m_control.oRefCollection(idx).Name.Trim.ToUpper Then
                 Return False
             End If
         Next
