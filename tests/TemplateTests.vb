@@ -244,6 +244,177 @@ Public Class TemplateTests
         Assert.Equal("[{K2.StringTable(""SMTPServer"")}]", strPort)
     End Sub
 
+    Private Shared Function MailPage(ByVal strSubject As String) As Action(Of Form)
+        Return Sub(f)
+                   Type(f, "txtFrom", "k2@localhost")
+                   Type(f, "txtEmailAddress", "ann@localhost")
+                   Type(f, "txtSubject", strSubject)
+                   Type(f, "txtBody", "Please look at the order.")
+                   Click(f, "cmdNext")
+               End Sub
+    End Function
+
+    Private Shared Sub NextPage(ByVal oForm As Form)
+        Click(oForm, "cmdNext")
+    End Sub
+
+    <Fact>
+    Public Sub ServerMailEventWritesMailCodeThenEditsIt()
+        Dim oApp As K2Studio.Application = Host.CreateApplication()
+        Dim strFirst As String = ""
+        Call New Driver() _
+            .On("ServerMailWelcome", AddressOf NextPage) _
+            .On("ServerMailWiz1", MailPage("Order approved")) _
+            .On("ServerMailWiz2", AddressOf NextPage) _
+            .On("ServerMailSummary", AddressOf NextPage) _
+            .On("ServerMailWelcome", Sub(f)
+                                         strFirst = NewEvent(oApp).CodeItem.Code
+                                         NextPage(f)
+                                     End Sub) _
+            .On("ServerMailWiz1", Sub(f)
+                                      Assert.Equal("Order approved", Find(f, "txtSubject").Text)
+                                      Type(f, "txtSubject", "Order rejected")
+                                      NextPage(f)
+                                  End Sub) _
+            .On("ServerMailWiz2", AddressOf NextPage) _
+            .On("ServerMailSummary", AddressOf NextPage) _
+            .Run(Sub() EventVerbs.RunEvent(oApp, {"event", "ServerMailEvent", "--again"}))
+
+        Assert.Contains("strFrom = ""k2@localhost""", strFirst)
+        Assert.Contains("strSubject = ""Order approved""", strFirst)
+        Dim oEvent As K2Studio.Event = NewEvent(oApp)
+        Assert.Contains("strSubject = ""Order rejected""", oEvent.CodeItem.Code)
+        Assert.Contains("<Subject Type=""Property"">Order rejected</Subject>", oEvent.CodeItem.PropertyTemplate.Data)
+        Assert.Equal("SourceCode.K2StudioPropertyTemplates.ServerMailEvent", oEvent.CodeItem.PropertyTemplate.Type)
+        Assert.NotNull(Host.SampleProject(oApp).References("System.Web.dll"))
+    End Sub
+
+    <Fact>
+    Public Sub ServerEventWritesMainOnce()
+        Dim oApp As K2Studio.Application = Host.CreateApplication()
+        SampleProjectUses(oApp, K2Studio.EnumLanguage.CSharp)
+        EventVerbs.RunEvent(oApp, {"event", "ServerEvent", "--again"})
+        Dim oEvent As K2Studio.Event = NewEvent(oApp)
+        Assert.Equal("public void Main(ServerEventContext K2)" & vbCrLf & "{" & vbCrLf & vbTab & "K2.Synchronous = true;" & vbCrLf & "}" & vbCrLf, oEvent.CodeItem.Code)
+        Assert.Equal("SourceCode.K2StudioPropertyTemplates.ServerEvent", oEvent.CodeItem.PropertyTemplate.Type)
+    End Sub
+
+    <Fact>
+    Public Sub ClientEventGetsItsPage()
+        Dim oApp As K2Studio.Application = Host.CreateApplication()
+        EventVerbs.RunEvent(oApp, {"event", "ClientEvent"})
+        Dim oEvent As K2Studio.Event = NewEvent(oApp)
+        Assert.Equal(K2Studio.EnumEvent.Client, oEvent.Type)
+        Assert.Equal("SourceCode.K2StudioTemplates.ClientEvent", oEvent.Template.Type)
+        Assert.Equal("SourceCode.K2StudioPropertyTemplates.ClientEvent", oEvent.CodeItem.PropertyTemplate.Type)
+    End Sub
+
+    Private Shared Function NewEscalation(ByVal oApp As K2Studio.Application) As K2Studio.Escalation
+        Return Host.SampleActivity(oApp).Escalations(0)
+    End Function
+
+    Private Shared Function Welcome(ByVal strName As String) As Action(Of Form)
+        Return Sub(f)
+                   Type(f, "txtEscalationName", strName)
+                   NextPage(f)
+               End Sub
+    End Function
+
+    Private Shared Function Rule(ByVal strHours As String, ByVal oSeen As List(Of String)) As Action(Of Form)
+        Return Sub(f)
+                   oSeen.Add(Find(f, "cboHours").Text)
+                   Type(f, "cboHours", strHours)
+                   NextPage(f)
+               End Sub
+    End Function
+
+    <Fact>
+    Public Sub EMailEscalationWritesRuleAndMailThenEditsTheRule()
+        Dim oApp As K2Studio.Application = Host.CreateApplication()
+        Dim oSeen As New List(Of String)
+        Dim strFirstRule As String = ""
+        Call New Driver() _
+            .On("EscalationMailWelcome", Welcome("Remind")) _
+            .On("WizardEscalationRuleItem", Rule("2", oSeen)) _
+            .On("ServerMailWiz1", MailPage("Still waiting")) _
+            .On("ServerMailWiz2", AddressOf NextPage) _
+            .On("EscalationMailSummary", AddressOf NextPage) _
+            .On("EscalationMailWelcome", Sub(f)
+                                             strFirstRule = NewEscalation(oApp).Rule.Code
+                                             NextPage(f)
+                                         End Sub) _
+            .On("WizardEscalationRuleItem", Rule("5", oSeen)) _
+            .On("ServerMailWiz1", MailPage("Changed")) _
+            .On("ServerMailWiz2", AddressOf NextPage) _
+            .On("EscalationMailSummary", AddressOf NextPage) _
+            .Run(Sub() EventVerbs.RunEscalation(oApp, {"escalation", "EMailEscalation", "--again"}))
+
+        Dim oEscalation As K2Studio.Escalation = NewEscalation(oApp)
+        Assert.Equal({"", "2"}, oSeen.ToArray)
+        Assert.Equal("Remind", oEscalation.Name)
+        Assert.Equal("SourceCode.K2StudioTemplates.EMailEscalation", oEscalation.Template.Type)
+        Assert.Contains("strSubject = ""Still waiting""", oEscalation.Action.Code)
+        Assert.Contains("Still waiting", oEscalation.Action.PropertyTemplate.Data)
+        Assert.Contains("Dim Hours as integer = 2", strFirstRule)
+        Assert.NotEqual(strFirstRule, oEscalation.Rule.Code)
+        Assert.Contains("Dim Hours as integer = 5", oEscalation.Rule.Code)
+    End Sub
+
+    <Fact>
+    Public Sub GotoEscalationWritesGotoThenEditsIt()
+        Dim oApp As K2Studio.Application = Host.CreateApplication()
+        Dim oSeen As New List(Of String)
+        Dim strFirstAction As String = ""
+        Call New Driver() _
+            .On("GotoEscalationWelcome", Welcome("Reroute")) _
+            .On("WizardEscalationRuleItem", Rule("1", oSeen)) _
+            .On("GotoEscalationItemWizard", Sub(f)
+                                                Check(f, "optGotoActivity")
+                                                Type(f, "cboActivity", "Review")
+                                                NextPage(f)
+                                            End Sub) _
+            .On("GotoEscalationSummary", AddressOf NextPage) _
+            .On("GotoEscalationWelcome", Sub(f)
+                                             strFirstAction = NewEscalation(oApp).Action.Code
+                                             NextPage(f)
+                                         End Sub) _
+            .On("WizardEscalationRuleItem", Rule("1", oSeen)) _
+            .On("GotoEscalationItemWizard", Sub(f)
+                                                Check(f, "optExpireActivity")
+                                                NextPage(f)
+                                            End Sub) _
+            .On("GotoEscalationSummary", AddressOf NextPage) _
+            .Run(Sub() EventVerbs.RunEscalation(oApp, {"escalation", "GotoEscalation", "--again"}))
+
+        Dim oEscalation As K2Studio.Escalation = NewEscalation(oApp)
+        Assert.Equal({"", "1"}, oSeen.ToArray)
+        Assert.Equal("Reroute", oEscalation.Name)
+        Assert.Contains("Review", strFirstAction)
+        Assert.DoesNotContain("Review", oEscalation.Action.Code)
+        Assert.NotEqual(strFirstAction, oEscalation.Action.Code)
+        Assert.Contains("Dim Hours as integer = 1", oEscalation.Rule.Code)
+    End Sub
+
+    <Fact>
+    Public Sub EmptyEscalationWritesEmptyActionAndRuleThenEditsTheRule()
+        Dim oApp As K2Studio.Application = Host.CreateApplication()
+        Dim oSeen As New List(Of String)
+        Call New Driver() _
+            .On("EmptyEscalationWelcome", Welcome("Later")) _
+            .On("WizardEscalationRuleItem", Rule("3", oSeen)) _
+            .On("EmtyEscalationSummary", AddressOf NextPage) _
+            .On("EmptyEscalationWelcome", AddressOf NextPage) _
+            .On("WizardEscalationRuleItem", Rule("4", oSeen)) _
+            .On("EmtyEscalationSummary", AddressOf NextPage) _
+            .Run(Sub() EventVerbs.RunEscalation(oApp, {"escalation", "EmptyEscalation", "--again"}))
+
+        Dim oEscalation As K2Studio.Escalation = NewEscalation(oApp)
+        Assert.Equal({"", "3"}, oSeen.ToArray)
+        Assert.Equal("Later", oEscalation.Name)
+        Assert.Equal("Sub Main(K2 as EscalationActionContext)" & vbCrLf & "End Sub" & vbCrLf, oEscalation.Action.Code)
+        Assert.Contains("Dim Hours as integer = 4", oEscalation.Rule.Code)
+    End Sub
+
     Private Shared Sub SampleProjectUses(ByVal oApp As K2Studio.Application, ByVal eLanguage As K2Studio.EnumLanguage)
         Host.SampleProject(oApp).Language = eLanguage
     End Sub

@@ -9,7 +9,7 @@ Public Class AddReference
         Try
 
             blnExePath = System.Reflection.Assembly.GetExecutingAssembly.Location
-            Dim strFilePath() As String = blnExePath.Split(New Char() {"\"c})
+            Dim strFilePath() As String = blnExePath.Split(New Char() {"\"c, "/"c})
             ' The upper bound stops one short, so the last segment (the file name) is always
             ' dropped, as is any folder segment ending in DLL. For example,
             ' C:\Tools\Lib\Foo.dll gives C:\Tools\Lib.
@@ -52,6 +52,7 @@ Public Class AddReference
                 ' Item throws when no reference has this name, so the add runs only in that
                 ' case and an existing reference is left alone.
                 oReference = oRefs.Item(strRefName)
+                If IsNothing(oReference) Then oReference = oRefs.Add(strRefName, strFullName, bUseGAC)
             Catch
                 If IsNothing(oReference) Then
                     oReference = oRefs.Add(strRefName, strFullName, bUseGAC)

@@ -76,7 +76,7 @@ Public Module EventVerbs
 
     Private Sub PrintCodeItem(ByVal strTitle As String, ByVal oCodeItem As K2Studio.CodeItem)
         Console.WriteLine("--- " & strTitle & " code ---")
-        Console.WriteLine(oCodeItem.Code.Replace(vbCr & vbLf, vbLf).Replace(vbCr, vbLf))
+        Console.WriteLine(If(oCodeItem.Code = "", "(none)", oCodeItem.Code.Replace(vbCr & vbLf, vbLf).Replace(vbCr, vbLf)))
         PrintTemplateData(strTitle & " code property template", oCodeItem.PropertyTemplate)
     End Sub
 
