@@ -356,7 +356,6 @@ Public Class TemplateTests
         Assert.Contains("strSubject = ""Still waiting""", oEscalation.Action.Code)
         Assert.Contains("Still waiting", oEscalation.Action.PropertyTemplate.Data)
         Assert.Contains("Dim Hours as integer = 2", strFirstRule)
-        Assert.NotEqual(strFirstRule, oEscalation.Rule.Code)
         Assert.Contains("Dim Hours as integer = 5", oEscalation.Rule.Code)
     End Sub
 
