@@ -48,16 +48,18 @@ Public Class PropSheet
     End Sub
 
 
-    Public Sub AddRootNode(ByVal name As String)
+    Public Function AddRootNode(ByVal name As String) As TreeNode
         Dim Node As TreeNode = K2Tree.Nodes.Add(name)
         K2Tree.SelectedNode = Node
-    End Sub
+        Return Node
+    End Function
 
-    Public Sub AddPage(ByVal name As String, ByVal obj As Object)
+    Public Function AddPage(ByVal name As String, ByVal obj As Object) As TreeNode
         ' Adds under the selected node, so call AddRootNode before adding that root's pages.
         Dim Node As TreeNode = K2Tree.SelectedNode.Nodes.Add(name)
         Node.Tag = obj
-    End Sub
+        Return Node
+    End Function
 
     Private Sub setParentNodeImage()
         Dim n As TreeNode = K2Tree.SelectedNode.Parent

@@ -2,10 +2,10 @@ Imports System.Collections.Generic
 
 Imports K2Studio
 Public Class StringTable
-    Private m_Project As Project
+    Private m_Project As K2Studio.Project
     Private frmStringSheet As New frmStringSheet
 
-    Public Function Execute(ByVal project As Project)
+    Public Function Execute(ByVal project As K2Studio.Project)
 
         Try
             m_Project = project

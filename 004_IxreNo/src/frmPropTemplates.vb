@@ -877,7 +877,7 @@ Public Class frmPropTemplates
             ' ignored.
             Dim psi As New ProcessStartInfo("hh.exe", """" & str & """")
             psi.WindowStyle = ProcessWindowStyle.Maximized
-            Process.Start(psi)
+            System.Diagnostics.Process.Start(psi)
         Catch ex As Exception
 
         End Try

@@ -47,7 +47,7 @@ Public Class frmStringSheet
 			If Not IsNothing(oExportServers) Then
 				' The loop variable is the class field, so after this loop it points to the last
 				' server listed. Later handlers look the server up again by name before using it.
-				For Each oExportServer In oExportServers.Servers.Values
+				For Each oExportServer In oExportServers.ExportServers.Values
 					cmbServers.Items.Add(oExportServer.Name)
 				Next oExportServer
 			End If
@@ -63,7 +63,7 @@ Public Class frmStringSheet
 			Dim oListViewItem As System.Windows.Forms.ListViewItem
 			lstString.Items.Clear()
 			oExportServer = Nothing
-			oExportServer = oExportServers.Servers(ServerName)
+			oExportServer = oExportServers.ExportServers(ServerName)
 			
             If Not IsNothing(oExportServer) Then
                 For Each oStringTableEntry In oExportServer.StringTableEntries.Values
@@ -91,7 +91,7 @@ Public Class frmStringSheet
                 Dim frmNewStrTableEntry As New frmStrTableEntry
 
                 oExportServer = Nothing
-                oExportServer = oExportServers.Servers(cmbServers.Text)
+                oExportServer = oExportServers.ExportServers(cmbServers.Text)
                 frmNewStrTableEntry.bAdd = False 'This is not called from Add
                 If Not IsNothing(oExportServer) Then
 
@@ -113,7 +113,7 @@ Public Class frmStringSheet
                                 ' Only servers that already hold the old name get the edited
                                 ' entry; servers without it are left unchanged rather than gaining
                                 ' a new one.
-                                For Each oExportServer In oExportServers.Servers.Values
+                                For Each oExportServer In oExportServers.ExportServers.Values
                                     If Not IsNothing(oExportServer.StringTableEntries(oSSEntry.Name.ToLower)) Then
                                         ' The old key is removed before the new one is added, so
                                         ' keeping the same name while changing only the
@@ -167,7 +167,7 @@ Public Class frmStringSheet
         Try
             Dim frmNewStrTableEntry As New frmStrTableEntry
             oExportServer = Nothing
-            oExportServer = oExportServers.Servers(cmbServers.Text)
+            oExportServer = oExportServers.ExportServers(cmbServers.Text)
             frmNewStrTableEntry.bAdd = True
             If Not IsNothing(oExportServer) Then
                 frmNewStrTableEntry.oExportServer = oExportServer
@@ -179,7 +179,7 @@ Public Class frmStringSheet
                     If frmNewStrTableEntry.chkUpdateEntry.Checked Then
                         'Add the new entry for all servers
                         oExportServer = Nothing
-                        For Each oExportServer In oExportServers.Servers.Values
+                        For Each oExportServer In oExportServers.ExportServers.Values
                             oExportServer.StringTableEntries.Add(frmNewStrTableEntry.txtName.Text.Trim.ToLower, New StringTableEntry(frmNewStrTableEntry.txtName.Text.Trim, frmNewStrTableEntry.txtReplace.Text.Trim))
                         Next oExportServer
                     Else
@@ -224,7 +224,7 @@ Public Class frmStringSheet
 				oExportServer = Nothing
 				' The chosen server is looked up once, before the loop, for the
 				' remove-from-this-server-only path.
-				oExportServer = oExportServers.Servers(cmbServers.Text)
+				oExportServer = oExportServers.ExportServers(cmbServers.Text)
 				
                 ' Entries are removed from the server collections, not from the list view, so the
                 ' selected items stay valid for this loop until the reload below.
@@ -235,7 +235,7 @@ Public Class frmStringSheet
                         ' server rather than the chosen one. This is harmless because the checkbox
                         ' value is the same on every pass.
                         oExportServer = Nothing
-                        For Each oExportServer In oExportServers.Servers.Values
+                        For Each oExportServer In oExportServers.ExportServers.Values
                             oExportServer.StringTableEntries.Remove(oListItem.Text.Trim.ToLower)
                         Next oExportServer
                         'Just remove from the cache
