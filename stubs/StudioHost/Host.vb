@@ -13,6 +13,7 @@ Public Module Host
         Console.WriteLine("Studio host: solution '" & oApp.Solution.Name & "', project '" & SampleProject(oApp).Name & "'")
         Dim strVerb As String = If(args.Length > 0, args(0).ToLower, "")
         Select Case strVerb
+            Case "sheet", "strings", "templates", "choose" : Return SheetVerbs.Run(oApp, strVerb, args)
             Case Else
                 Console.WriteLine("Verbs: " & String.Join(", ", Verbs))
                 Return If(strVerb = "", 0, 2)
