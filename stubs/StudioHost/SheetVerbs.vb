@@ -145,7 +145,7 @@ Public Module SheetVerbs
             Dim oTemplates As K2Studio.PropertyTemplates = oKind.GetValue(oApp.PropertyTemplates, Nothing)
             For i As Integer = 0 To oTemplates.Count - 1
                 With oTemplates(i)
-                    oLines("PropertyTemplates." & oKind.Name & "[" & .Name & "]") = .Type & " in " & .AssemblyPath & If(.Data = "", "", ", data " & .Data)
+                    oLines("PropertyTemplates." & oKind.Name & "[" & .Name & "]") = "type " & .Type & ", assembly " & .AssemblyPath & If(.Data = "", "", ", data " & .Data)
                 End With
             Next
         Next
