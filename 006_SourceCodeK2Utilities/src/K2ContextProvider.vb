@@ -115,7 +115,7 @@ Public Class K2ContextProvider
             Dim tmpElement As System.Xml.XmlElement
             Dim tmpAttr As System.Xml.XmlAttribute
 
-            Dim nn As System.Xml.XmlNode = oXMLDoc.CreateElement("LineInstance")
+            Dim nn As System.Xml.XmlNode = oXMLDoc.CreateElement(RootNodeText)
             ' The node is attached to the parent here, and the caller appends the returned node
             ' again. AppendChild on a node that is already a child moves it to the end instead of
             ' copying it, so each element appears once, in the order the caller appends it.
@@ -615,7 +615,7 @@ Public Class K2ContextProvider
             Dim tmpElement As System.Xml.XmlElement
             Dim tmpAttr As System.Xml.XmlAttribute
 
-            Dim nTmp As System.Xml.XmlNode = oXMLDoc.CreateElement("Events")
+            Dim nTmp As System.Xml.XmlNode = oXMLDoc.CreateElement("Activities")
             Dim tmpNode As Object = Activities
 
             ParentNode.AppendChild(nTmp)

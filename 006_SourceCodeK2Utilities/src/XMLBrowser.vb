@@ -161,7 +161,7 @@ Public Class XMLBrowser
                 cmdOK.Enabled = False
                 Exit Sub
             End If
-            cmdOK.Enabled = True
+            cmdOK.Enabled = (selectedNode.GetNodeCount(False) = 0)
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information, "K2.net Studio")
         End Try
