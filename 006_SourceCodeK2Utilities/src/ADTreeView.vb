@@ -35,7 +35,7 @@ Public Class ADTreeView
     ''' Text.
     ''' </summary>
     Private Const DUMMY_NODE As String = "{B0F8D8C6-201B-45fe-8E6F-12D55ED21EA9}"
-    Private Const FILTER_USER As String = "(&(objectCategory=person)(objectSid=*)(!samAccountType:1.2.840.113556.1.4.804:=3))"
+    Private Const FILTER_USER As String = "(&(objectCategory=person)(objectSid=*)(!(samAccountType:1.2.840.113556.1.4.804:=3)))"
     Private Const FILTER_GROUP As String = "(&(objectCategory=group)(groupType:1.2.840.113556.1.4.804:=14))"
     Private Const FILTER_CONTACT As String = "(&(objectCategory=person)(!objectSid=*))"
     Private Const FILTER_OU As String = "(objectCategory=organizationalUnit)"
@@ -43,7 +43,7 @@ Public Class ADTreeView
     ''' The OR of FILTER_USER, FILTER_GROUP and FILTER_OU, so one search returns all three kinds.
     ''' Contacts are not matched.
     ''' </summary>
-    Private Const DEFAULT_FILTER As String = "(|(&(objectCategory=person)(objectSid=*)(!samAccountType:1.2.840.113556.1.4.804:=3))(&(objectCategory=group)(groupType:1.2.840.113556.1.4.804:=14))(objectCategory=organizationalUnit))"
+    Private Const DEFAULT_FILTER As String = "(|(&(objectCategory=person)(objectSid=*)(!(samAccountType:1.2.840.113556.1.4.804:=3)))(&(objectCategory=group)(groupType:1.2.840.113556.1.4.804:=14))(objectCategory=organizationalUnit))"
 
     ''' <summary>
     ''' Tag of each loaded node and payload of a drag. PopulateFromNode fills only name, path and
@@ -68,7 +68,7 @@ Public Class ADTreeView
     End Enum
 
     Private m_ADServer As String = String.Empty
-    Private m_ADPath As String = "LDAP://"
+    Private m_ADPath As String = New DSHelper().ADPath
 
 #End Region
 

@@ -15,7 +15,7 @@ Public Class DSHelper
 #Region " Variables "
 
 	Private m_K2Context As K2Context = K2Context.Server
-	Private Const FILTER_USER As String = "(&(objectCategory=person)(objectSid=*)(!samAccountType:1.2.840.113556.1.4.804:=3))"
+	Private Const FILTER_USER As String = "(&(objectCategory=person)(objectSid=*)(!(samAccountType:1.2.840.113556.1.4.804:=3)))"
 
 #End Region
 
@@ -35,7 +35,8 @@ Public Class DSHelper
 
 #Region "Properties"
 
-	Public ADPath As String = "LDAP://"
+	' The app setting ADPath names the directory server, e.g. "LDAP://127.0.0.1:3890/".
+	Public ADPath As String = If(System.Configuration.ConfigurationManager.AppSettings("ADPath"), "LDAP://")
 	Public ADServer As String = String.Empty
 	Public ADUsername As String = String.Empty
 	Public ADPassword As String = String.Empty
@@ -492,7 +493,7 @@ Public Class DSHelper
 
 		'create query
 		oSearcher.SearchRoot = Me.GetDirectoryObject
-		oSearcher.Filter = "(& (cn=" & EscapeFilterValue(psGroupName) & ") (objectCategory=group) )"
+		oSearcher.Filter = "(&(cn=" & EscapeFilterValue(psGroupName) & ")(objectCategory=group))"
 		oSearcher.SearchScope = SearchScope.Subtree
 
 		'Send the request and handle the multiple objects returned.

@@ -24,7 +24,7 @@ Public Class Resolver
         End If
 
         If loEntry.Properties.Contains("managedBy") Then
-            loDirectoryEntry = New DirectoryEntry("LDAP://" & loEntry.Properties("managedBy")(0).ToString)
+            loDirectoryEntry = New DirectoryEntry(New SourceCode.K2Utilities.DSHelper().FixDomainReference(loEntry.Properties("managedBy")(0).ToString))
             Return loDirectoryEntry
         Else
             Return Nothing
@@ -55,14 +55,13 @@ Public Class Resolver
         loExcludeItems = New Collection
         loADHelper = New SourceCode.K2Utilities.DSHelper(SourceCode.K2Utilities.DSHelper.DSHelperNewOptionsEnum.None)
         loADHelper.ADServer = "corp.example"
-        ' Item "path" values are stored without this prefix; it is added when binding entries.
-        loADHelper.ADPath = "LDAP://"
+        ' Item "path" values may lack the ADPath prefix; FixDomainReference adds it when binding entries.
 
         'Build the destination list
         For Each loItem In poDestination.DestinationItemCollection
             ' Limits every search below to person objects that have a SID.
-            lsChildSearchFilter = "(&(objectCategory=person)(objectSid=*)(!samAccountType:1.2.840.113556.1.4.804:=3))"
-            loDirectoryEntry = New DirectoryEntry((loADHelper.ADPath & loItem.Properties("path")).ToString)
+            lsChildSearchFilter = "(&(objectCategory=person)(objectSid=*)(!(samAccountType:1.2.840.113556.1.4.804:=3)))"
+            loDirectoryEntry = New DirectoryEntry(loADHelper.FixDomainReference(loItem.Properties("path").ToString))
             loItemBehaviour = CInt(loItem.Properties("behaviour"))
             ' The entry's schema class decides how the item is handled. Groups and any other class
             ' add nobody.
@@ -82,7 +81,7 @@ Public Class Resolver
                                 'Item has already been added to the destination queue
                             End Try
                         Case ItemBehaviourEnum.SendToManagerOf
-                            loManagerDirectoryEntry = GetManager((loADHelper.ADPath + loItem.Properties("path").ToString).ToString)
+                            loManagerDirectoryEntry = GetManager(loADHelper.FixDomainReference(loItem.Properties("path").ToString))
                             ' When no manager is found, the item is skipped and the next one is
                             ' processed.
                             If loManagerDirectoryEntry Is Nothing Then Continue For
@@ -144,7 +143,7 @@ Public Class Resolver
                             End Select
                         Case ItemBehaviourEnum.SendToManagerOf
                             ' For a unit, the manager is read from the unit's own managedBy.
-                            loManagerDirectoryEntry = GetManager((loADHelper.ADPath + loItem.Properties("path").ToString).ToString)
+                            loManagerDirectoryEntry = GetManager(loADHelper.FixDomainReference(loItem.Properties("path").ToString))
                             If loManagerDirectoryEntry Is Nothing Then Continue For
                             Try
                                 loSendToItems.Add(loManagerDirectoryEntry.Path, loManagerDirectoryEntry.Path)
