@@ -160,7 +160,7 @@ Public Class K2CheckboxList
                                 Pg.XMLDocuments(XMLIndex) = MT
                             End If
                         End If
-                        Dim n As Xml.XmlNode
+                        Dim n As System.Xml.XmlNode
                         ' DataXPath must select a node. Otherwise reading NamespaceURI on the
                         ' result fails.
                         n = K2Utilities.XMLFieldMod.GetXMLNode(Pg.XMLDocuments(XMLIndex), DataXPath)
@@ -191,7 +191,7 @@ Public Class K2CheckboxList
                                 Pg.XMLDocuments(XMLIndex) = MT
                             End If
                         End If
-                        Dim n As Xml.XmlNode
+                        Dim n As System.Xml.XmlNode
                         n = K2Utilities.XMLFieldMod.GetXMLNode(Pg.XMLDocuments(XMLIndex), DataXPath)
                         XmlTargetNamespace = n.NamespaceURI
                         NodeOrder = CommonFunctions.CreateNodeOrder(Pg.XMLDocuments(XMLIndex), DataXPath, XmlTargetNamespace)
@@ -253,21 +253,21 @@ Public Class K2CheckboxList
     ''' XPath step. Names are decoded to undo EncodeLocalName in BuildXML.
     ''' </summary>
     Private Function BuildData(ByVal Data As String, ByVal TargetNamespace As String) As Collection
-        Dim xDoc As New Xml.XmlDocument
+        Dim xDoc As New System.Xml.XmlDocument
         ' Drops the last step, e.g. "/Order/Items/Item" gives "/Order/Items", the parent that
         ' holds the repeated elements.
         Dim Nodeselection As String = Left(DataXPath, DataXPath.LastIndexOf("/"))
-        Dim TN As Xml.XmlNode
+        Dim TN As System.Xml.XmlNode
 
-        Dim Nodes As Xml.XmlNodeList
+        Dim Nodes As System.Xml.XmlNodeList
         Dim col As New Collection
         If Data.Trim.Length > 0 Then
             Nodes = K2Utilities.XMLFieldMod.GetXMLNodeList(Data, Nodeselection)
             If Not Nodes Is Nothing Then
-                Dim Node As Xml.XmlNode
+                Dim Node As System.Xml.XmlNode
                 For Each Node In Nodes
                     For Each TN In Node.ChildNodes
-                        col.Add(Xml.XmlConvert.DecodeName(TN.InnerText))
+                        col.Add(System.Xml.XmlConvert.DecodeName(TN.InnerText))
                     Next
                 Next
             End If
@@ -276,7 +276,7 @@ Public Class K2CheckboxList
     End Function
 
     Private Function BuildXML(ByVal Values As Collection, ByVal TargetNamespace As String) As String
-        Dim xDoc As New Xml.XmlDocument
+        Dim xDoc As New System.Xml.XmlDocument
         Dim TargetNamespaceDocPrefix As String
         Dim Pg As K2SmartForm
         Pg = CType(Me.Page, K2SmartForm)
@@ -290,14 +290,14 @@ Public Class K2CheckboxList
         Dim xmlNodeName As String
         Dim NodeMode As String
 
-        Dim TargetNode As Xml.XmlNode
-        Dim SelectNodeName As Xml.XmlNode
+        Dim TargetNode As System.Xml.XmlNode
+        Dim SelectNodeName As System.Xml.XmlNode
 
-        Dim nsmigr As Xml.XmlNamespaceManager
+        Dim nsmigr As System.Xml.XmlNamespaceManager
 
         'Loads the Xml into the xmlbuilder-Document
         Dim sXml As String = CStr(Pg.XMLDocuments.Item(XMLIndex))
-        Dim Node As Xml.XmlNode
+        Dim Node As System.Xml.XmlNode
         Node = K2Utilities.XMLFieldMod.GetXMLNode(sXml, Nodeselection)
         XmlTargetNamespace = Node.NamespaceURI
         TargetNamespaceDocPrefix = Node.Prefix
@@ -322,7 +322,7 @@ Public Class K2CheckboxList
             TargetNode = xDoc.SelectSingleNode(Nodeselection)
             SelectNodeName = xDoc.SelectSingleNode(Nodeselection & "/" & SibNode)
         Else
-            nsmigr = New Xml.XmlNamespaceManager(xDoc.NameTable)
+            nsmigr = New System.Xml.XmlNamespaceManager(xDoc.NameTable)
             ' Registers the document's own prefix so prefixed steps in Nodeselection resolve.
             nsmigr.AddNamespace(TargetNamespaceDocPrefix, XmlTargetNamespace)
             TargetNode = xDoc.SelectSingleNode(Nodeselection, nsmigr)
@@ -358,7 +358,7 @@ Public Class K2CheckboxList
 
         'Sets the loop to go thru the Items depending on the NodeMode i.e. if INSERTAFTER then reversed
 
-        Dim BoundNode As Xml.XmlNode
+        Dim BoundNode As System.Xml.XmlNode
         Dim LoopMin, LoopMax, LoopStep As Integer
         Select Case NodeMode.ToUpper
             Case "INSERTBEFORE"
@@ -384,10 +384,10 @@ Public Class K2CheckboxList
             If itm.Selected Then
                 If XmlTargetNamespace = "" Then
                     BoundNode = xDoc.CreateElement(nodeName)
-                    BoundNode.InnerText = Xml.XmlConvert.EncodeLocalName(itm.Value)
+                    BoundNode.InnerText = System.Xml.XmlConvert.EncodeLocalName(itm.Value)
                 Else
                     BoundNode = xDoc.CreateElement(TargetNamespaceDocPrefix, nodeName, XmlTargetNamespace)
-                    BoundNode.InnerText = Xml.XmlConvert.EncodeLocalName(itm.Value)
+                    BoundNode.InnerText = System.Xml.XmlConvert.EncodeLocalName(itm.Value)
                 End If
                 'inserts the new node
                 Select Case NodeMode.ToUpper

@@ -1063,8 +1063,8 @@ Public Class K2DataGrid
     Public Function LoadXSDTree(ByVal XSDString As String)
         Dim sValue As String
         Dim SubParentElement As New System.Text.StringBuilder
-        Dim oElement, oMainElement As Xml.Schema.XmlSchemaElement
-        Dim oSchema As Xml.Schema.XmlSchema
+        Dim oElement, oMainElement As System.Xml.Schema.XmlSchemaElement
+        Dim oSchema As System.Xml.Schema.XmlSchema
         Dim key As String = ""
         Dim SR As IO.StringReader
 
@@ -1084,11 +1084,11 @@ Public Class K2DataGrid
             For Each oMainElement In oSchema.Items   ' each top level element 'node'
                 sValue = oMainElement.Name.Trim
                 If sValue = XPathNodes(NodeIndex) Then
-                    Dim oComplexType As Xml.Schema.XmlSchemaComplexType
+                    Dim oComplexType As System.Xml.Schema.XmlSchemaComplexType
                     NodeIndex += 1
                     oComplexType = oMainElement.SchemaType
-                    If TypeOf (oComplexType.Particle) Is Xml.Schema.XmlSchemaSequence Then
-                        Dim oSequence As Xml.Schema.XmlSchemaSequence
+                    If TypeOf (oComplexType.Particle) Is System.Xml.Schema.XmlSchemaSequence Then
+                        Dim oSequence As System.Xml.Schema.XmlSchemaSequence
                         oSequence = oComplexType.Particle
                         For Each oElement In oSequence.Items
                             ' Running past the end of the path throws, which ends the scan of this
@@ -1117,20 +1117,20 @@ Public Class K2DataGrid
 
     End Function
 
-    Public Function ReadXSDElement(ByVal oElement As Xml.Schema.XmlSchemaElement, ByVal TargetNamespace As String)
+    Public Function ReadXSDElement(ByVal oElement As System.Xml.Schema.XmlSchemaElement, ByVal TargetNamespace As String)
         Dim ChildNode As Object
         Dim DataTypeNode As New Collection
         Dim sValue As String
 
         'Recursive call for another element or level
-        If TypeOf (oElement.SchemaType) Is Xml.Schema.XmlSchemaComplexType Then
-            Dim oComplexType As Xml.Schema.XmlSchemaComplexType
+        If TypeOf (oElement.SchemaType) Is System.Xml.Schema.XmlSchemaComplexType Then
+            Dim oComplexType As System.Xml.Schema.XmlSchemaComplexType
             oComplexType = oElement.SchemaType
-            If TypeOf (oComplexType.Particle) Is Xml.Schema.XmlSchemaSequence Then
-                Dim oSequence As Xml.Schema.XmlSchemaSequence
+            If TypeOf (oComplexType.Particle) Is System.Xml.Schema.XmlSchemaSequence Then
+                Dim oSequence As System.Xml.Schema.XmlSchemaSequence
                 oSequence = oComplexType.Particle
                 For Each ChildNode In oSequence.Items
-                    Dim oChildElement As Xml.Schema.XmlSchemaElement
+                    Dim oChildElement As System.Xml.Schema.XmlSchemaElement
                     oChildElement = ChildNode
                     sValue = oChildElement.Name.Trim
                     Try
@@ -1153,17 +1153,17 @@ Public Class K2DataGrid
         Return Nothing
     End Function
 
-    Private Sub AddColumns(ByVal oElement As Xml.Schema.XmlSchemaElement)
+    Private Sub AddColumns(ByVal oElement As System.Xml.Schema.XmlSchemaElement)
         'Add a column for each child element of the repeating element
-        If TypeOf (oElement.SchemaType) Is Xml.Schema.XmlSchemaComplexType Then
-            Dim oComplexType As Xml.Schema.XmlSchemaComplexType
+        If TypeOf (oElement.SchemaType) Is System.Xml.Schema.XmlSchemaComplexType Then
+            Dim oComplexType As System.Xml.Schema.XmlSchemaComplexType
             oComplexType = oElement.SchemaType
-            If TypeOf (oComplexType.Particle) Is Xml.Schema.XmlSchemaSequence Then
-                Dim ChildNode As Xml.Schema.XmlSchemaObject
-                Dim oSequence As Xml.Schema.XmlSchemaSequence
+            If TypeOf (oComplexType.Particle) Is System.Xml.Schema.XmlSchemaSequence Then
+                Dim ChildNode As System.Xml.Schema.XmlSchemaObject
+                Dim oSequence As System.Xml.Schema.XmlSchemaSequence
                 oSequence = oComplexType.Particle
                 For Each ChildNode In oSequence.Items
-                    Dim oChildElement As Xml.Schema.XmlSchemaElement
+                    Dim oChildElement As System.Xml.Schema.XmlSchemaElement
                     Dim ColumnName, ColumnDataField As String
                     oChildElement = ChildNode
                     If XmlTargetNamespace = "" Then

@@ -1497,7 +1497,7 @@ Public Class K2DocAttachment
                     ws.Credentials = GetCredentials(SharePointServerValue)
 
                     Dim docdetail As String
-                    Dim documentxml As New Xml.XmlDocument
+                    Dim documentxml As New System.Xml.XmlDocument
                     Dim doc As XmlNode
                     Dim checkedout As Boolean
                     Dim checkedoutuser As String
@@ -1568,7 +1568,7 @@ Public Class K2DocAttachment
                 ws.Credentials = GetCredentials(SharePointServerValue)
 
                 Dim docdetail As String
-                Dim documentxml As New Xml.XmlDocument
+                Dim documentxml As New System.Xml.XmlDocument
                 Dim doc As XmlNode
                 Dim checkedout As Boolean
                 Dim checkedoutuser As String
@@ -1651,7 +1651,7 @@ Public Class K2DocAttachment
                 If SharePointServerValue <> "" Then
                     Dim ws As New SourceCode.K2SmartForms.K2SPS.K2SPSList
                     Dim docdetail As String
-                    Dim documentxml As New Xml.XmlDocument
+                    Dim documentxml As New System.Xml.XmlDocument
                     Dim doc As XmlNode
                     Dim checkedout As Boolean
                     Dim checkedoutuser As String
@@ -1731,7 +1731,7 @@ Public Class K2DocAttachment
     ''' </summary>
     Private Function BuildXML(ByVal keepRows As Microsoft.VisualBasic.Collection)
         ' Create a new XmlDocument.
-        Dim doc As Xml.XmlDocument = New Xml.XmlDocument()
+        Dim doc As System.Xml.XmlDocument = New System.Xml.XmlDocument()
         doc.XmlResolver = Nothing
         Dim i As Integer = 1
         ' The page must be a K2SmartForm, or this cast throws. The same applies everywhere
@@ -1759,7 +1759,7 @@ Public Class K2DocAttachment
             newXML.RemoveAll()
             Dim tr As System.Web.UI.WebControls.TableRow
             For Each tr In keepRows
-                Dim v As Xml.XmlNode, ser As Xml.XmlNode, site As Xml.XmlNode, workspace As Xml.XmlNode, fol As Xml.XmlNode, dn As Xml.XmlNode, dl As Xml.XmlNode, idatt As Xml.XmlAttribute
+                Dim v As System.Xml.XmlNode, ser As System.Xml.XmlNode, site As System.Xml.XmlNode, workspace As System.Xml.XmlNode, fol As System.Xml.XmlNode, dn As System.Xml.XmlNode, dl As System.Xml.XmlNode, idatt As System.Xml.XmlAttribute
                 ' Elements are created in the target namespace when there is one, so the output
                 ' matches the field's schema. The id attribute has no namespace either way.
                 If AttachedDocumentsTNS = "" Then
@@ -1895,7 +1895,7 @@ Public Class K2DocAttachment
         Dim docNode As XmlNode
         Dim docNodes As XmlNodeList, myXmlElement As XmlElement
         Dim docsXml As String
-        Dim xmlFile As New Xml.XmlDocument
+        Dim xmlFile As New System.Xml.XmlDocument
         Dim asc As New System.Drawing.Color
         Dim i As Integer = 1
         Dim myws As SourceCode.K2SmartForms.K2SPS.K2SPSList

@@ -255,7 +255,7 @@ Public Class K2Listbox
     Public Function GetData() As String
         Dim oItemCollection As New Collection
         Dim oItem As ListItem
-        Dim xdDoc As New Xml.XmlDocument
+        Dim xdDoc As New System.Xml.XmlDocument
         Dim oVoiCollection As New Collection
 
         For Each oItem In Items
@@ -276,8 +276,8 @@ Public Class K2Listbox
     ''' </summary>
     Private Function BuildData(ByVal Data As String, ByVal TargetNamespace As String) As Collection
         Dim sNewPath As String
-        Dim oDataNode As Xml.XmlNode
-        Dim xdDoc As New Xml.XmlDocument
+        Dim oDataNode As System.Xml.XmlNode
+        Dim xdDoc As New System.Xml.XmlDocument
 
         sNewPath = Left(DataXPath, DataXPath.LastIndexOf("/"))
 
@@ -318,12 +318,12 @@ Public Class K2Listbox
         Dim i As Integer
         Dim oItem As ListItem
         Dim oCurrentObject As K2SmartForm = Page
-        Dim xdTypeDoc As New Xml.XmlDocument
+        Dim xdTypeDoc As New System.Xml.XmlDocument
         Dim oCurrentNode As XmlNode
         Dim sOptionsNodeName As String
         Dim sPrefix As String
         Dim oNameSpaceManager As XmlNamespaceManager
-        Dim oNameTable As Xml.XmlNameTable
+        Dim oNameTable As System.Xml.XmlNameTable
         Dim oNodeToAddTo As XmlNode
         Dim iNodeIndex As Integer
         Dim iNewNodeIndex As Integer

@@ -1226,4 +1226,50 @@ Namespace K2SPS
         End Function
     End Class
     
+    ''' <remarks/>
+    <System.Xml.Serialization.XmlTypeAttribute([Namespace]:="SourceCode")>  _
+    Public Enum SPListTemplateType
+        InvalidType
+        GenericList
+        DocumentLibrary
+        Survey
+        Links
+        Announcements
+        Contacts
+        Events
+        Tasks
+        DiscussionBoard
+        PictureLibrary
+    End Enum
+    
+    ''' <remarks/>
+    <System.Xml.Serialization.XmlTypeAttribute([Namespace]:="SourceCode")>  _
+    Public Enum SPFieldType
+        Invalid
+        [Integer]
+        Text
+        Note
+        DateTime
+        Counter
+        Choice
+        Lookup
+        [Boolean]
+        Number
+        Currency
+        URL
+        Computed
+        Threading
+        Guid
+        MultiChoice
+        GridChoice
+        Calculated
+        File
+        Attachments
+        User
+        Recurrence
+        CrossProjectLink
+        ModStat
+        [Error]
+    End Enum
+    
 End Namespace
