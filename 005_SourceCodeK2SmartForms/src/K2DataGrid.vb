@@ -386,19 +386,15 @@ Public Class K2DataGrid
     Private Function GetDataColumns(ByVal XMLText As String, ByVal XPath As String, ByVal TargetNamespace As String) As ArrayList
         Dim node As XmlNode
         Dim NodeList As ArrayList
-        Dim SchemaText As String
         Dim RepeatingNode As XmlNode
         Dim testdoc As XmlDocument
         Try
             NodeList = New ArrayList
             testdoc = New XmlDocument
             RepeatingNode = K2Utilities.XMLFieldMod.GetXMLNode(XMLText, XPath)
-            SchemaText = ""
             For Each node In RepeatingNode.ChildNodes
                 NodeList.Add(node.Name)
-                SchemaText &= node.Name & vbCrLf
             Next
-            CommonFunctions.CreateTempFile("C:\", "Columns.txt", SchemaText)
             Return NodeList
         Catch ex As Exception
             Throw New Exception(ex.Message, ex)

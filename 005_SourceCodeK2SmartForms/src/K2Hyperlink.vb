@@ -165,8 +165,6 @@ Public Class K2Hyperlink : Inherits System.Web.UI.WebControls.HyperLink
                 mytype = "UNBOUND"
             End If
             Select Case mytype.ToUpper
-                ' PROC passes this step but matches no case below, so the property is left
-                ' unchanged.
                 Case "PROCDATA", "PROCXML", "ACTDATA", "ACTXML", "PROC"
                     Try
                         ' Because this branch needs a colon, the split yields at least two parts.
@@ -194,9 +192,11 @@ Public Class K2Hyperlink : Inherits System.Web.UI.WebControls.HyperLink
                             Me.Text = mydatatext
                     End Select
 
-                Case "PROCDATA", "ACTDATA", "PROCXML", "ACTXML"
+                Case "PROCDATA", "ACTDATA", "PROCXML", "ACTXML", "PROC"
 
                     Select Case mytype.ToUpper
+                        Case "PROC"
+                            If mydatatext = "Folio" AndAlso Not K2Proc Is Nothing Then mydatavalue = K2Proc.Folio
                         Case "PROCDATA"
                             mydatavalue = CType(K2Proc.DataFields(mydatatext).Value, String)
                         Case "ACTDATA"

@@ -214,7 +214,7 @@ Imports System.ComponentModel
                 ' VB string "=" treats Nothing as "", so an unset value matches an item whose
                 ' Value is empty.
                 If item.Value = value Then
-                    item.Selected = True
+                    Me.SelectedIndex = Me.Items.IndexOf(item)
                     Exit For
                 End If
             Next
@@ -225,7 +225,7 @@ Imports System.ComponentModel
             Me.SelectedIndex = 0
             For Each item As ListItem In Me.Items
                 If item.Value = value Then
-                    item.Selected = True
+                    Me.SelectedIndex = Me.Items.IndexOf(item)
                     Exit For
                 End If
             Next

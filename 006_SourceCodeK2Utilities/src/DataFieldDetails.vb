@@ -394,14 +394,12 @@ Public Class DataFieldDetails
                             .Handled = True
                         End If
                     Case 46
-                        ' These cases are positions in cmbData.Items counted from 1, so reordering
-                        ' the designer's item list changes which types accept a decimal point.
-                        Select Case Me.cmbData.SelectedIndex + 1
-                            Case 3, 4
+                        Select Case Me.cmbData.Text
+                            Case "Decimal", "Double"
                                 If InStr(txtNumeric.Text, ".") > 0 Then
                                     .Handled = True
                                 End If
-                            Case 5, 6
+                            Case "Integer", "Long"
                                 .Handled = True
                         End Select
                     Case Else

@@ -1,0 +1,19 @@
+' Code-behind of Client.aspx: the client page of the sample process's activities, opened with ?sn=.
+Public Class ClientPage
+    Inherits K2SmartForm
+
+    Protected Overrides Sub OnInit(ByVal e As System.EventArgs)
+        InitializeComponent()
+        MyBase.OnInit(e)
+    End Sub
+
+    Private Sub InitializeComponent()
+        Me.PageType = K2Enum.K2PageType.ClientPage
+        Me.AuthenticationType = K2Enum.K2AuthenticationType.ConfigAuthentication
+        Me.Solution = "SmartFormsDemo"
+        Me.Project = "SmartFormsDemo"
+        Me.Process = "Order"
+        Me.Activity = "Approve"
+    End Sub
+
+End Class
