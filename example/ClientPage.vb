@@ -14,6 +14,7 @@ Public Class ClientPage
         Me.Project = "SmartFormsDemo"
         Me.Process = "Order"
         Me.Activity = "Approve"
+        Me.HandleLoadErrors = True
     End Sub
 
 End Class

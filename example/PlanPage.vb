@@ -13,6 +13,7 @@ Public Class PlanPage
         Me.Solution = "SmartFormsDemo"
         Me.Project = "SmartFormsDemo"
         Me.Process = "Order"
+        Me.HandleLoadErrors = True
     End Sub
 
 End Class
