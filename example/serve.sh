@@ -7,6 +7,7 @@ set -e
 site="$(cd "$(dirname "$0")" && pwd)"
 port="${1:-8085}"
 [ -f "$site/bin/Example.dll" ] || { echo "bin/ is empty: run  dotnet build example/Example.vbproj  first" >&2; exit 1; }
+mkdir -p "$site/App_Data"
 [ -f "$site/App_Data/K2ROMStore.xml" ] || cp "$site/K2ROMStore.seed.xml" "$site/App_Data/K2ROMStore.xml"
 run="$(mktemp -d /tmp/k2example.XXXXXX)"
 cleanup() {
