@@ -14,6 +14,8 @@ Public Module Host
         Dim strVerb As String = If(args.Length > 0, args(0).ToLower, "")
         Select Case strVerb
             Case "sheet", "strings", "templates", "choose" : Return SheetVerbs.Run(oApp, strVerb, args)
+            Case "event" : Return EventVerbs.RunEvent(oApp, args)
+            Case "escalation" : Return EventVerbs.RunEscalation(oApp, args)
             Case Else
                 Console.WriteLine("Verbs: " & String.Join(", ", Verbs))
                 Return If(strVerb = "", 0, 2)
