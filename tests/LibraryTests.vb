@@ -323,27 +323,31 @@ Public Class LibraryTests
 
     ' Serves one request on loopback: replies with the given status and "got:" + the body read, repeated to pass 256 chars.
     Private Function Serve(ByVal status As Integer, ByRef url As String) As Thread
-        Dim probe As New Sockets.TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port As Integer = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
-        url = "http://127.0.0.1:" & port & "/post/"
-        Dim l As New HttpListener
-        l.Prefixes.Add(url)
+        Dim l As New Sockets.TcpListener(IPAddress.Loopback, 0)
         l.Start()
+        url = "http://127.0.0.1:" & CType(l.LocalEndpoint, IPEndPoint).Port & "/post/"
         Dim th As New Thread(Sub()
                                  Try
-                                     Dim r As IAsyncResult = l.BeginGetContext(Nothing, Nothing)
+                                     Dim r As IAsyncResult = l.BeginAcceptTcpClient(Nothing, Nothing)
                                      If Not r.AsyncWaitHandle.WaitOne(10000) Then Exit Sub
-                                     Dim c As HttpListenerContext = l.EndGetContext(r)
-                                     Dim body As String = New IO.StreamReader(c.Request.InputStream).ReadToEnd()
-                                     Dim reply As Byte() = System.Text.Encoding.ASCII.GetBytes(c.Request.HttpMethod & " got:" & body & New String("."c, 300))
-                                     c.Response.StatusCode = status
-                                     c.Response.ContentLength64 = reply.Length
-                                     c.Response.OutputStream.Write(reply, 0, reply.Length)
-                                     c.Response.Close()
+                                     Using c As Sockets.TcpClient = l.EndAcceptTcpClient(r)
+                                         Dim s As Sockets.NetworkStream = c.GetStream()
+                                         Dim head As String = ""
+                                         While Not head.EndsWith(vbCrLf & vbCrLf)
+                                             head &= ChrW(s.ReadByte())
+                                         End While
+                                         Dim m As System.Text.RegularExpressions.Match = System.Text.RegularExpressions.Regex.Match(head, "Content-Length: *(\d+)", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
+                                         Dim body(If(m.Success, CInt(m.Groups(1).Value), 0) - 1) As Byte
+                                         Dim n As Integer = 0
+                                         While n < body.Length
+                                             n += s.Read(body, n, body.Length - n)
+                                         End While
+                                         Dim text As String = head.Split(" "c)(0) & " got:" & System.Text.Encoding.ASCII.GetString(body) & New String("."c, 300)
+                                         Dim reply As Byte() = System.Text.Encoding.ASCII.GetBytes("HTTP/1.1 " & status & " X" & vbCrLf & "Content-Length: " & text.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf & text)
+                                         s.Write(reply, 0, reply.Length)
+                                     End Using
                                  Finally
-                                     l.Close()
+                                     l.Stop()
                                  End Try
                              End Sub)
         th.IsBackground = True
