@@ -42,6 +42,8 @@
   </Columns>
 </K2:K2DataGrid>
 </K2:K2Panel>
+<h3>Documents</h3>
+<K2:K2DocAttachment id="docAttachments" runat="server" AttachedDocuments="ProcXML: AttachedDocuments" Width="600px" />
 <p>
   <K2:K2Button id="btnUpdate" runat="server" Text="Save" Type="UpdateButton" AfterClickAction="DoNothing" />
   <K2:K2ImageButton id="btnUpdateImage" runat="server" ImageUrl="save.gif" AlternateText="Save" Type="UpdateButton" AfterClickAction="DoNothing" />

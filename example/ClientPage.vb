@@ -2,8 +2,12 @@
 Public Class ClientPage
     Inherits K2SmartForm
 
+    Protected docAttachments As K2DocAttachment
+
     Protected Overrides Sub OnInit(ByVal e As System.EventArgs)
         InitializeComponent()
+        ' The document library (stubs/DocumentLibrary, _vti_bin/K2SpsList.asmx) is this site.
+        docAttachments.SharePointServer = Request.Url.GetLeftPart(UriPartial.Authority) & Request.ApplicationPath
         MyBase.OnInit(e)
     End Sub
 

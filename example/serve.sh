@@ -36,6 +36,8 @@ http {
     server {
         listen 127.0.0.1:$port;
         root $site;
+        # The smart forms name the document library's service in three spellings; IIS ignores case.
+        rewrite "(?i)^/_vti_bin/k2spslist\\.asmx\$" /_vti_bin/K2SpsList.asmx;
         location ~ /(bin|obj|App_Data)/ { deny all; }
         location / {
             index Default.aspx;

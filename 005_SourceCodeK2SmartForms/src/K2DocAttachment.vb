@@ -1214,7 +1214,7 @@ Public Class K2DocAttachment
 
     Protected Sub OnExpand(ByVal sender As Object, ByVal e As Microsoft.Web.UI.WebControls.TreeViewClickEventArgs)
         ErrorFlag = False
-        Dim mynode As TreeNode = _AddFileSiteTree.GetNodeFromIndex(_AddFileSiteTree.SelectedNodeIndex)
+        Dim mynode As TreeNode = _AddFileSiteTree.GetNodeFromIndex(e.Node)
         If Not mynode Is Nothing Then
             ' Children are fetched only when the node has none, so expanding an already loaded
             ' node makes no service call.
@@ -1271,7 +1271,7 @@ Public Class K2DocAttachment
                     strm.Close()
                     b = Text.Encoding.UTF8.GetBytes(sb.ToString)
                 Case Else
-                    b = New Byte(CInt(strm.Length)) {}
+                    b = New Byte(CInt(strm.Length) - 1) {}
                     strm.Read(b, 0, CInt(strm.Length))
                     strm.Close()
             End Select
@@ -2379,6 +2379,10 @@ Public Class K2DocAttachment
     ''' </summary>
     Protected Overrides Sub OnPreRender(ByVal e As EventArgs)
         MyBase.OnPreRender(e)
+        ' The row buttons register for postback at PreRender, so the list is rebuilt after this
+        ' postback's changes; rows built in CreateChildControls predate them.
+        _FileListTable.Rows.Clear()
+        RenderAttachedDocuments(_FileListTable)
         Dim key As String = Me.GetType.FullName
         Page.RegisterClientScriptBlock(key, GetClientIncludes())
     End Sub
