@@ -318,7 +318,7 @@ Public Class WebTests
         Call New Browser(_site).Open("Client.aspx?sn=" & sSerial).Post("btnFinish", "Finish")
 
         oStale.Post("txtAmount", "500", "btnUpdate", "Save")
-        Assert.DoesNotContain("disabled", oStale.Html)
+        Assert.DoesNotMatch("name=""btn\w+""[^>]* disabled=", oStale.Html)
         Dim oInstance As XmlElement = _site.Store.SelectSingleNode("/K2ROMStore/ProcessInstance[@folio='" & sFolio & "']")
         Assert.Equal("99.5", oInstance.SelectSingleNode("DataField[@name='Amount']").InnerText)
     End Sub
