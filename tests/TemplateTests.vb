@@ -1,8 +1,5 @@
 Imports StudioHost
 
-' The WinForms tests share one UI thread's worth of Mono's X11 driver: run them one at a time.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ' The event and escalation templates (parts 002 and 003) run as the studio host runs them: the
 ' verb adds an event or escalation to the sample activity and calls the template's Execute; the
 ' test drives the modal wizard the template opens and checks the code and data written.
