@@ -99,8 +99,9 @@ Public Module Host
     End Function
 
     Private Sub AddFields(ByVal oFields As K2Studio.DataFields, ByVal oXmlFields As K2Studio.XmlFields)
-        For Each eType As K2Studio.EnumDataType In {K2Studio.EnumDataType.dtString, K2Studio.EnumDataType.dtBoolean, K2Studio.EnumDataType.dtDate, K2Studio.EnumDataType.dtDecimal, K2Studio.EnumDataType.dtDouble, K2Studio.EnumDataType.dtInteger, K2Studio.EnumDataType.dtLong, K2Studio.EnumDataType.dtBinary}
-            oFields.Add(eType.ToString.Substring(2) & "Field").Type = eType
+        Dim strTypes As String() = {"String", "Boolean", "Date", "Decimal", "Double", "Integer", "Long", "Binary"}
+        For Each strType As String In strTypes
+            oFields.Add(strType & "Field").Type = [Enum].Parse(GetType(K2Studio.EnumDataType), "dt" & strType)
         Next
         With oXmlFields.Add("Order")
             .Schema = "<?xml version=""1.0""?><xs:schema xmlns:xs=""http://www.w3.org/2001/XMLSchema"" elementFormDefault=""qualified""><xs:element name=""Order""><xs:complexType><xs:sequence><xs:element name=""Customer"" type=""xs:string"" /><xs:element name=""Line"" maxOccurs=""unbounded""><xs:complexType><xs:sequence><xs:element name=""Item"" type=""xs:string"" /><xs:element name=""Quantity"" type=""xs:int"" /></xs:sequence></xs:complexType></xs:element></xs:sequence></xs:complexType></xs:element></xs:schema>"
