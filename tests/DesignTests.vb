@@ -102,7 +102,7 @@ Public Class DesignTests
     End Sub
 
     <Fact>
-    Public Sub GridColumnList_FollowsGridName_MatchedInAnyCase()
+    Public Sub GridColumnList_FollowsGridName_MatchedInAnyCase_NothingChosenKeepsTheValue()
         Dim Page As K2SmartForm = Designer.SamplePage()
         Dim Total As K2GridFormula = CType(Designer.Find(Page.Site.Container, "frmTotal"), K2GridFormula)
         Total.GridName = "GRDLINES"
@@ -110,6 +110,7 @@ Public Class DesignTests
         Assert.Equal("Item", Total.ColumnName)
         Total.GridName = "grdNone"
         Assert.Empty(Edit(Page, "frmTotal", "ColumnName", "Item").Listed)
+        Assert.Equal("Item", Total.ColumnName)
     End Sub
 
     ' Without the studio (it is found over COM) the dialogs list nothing; each must still open.

@@ -43,6 +43,8 @@ Public MustInherit Class K2ListTypeEditor
 				' dismissing it.
 				EditorService.DropDownControl(ListBox)
 
+				' Dismissed with nothing chosen (or nothing listed): the value stays.
+				If ListBox.SelectedItem Is Nothing Then Return Value
 				Return ListBox.SelectedItem
 			Finally
 				EditorService = Nothing
