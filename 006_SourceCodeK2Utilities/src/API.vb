@@ -1,7 +1,5 @@
 Option Explicit On 
 
-Imports System.Windows.Forms
-
 Namespace API
 
     ' Lets the user pick a folder. The shell's folder browser is not here, so the framework's

@@ -5,9 +5,6 @@
 ' The callers name the types two ways: qualified (GACLib.IAssemblyName), which from inside a
 ' SourceCode.* namespace resolves to SourceCode.GACLib, and unqualified (Fusion, ASM_CACHE)
 ' through "Imports GACLib"; so each type sits in the namespace its callers reach it by.
-Imports System.Collections.Generic
-Imports System.IO
-
 Namespace GACLib
 
     ' Which caches to enumerate. Mono keeps only the global cache.

@@ -4,10 +4,6 @@
 '   <Profiles><Profile Name="..."><Form Name="..."/>...</Profile>...</Profiles>
 ' named by the application setting "MAPIProfiles", else MAPIProfiles.xml beside this assembly.
 ' Without the file the machine has no profiles.
-Imports System.Collections.Generic
-Imports System.IO
-Imports System.Xml
-
 Namespace MAPI
 
     Public Class Session

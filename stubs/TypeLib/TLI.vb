@@ -6,9 +6,6 @@
 ' format, such as the old SLTG one) cannot be read, and the reader fails as COM would, with a
 ' COMException carrying TYPE_E_CANTLOADLIBRARY; the caller shows the message and goes on with
 ' the file name. A library whose header names no name gives "", and the caller uses the file name.
-Imports System.IO
-Imports System.Runtime.InteropServices
-
 Namespace TLI
 
     Public Class TLIApplicationClass

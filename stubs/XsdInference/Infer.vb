@@ -1,8 +1,5 @@
 ' Stand-in for Microsoft.XsdInference.Infer, the XSD inference library that no registry serves.
 ' It hands the work on to the framework's System.Xml.Schema.XmlSchemaInference.
-Imports System.Xml
-Imports System.Xml.Schema
-
 Namespace Microsoft.XsdInference
 
     Public Class Infer
