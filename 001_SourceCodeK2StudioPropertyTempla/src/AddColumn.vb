@@ -365,7 +365,7 @@ Partial Public Class AddColumn
 			' example, column "Unit Price" of type Decimal is written as <xs:element
 			' name="Unit_Price" type="xs:Decimal" minOccurs="0"/>. Loading it back shows
 			' "Unit_Price".
-			mainString.Append("<xs:element name=""" & Replace(lstColumns.Items(x).Text, " ", "_") & """ type=""xs:" & lstColumns.Items(x).SubItems.Item(1).Text & """ minOccurs=""0""/>" & vbCrLf)
+			mainString.Append("<xs:element name=""" & Replace(lstColumns.Items(x).Text, " ", "_") & """ type=""xs:" & lstColumns.Items(x).SubItems.Item(1).Text.ToLower & """ minOccurs=""0""/>" & vbCrLf)
 		Next
 		mainString.Append(" "c, 6)
 		mainString.Append("</xs:sequence>" & vbCrLf)

@@ -214,7 +214,7 @@ Public Class DataFieldImportSelectDataFields
     End Function
     Public Function ValidateNodes(ByVal oParentNode As TreeNode, ByRef Checked As Boolean) As Boolean
         'loop through all nodes in this parent node until checked node in found
-        If oParentNode.Checked AndAlso (TypeOf oParentNode.Tag Is DataField Or TypeOf oParentNode.Tag Is XmlField) Then
+        If oParentNode.Checked AndAlso (TypeOf oParentNode.Tag Is K2Studio.DataField Or TypeOf oParentNode.Tag Is XmlField) Then
             Checked = True
             Return True
         End If

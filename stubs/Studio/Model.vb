@@ -325,7 +325,26 @@ Namespace K2Studio
     Public Class DataField
         Inherits NamedObject
         Implements IDataField
-        Public Property Type As EnumDataType = EnumDataType.dtString Implements IDataField.Type
+        Private m_Type As EnumDataType = EnumDataType.dtString
+        ' The studio keeps a field's value in its type: a field given a type while it holds no
+        ' value gets that type's empty value (a date field 12/30/1899, as the pages expect).
+        Public Property Type As EnumDataType Implements IDataField.Type
+            Get
+                Return m_Type
+            End Get
+            Set(ByVal value As EnumDataType)
+                m_Type = value
+                If "".Equals(Me.Value) Then Me.Value = EmptyValue(value)
+            End Set
+        End Property
+        Private Shared Function EmptyValue(ByVal eType As EnumDataType) As Object
+            Select Case eType
+                Case EnumDataType.dtBoolean : Return False
+                Case EnumDataType.dtDate : Return Date.FromOADate(0)
+                Case EnumDataType.dtDecimal, EnumDataType.dtDouble, EnumDataType.dtInteger, EnumDataType.dtLong : Return 0
+            End Select
+            Return ""
+        End Function
         Public Property Value As Object = "" Implements IDataField.Value
         Public Property MetaData As String = "" Implements IDataField.MetaData
         Public Property Hidden As Boolean Implements IDataField.Hidden

@@ -1,0 +1,199 @@
+Imports StudioHost
+Imports SourceCode.K2StudioPropertyTemplates
+
+' Part 001's process and project pages as the studio shows them: the host's sheet verb opens
+' part 004's property sheet on the sample object, the page comes from the object's property
+' template, the test edits it as a user would and presses OK, then checks what Save wrote.
+Public Class SheetPageTests
+
+    Private Shared ReadOnly Find As Func(Of Form, String, Control) = AddressOf TemplateTests.Find
+    Private Shared ReadOnly Click As Action(Of Form, String) = AddressOf TemplateTests.Click
+    Private Shared ReadOnly Type As Action(Of Form, String, String) = AddressOf TemplateTests.Type
+
+    ' Opens the sheet the host's verb opens on the sample object of that kind.
+    Private Shared Sub RunSheet(ByVal oDriver As TemplateTests.Driver, ByVal oObject As Object, ByVal strKind As String)
+        oDriver.Run(Sub() SheetVerbs.RunPlugIn("IxreNo", "IxreNo." & strKind, oObject))
+    End Sub
+
+    ' Shows the sheet's page of that name.
+    Private Shared Sub ShowPage(ByVal oSheet As Form, ByVal strPage As String)
+        Dim oTree As TreeView = CType(Find(oSheet, "K2Tree"), TreeView)
+        oTree.SelectedNode = TemplateTests.FindNode(oTree.Nodes, strPage)
+        Assert.NotNull(oTree.SelectedNode)
+    End Sub
+
+    Private Shared Sub SelectRow(ByVal oForm As Form, ByVal strList As String, ByVal strRow As String)
+        Dim oList As ListView = CType(Find(oForm, strList), ListView)
+        For Each oItem As ListViewItem In oList.Items
+            oItem.Selected = (oItem.Text = strRow)
+        Next
+        Assert.Equal(1, oList.SelectedItems.Count)
+    End Sub
+
+    Private Shared Sub TickNode(ByVal oForm As Form, ByVal strTree As String, ByVal strNode As String)
+        Dim oNode As TreeNode = TemplateTests.FindNode(CType(Find(oForm, strTree), TreeView).Nodes, strNode)
+        Assert.NotNull(oNode)
+        oNode.Checked = True
+    End Sub
+
+    Private Shared Function Variable(ByVal strName As String, ByVal strType As String, ByVal strBox As String, ByVal strValue As String) As Action(Of Form)
+        Return Sub(f)
+                   Type(f, "txtName", strName)
+                   If strType <> "" Then Type(f, "cmbData", strType)
+                   Type(f, strBox, strValue)
+                   Click(f, "cmdOK")
+               End Sub
+    End Function
+
+    <Fact>
+    Public Sub DataFieldsPageAddsEditsAndImportsFields()
+        Dim oApp As K2Studio.Application = Host.CreateApplication()
+        Dim oProcess As K2Studio.Process = SheetVerbs.SampleObject(oApp, "Process")
+        Dim oDriver As New TemplateTests.Driver
+        oDriver.On("PropSheet", Sub(f)
+                                    ShowPage(f, "Data Fields")
+                                    Click(f, "cmdAdd")
+                                End Sub) _
+            .On("frmVariable", Variable("Amount", "Decimal", "txtNumeric", "12.5")) _
+            .On("PropSheet", Sub(f)
+                                 SelectRow(f, "lstData", "StringField")
+                                 Click(f, "cmdEdit")
+                             End Sub) _
+            .On("frmVariable", Sub(f)
+                                   TemplateTests.Check(f, "chkHiddenField")
+                                   Variable("StringField", "", "txtInitialValue", "hello")(f)
+                               End Sub) _
+            .On("PropSheet", Sub(f) Click(f, "cmdImport")) _
+            .On("DataFieldImportWelcome", Sub(f) Click(f, "cmdNext")) _
+            .On("DataFieldImportSelectProcAct", Sub(f) Click(f, "cmdBrowseProc")) _
+            .On("frmBrowseProcesses", Sub(f)
+                                          Dim oTree As TreeView = CType(Find(f, "tvSolution"), TreeView)
+                                          oTree.SelectedNode = TemplateTests.FindNode(oTree.Nodes, "Invoice")
+                                          Click(f, "cmdOK")
+                                      End Sub) _
+            .On("DataFieldImportSelectProcAct", Sub(f) Click(f, "cmdNext")) _
+            .On("DataFieldImportSelectDataFields", Sub(f)
+                                                       TickNode(f, "trDataFields", "StringField - String")
+                                                       Click(f, "cmdNext")
+                                                   End Sub) _
+            .On("NewFieldName", Sub(f)
+                                    Type(f, "txtNewFieldName", "InvoiceString")
+                                    Click(f, "cmdOK")
+                                End Sub) _
+            .On("DataFieldImportSummary", Sub(f) Click(f, "cmdNext")) _
+            .On("PropSheet", Sub(f) Click(f, "OK_cmd"))
+        RunSheet(oDriver, oProcess, "Process")
+
+        With oProcess.DataFields
+            Assert.Equal(K2Studio.EnumDataType.dtDecimal, .Item("Amount").Type)
+            Assert.Equal(12.5, CDbl(.Item("Amount").Value))
+            Assert.Equal("hello", .Item("StringField").Value)
+            Assert.True(.Item("StringField").Hidden)
+            Assert.Equal(K2Studio.EnumDataType.dtString, .Item("InvoiceString").Type)
+            Assert.Equal(10, .Count)
+        End With
+    End Sub
+
+    ' Mono's file dialog: the file name typed into its name box, then Open.
+    Private Shared Sub ChooseFile(ByVal oDialog As Form, ByVal strFile As String)
+        Dim oBox As Control = AllControls(oDialog).First(Function(c) TypeOf c Is ComboBox AndAlso c.Visible AndAlso CType(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown)
+        oBox.Text = strFile
+        CType(AllControls(oDialog).First(Function(c) TypeOf c Is Button AndAlso c.Text.Replace("&", "") = "Open"), Button).PerformClick()
+    End Sub
+
+    Private Shared Function AllControls(ByVal oParent As Control) As IEnumerable(Of Control)
+        Return oParent.Controls.Cast(Of Control).SelectMany(Function(c) {c}.Concat(AllControls(c)))
+    End Function
+
+    <Fact>
+    Public Sub XmlFieldsPageAddsInferredSchemaColumnsAndImportedField()
+        Dim strFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), "SheetPageTests")
+        IO.Directory.CreateDirectory(strFolder)
+        Dim strXml As String = IO.Path.Combine(strFolder, "customer.xml")
+        Dim strXsl As String = IO.Path.Combine(strFolder, "customer.xsl")
+        IO.File.WriteAllText(strXml, "<?xml version=""1.0""?><Customer><Name>Ann</Name><Credit>12.5</Credit></Customer>")
+        IO.File.WriteAllText(strXsl, "<xsl:stylesheet version=""1.0"" xmlns:xsl=""http://www.w3.org/1999/XSL/Transform""><xsl:template match=""/""><xsl:value-of select=""Customer/Name""/></xsl:template></xsl:stylesheet>")
+        Dim oApp As K2Studio.Application = Host.CreateApplication()
+        Dim oProcess As K2Studio.Process = SheetVerbs.SampleObject(oApp, "Process")
+        Dim strTree As String = Nothing
+        Dim oDriver As New TemplateTests.Driver
+        oDriver.On("PropSheet", Sub(f)
+                                    ShowPage(f, "XML Fields")
+                                    Click(f, "cmdAdd")
+                                End Sub) _
+            .On("XMLFieldDetails", Sub(f)
+                                       Type(f, "txtName", "Customer")
+                                       Click(f, "cmdBrowse")
+                                   End Sub) _
+            .On("Open", Sub(f) ChooseFile(f, strXml)) _
+            .On("XMLFieldDetails", Sub(f)
+                                       strTree = String.Join(" ", AllNodes(CType(Find(f, "DataTree"), TreeView).Nodes).Select(Function(n) n.Text))
+                                       CType(Find(f, "TabControl1"), TabControl).SelectedIndex = 1
+                                       Click(f, "cmdBrowseXSLT")
+                                   End Sub) _
+            .On("Open", Sub(f) ChooseFile(f, strXsl)) _
+            .On("XMLFieldDetails", Sub(f) Click(f, "cmdOK")) _
+            .On("PropSheet", Sub(f) Click(f, "cmdAddCols")) _
+            .On("AddColumn", Sub(f)
+                                 Type(f, "txtName", "Lines")
+                                 Type(f, "txtItem", "Unit Price")
+                                 Type(f, "cboType", "Decimal")
+                                 Click(f, "cmdAdd")
+                                 Click(f, "cmdOK")
+                             End Sub) _
+            .On("PropSheet", Sub(f) Click(f, "cmdImport")) _
+            .On("DataFieldImportWelcome", Sub(f) Click(f, "cmdNext")) _
+            .On("DataFieldImportSelectProcAct", Sub(f) Click(f, "cmdBrowseProc")) _
+            .On("frmBrowseProcesses", Sub(f)
+                                          Dim oTree As TreeView = CType(Find(f, "tvSolution"), TreeView)
+                                          oTree.SelectedNode = TemplateTests.FindNode(oTree.Nodes, "Invoice")
+                                          Click(f, "cmdOK")
+                                      End Sub) _
+            .On("DataFieldImportSelectProcAct", Sub(f) Click(f, "cmdNext")) _
+            .On("DataFieldImportSelectDataFields", Sub(f)
+                                                       TickNode(f, "trDataFields", "Order")
+                                                       Click(f, "cmdNext")
+                                                   End Sub) _
+            .On("NewFieldName", Sub(f)
+                                    Type(f, "txtNewFieldName", "InvoiceOrder")
+                                    Click(f, "cmdOK")
+                                End Sub) _
+            .On("DataFieldImportSummary", Sub(f) Click(f, "cmdNext")) _
+            .On("PropSheet", Sub(f) Click(f, "OK_cmd"))
+        RunSheet(oDriver, oProcess, "Process")
+
+        Assert.Equal("Customer Name Credit", strTree)
+        With oProcess.XmlFields
+            Assert.Contains("name=""Credit""", .Item("Customer").Schema)
+            Assert.Contains("<Name>Ann</Name>", .Item("Customer").MetaData)
+            Assert.Contains("Customer/Name", .Item("Customer").Xsl)
+            Assert.Contains("<xs:element name=""Unit_Price"" type=""xs:decimal""", .Item("Lines").Schema)
+            Assert.Equal(.Item("Order").Schema, .Item("InvoiceOrder").Schema)
+            Assert.Equal(4, .Count)
+        End With
+    End Sub
+
+    Private Shared Function AllNodes(ByVal oNodes As TreeNodeCollection) As IEnumerable(Of TreeNode)
+        Return oNodes.Cast(Of TreeNode).SelectMany(Function(n) {n}.Concat(AllNodes(n.Nodes)))
+    End Function
+
+    <Fact>
+    Public Sub ExceptionsPageEditsTheExceptionCodeAndClosesTheSheet()
+        Dim oApp As K2Studio.Application = Host.CreateApplication()
+        Dim oProcess As K2Studio.Process = SheetVerbs.SampleObject(oApp, "Process")
+        Dim strCode As String = "Sub Main(K2 As ExceptionContext)" & vbCrLf & "    K2.LogError = True" & vbCrLf & "End Sub"
+        Dim oDriver As New TemplateTests.Driver
+        oDriver.On("PropSheet", Sub(f)
+                                    ShowPage(f, "Exceptions")
+                                    Click(f, "cmdEditClientScript")
+                                End Sub) _
+            .On("Code", Sub(f)
+                            f.Controls(0).Text = strCode
+                            f.Close()
+                        End Sub)
+        RunSheet(oDriver, oProcess, "Process")
+
+        Assert.Equal(strCode, oProcess.Exception.Code)
+    End Sub
+
+End Class
