@@ -6,6 +6,12 @@ Imports SourceCode.K2StudioPropertyTemplates
 ' template, the test edits it as a user would and presses OK, then checks what Save wrote.
 Public Class SheetPageTests
 
+    ' The web reference runs the SDK's tools: lay them out as .ci/run does.
+    Shared Sub New()
+        Dim strRoot As String = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(GetType(SheetPageTests).Assembly.Location), "..\..\..\.."))
+        Process.Start("bash", IO.Path.Combine(strRoot, "stubs/FrameworkSDK/install.sh")).WaitForExit()
+    End Sub
+
     Private Shared ReadOnly Find As Func(Of Form, String, Control) = AddressOf TemplateTests.Find
     Private Shared ReadOnly Click As Action(Of Form, String) = AddressOf TemplateTests.Click
     Private Shared ReadOnly Type As Action(Of Form, String, String) = AddressOf TemplateTests.Type
@@ -28,6 +34,8 @@ Public Class SheetPageTests
             oItem.Selected = (oItem.Text = strRow)
         Next
         Assert.Equal(1, oList.SelectedItems.Count)
+        ' The click on the row, which some pages wait for to enable their buttons.
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oList, {EventArgs.Empty})
     End Sub
 
     Private Shared Sub TickNode(ByVal oForm As Form, ByVal strTree As String, ByVal strNode As String)
@@ -196,4 +204,155 @@ Public Class SheetPageTests
         Assert.Equal(strCode, oProcess.Exception.Code)
     End Sub
 
+    Private Shared Function RowTexts(ByVal oForm As Form, ByVal strList As String) As String()
+        Return CType(Find(oForm, strList), ListView).Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray
+    End Function
+
+    <Fact>
+    Public Sub ReferencesPageAddsGacAndBrowsedAssembliesAndRemovesOne()
+        Dim oApp As K2Studio.Application = Host.CreateApplication()
+        Dim oProject As K2Studio.Project = SheetVerbs.SampleObject(oApp, "Project")
+        Dim strFolder As String = IO.Path.Combine(IO.Path.GetTempPath(), "SheetPageTests")
+        IO.Directory.CreateDirectory(strFolder)
+        Dim strDll As String = IO.Path.Combine(strFolder, "OrderRules.dll")
+        IO.File.Copy(GetType(K2Studio.Application).Assembly.Location, strDll, True)
+        Dim strWsdl As String = IO.Path.Combine(strFolder, "OrderStatus.wsdl")
+        Dim oReflector As New System.Web.Services.Description.ServiceDescriptionReflector
+        oReflector.Reflect(GetType(OrderStatusService), "http://localhost/OrderStatus.asmx")
+        oReflector.ServiceDescriptions(0).Write(strWsdl)
+        Dim oDriver As New TemplateTests.Driver
+        oDriver.On("PropSheet", Sub(f)
+                                    ShowPage(f, "References")
+                                    Click(f, "cmdAdd")
+                                End Sub) _
+            .On("frmReferenceBrowser", Sub(f)
+                                           SelectRow(f, "lstAssemblies", "System.Data")
+                                           Click(f, "cmdSelect")
+                                           Click(f, "cmdBrowse")
+                                       End Sub) _
+            .On("Open", Sub(f) ChooseFile(f, strDll)) _
+            .On("frmReferenceBrowser", Sub(f)
+                                           CType(Find(f, "TabControl1"), TabControl).SelectedTab = CType(Find(f, "tbWeb"), TabPage)
+                                           Type(f, "txtURL", "file://" & strWsdl)
+                                           Click(f, "cmdDiscover")
+                                           Click(f, "cmdSelect")
+                                           Assert.Equal({"System.Data", "OrderRules.dll", "OrderStatus"}, RowTexts(f, "lstSelectedReferences"))
+                                           Click(f, "cmdOK")
+                                       End Sub) _
+            .On("PropSheet", Sub(f)
+                                 SelectRow(f, "lstRef", "System.Web")
+                                 Click(f, "cmdRemove")
+                             End Sub) _
+            .On("K2.net Studio", Sub(f) TemplateTests.Press(f, "OK")) _
+            .On("PropSheet", Sub(f) Click(f, "OK_cmd"))
+        RunSheet(oDriver, oProject, "Project")
+
+        With oProject.References
+            Assert.Equal({"System.Xml", "System.Data.dll", "OrderRules.dll", "OrderStatus.dll"}, .Cast(Of K2Studio.Reference).Select(Function(r) r.Name).ToArray)
+            Assert.True(.Item("System.Data.dll").GlobalAssemblyCache)
+            Assert.StartsWith("System.Data, Version=4.0.0.0", .Item("System.Data.dll").FullName)
+            Assert.False(.Item("OrderRules.dll").GlobalAssemblyCache)
+            Assert.True(IO.File.Exists(IO.Path.Combine(.ReferenceFolder, "OrderRules.dll")))
+            Assert.NotNull(Reflection.Assembly.LoadFile(IO.Path.Combine(.ReferenceFolder, "OrderStatus.dll")).GetType("OrderStatusService"))
+        End With
+    End Sub
+
+    <Fact>
+    Public Sub ManualReferencesPageAddsATypedNameAndRemovesOne()
+        Dim oApp As K2Studio.Application = Host.CreateApplication()
+        Dim oMacros As K2Studio.Macros = SheetVerbs.SampleObject(oApp, "Macros")
+        oMacros.References.Add("System.Web", "System.Web, Version=4.0.0.0", True)
+        oMacros.References.Add("System.Xml", "System.Xml, Version=4.0.0.0", True)
+        Dim oDriver As New TemplateTests.Driver
+        oDriver.On("PropSheet", Sub(f)
+                                    ShowPage(f, "References")
+                                    Click(f, "cmdAdd")
+                                End Sub) _
+            .On("Manual Reference", Sub(f)
+                                        AllControls(f).OfType(Of TextBox).First.Text = " OrderHelpers.dll "
+                                        TemplateTests.Press(f, "OK")
+                                    End Sub) _
+            .On("PropSheet", Sub(f)
+                                 SelectRow(f, "lstRef", "System.Xml")
+                                 Click(f, "cmdRemove")
+                             End Sub) _
+            .On("K2.net Studio", Sub(f) TemplateTests.Press(f, "OK")) _
+            .On("PropSheet", Sub(f) Click(f, "OK_cmd"))
+        RunSheet(oDriver, oMacros, "Macros")
+
+        With oMacros.References
+            Assert.Equal({"System.Web", "OrderHelpers.dll"}, .Cast(Of K2Studio.Reference).Select(Function(r) r.Name).ToArray)
+            Assert.Equal("System.Web, Version=4.0.0.0", .Item("System.Web").FullName)
+            Assert.False(.Item("OrderHelpers.dll").GlobalAssemblyCache)
+        End With
+    End Sub
+
+    ' The text of Mono's message box, which draws it itself.
+    Private Shared Function MessageText(ByVal oBox As Form) As String
+        Return CStr(oBox.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oBox))
+    End Function
+
+    Private Shared Function Refused(ByVal oSeen As List(Of String)) As Action(Of Form)
+        Return Sub(f)
+                   oSeen.Add(MessageText(f))
+                   TemplateTests.Press(f, "OK")
+               End Sub
+    End Function
+
+    <Fact>
+    Public Sub DataFieldDialogRefusesDuplicateAndInvalidNames()
+        Dim oApp As K2Studio.Application = Host.CreateApplication()
+        Dim oProcess As K2Studio.Process = SheetVerbs.SampleObject(oApp, "Process")
+        Dim oSeen As New List(Of String)
+        Dim oDriver As New TemplateTests.Driver
+        oDriver.On("PropSheet", Sub(f)
+                                    ShowPage(f, "Data Fields")
+                                    Click(f, "cmdAdd")
+                                End Sub) _
+            .On("frmVariable", Variable(" stringfield ", "String", "txtInitialValue", "x")) _
+            .On("K2.net Studio", Refused(oSeen)) _
+            .On("frmVariable", Variable("Order(Total)", "String", "txtInitialValue", "x")) _
+            .On("K2.net Studio", Refused(oSeen)) _
+            .On("frmVariable", Sub(f) Click(f, "cmdCancel")) _
+            .On("PropSheet", Sub(f) Click(f, "OK_cmd"))
+        RunSheet(oDriver, oProcess, "Process")
+
+        Assert.Equal({"Data with this Name already exists. Please enter another Name.", "None of the following Characters may be used in a name: \ / : * ? "" < > , | ( )"}, oSeen)
+        Assert.Equal(8, oProcess.DataFields.Count)
+    End Sub
+
+    <Fact>
+    Public Sub XmlFieldDialogRefusesADuplicateName()
+        Dim oApp As K2Studio.Application = Host.CreateApplication()
+        Dim oProcess As K2Studio.Process = SheetVerbs.SampleObject(oApp, "Process")
+        Dim oSeen As New List(Of String)
+        Dim oDriver As New TemplateTests.Driver
+        oDriver.On("PropSheet", Sub(f)
+                                    ShowPage(f, "XML Fields")
+                                    Click(f, "cmdAdd")
+                                End Sub) _
+            .On("XMLFieldDetails", Sub(f)
+                                       Type(f, "txtName", "ORDER")
+                                       Click(f, "cmdOK")
+                                   End Sub) _
+            .On("K2.net Studio", Refused(oSeen)) _
+            .On("XMLFieldDetails", Sub(f) Click(f, "cmdCancel")) _
+            .On("PropSheet", Sub(f) Click(f, "OK_cmd"))
+        RunSheet(oDriver, oProcess, "Process")
+
+        Assert.Equal({"XML Field with this Name already exists. Please enter another Name."}, oSeen)
+        Assert.Equal(1, oProcess.XmlFields.Count)
+    End Sub
+
+End Class
+
+' A web service for the References page's Web tab to reference: its WSDL is written to a file.
+<System.Web.Services.WebService(Namespace:="urn:orders")>
+Public Class OrderStatusService
+    Inherits System.Web.Services.WebService
+
+    <System.Web.Services.WebMethod()>
+    Public Function GetStatus(ByVal OrderId As Integer) As String
+        Return "Open"
+    End Function
 End Class

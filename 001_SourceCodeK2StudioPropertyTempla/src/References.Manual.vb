@@ -43,6 +43,7 @@ Public Class ReferencesManual
             oRef = New ReferenceObject
             oRef.Name = K2Ref.Item(i).Name
             oRef.GAC = K2Ref.Item(i).GlobalAssemblyCache
+            oRef.FullName = K2Ref.Item(i).FullName
             Me.oRefCollection.Add(oRef)
         Next
 

@@ -168,7 +168,7 @@ Public Class frmReferenceBrowser
             strFilePath = CType(FileDialog.FileNames.GetValue(i), String)
             If Trim(strFilePath) <> "" Then
                 ' "C:\Libs\Foo.dll" gives "Foo.dll".
-                strParts = strFilePath.Split("\"c)
+                strParts = strFilePath.Split("\"c, "/"c)
                 If (strParts.GetUpperBound(0) > 0) Then
                     strName = CType(strParts.GetValue(strParts.GetUpperBound(0)), String)
                 End If
@@ -572,7 +572,7 @@ Public Class frmReferenceBrowser
         Dim strName As String
         Try
             Dim strParts() As String
-            strParts = strPath.Split("\"c)
+            strParts = strPath.Split("\"c, "/"c)
             If (strParts.GetUpperBound(0) > 0) Then
                 strName = CType(strParts.GetValue(strParts.GetUpperBound(0)), String)
                 GetFileNameFromPath = strName

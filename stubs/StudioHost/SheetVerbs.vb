@@ -81,6 +81,8 @@ Public Module SheetVerbs
                 oObject = oMacros
         End Select
         ApplyTemplates(oApp, oObject)
+        ' The sample Macros shows the registry's second References page (the manual one).
+        If TypeOf oObject Is K2Studio.Macros AndAlso oApp.PropertyTemplates.References.Count > 1 Then oObject.References.PropertyTemplate = oApp.PropertyTemplates.References(1)
         Return oObject
     End Function
 
