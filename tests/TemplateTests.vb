@@ -7,7 +7,7 @@ Public Class TemplateTests
 
     ' Drives the modal dialogs: a timer ticking inside their message loops hands the newest open
     ' form to the next step once it is that step's form (a form or a wizard page by Name).
-    Private Class Driver
+    Friend Class Driver
         Private ReadOnly m_Steps As New Queue(Of KeyValuePair(Of String, Action(Of Form)))
         Private WithEvents m_Timer As New Timer With {.Interval = 100}
         Private m_Waited As Integer
@@ -71,13 +71,13 @@ Public Class TemplateTests
         End Sub
     End Class
 
-    Private Shared Function Find(ByVal oForm As Form, ByVal strName As String) As Control
+    Friend Shared Function Find(ByVal oForm As Form, ByVal strName As String) As Control
         Dim oFound As Control() = oForm.Controls.Find(strName, True)
         Assert.True(oFound.Length > 0, strName & " on " & oForm.Name)
         Return oFound(0)
     End Function
 
-    Private Shared Sub Type(ByVal oForm As Form, ByVal strName As String, ByVal strText As String)
+    Friend Shared Sub Type(ByVal oForm As Form, ByVal strName As String, ByVal strText As String)
         Dim oControl As Control = Find(oForm, strName)
         If TypeOf oControl Is ComboBox AndAlso CType(oControl, ComboBox).DropDownStyle = ComboBoxStyle.DropDownList Then
             With CType(oControl, ComboBox)
@@ -89,17 +89,17 @@ Public Class TemplateTests
         End If
     End Sub
 
-    Private Shared Sub Check(ByVal oForm As Form, ByVal strName As String, Optional ByVal bChecked As Boolean = True)
+    Friend Shared Sub Check(ByVal oForm As Form, ByVal strName As String, Optional ByVal bChecked As Boolean = True)
         Dim oControl As Control = Find(oForm, strName)
         If TypeOf oControl Is RadioButton Then CType(oControl, RadioButton).Checked = bChecked Else CType(oControl, CheckBox).Checked = bChecked
     End Sub
 
-    Private Shared Sub Click(ByVal oForm As Form, ByVal strName As String)
+    Friend Shared Sub Click(ByVal oForm As Form, ByVal strName As String)
         CType(Find(oForm, strName), Button).PerformClick()
     End Sub
 
     ' Presses the button of a message box by its caption; False when the form has none.
-    Private Shared Function Press(ByVal oForm As Form, ByVal strCaption As String) As Boolean
+    Friend Shared Function Press(ByVal oForm As Form, ByVal strCaption As String) As Boolean
         For Each oControl As Control In oForm.Controls
             If TypeOf oControl Is Button AndAlso oControl.Text.Replace("&", "") = strCaption Then
                 CType(oControl, Button).PerformClick()
@@ -117,7 +117,7 @@ Public Class TemplateTests
         Click(oBrowser, "cmdOK")
     End Sub
 
-    Private Shared Function FindNode(ByVal oNodes As TreeNodeCollection, ByVal strText As String) As TreeNode
+    Friend Shared Function FindNode(ByVal oNodes As TreeNodeCollection, ByVal strText As String) As TreeNode
         For Each oNode As TreeNode In oNodes
             If oNode.Text = strText Then Return oNode
             Dim oFound As TreeNode = FindNode(oNode.Nodes, strText)
@@ -251,7 +251,7 @@ Public Class TemplateTests
                End Sub
     End Function
 
-    Private Shared Sub NextPage(ByVal oForm As Form)
+    Friend Shared Sub NextPage(ByVal oForm As Form)
         Click(oForm, "cmdNext")
     End Sub
 
@@ -310,14 +310,14 @@ Public Class TemplateTests
         Return Host.SampleActivity(oApp).Escalations(0)
     End Function
 
-    Private Shared Function Welcome(ByVal strName As String) As Action(Of Form)
+    Friend Shared Function Welcome(ByVal strName As String) As Action(Of Form)
         Return Sub(f)
                    Type(f, "txtEscalationName", strName)
                    NextPage(f)
                End Sub
     End Function
 
-    Private Shared Function Rule(ByVal strHours As String, ByVal oSeen As List(Of String)) As Action(Of Form)
+    Friend Shared Function Rule(ByVal strHours As String, ByVal oSeen As List(Of String)) As Action(Of Form)
         Return Sub(f)
                    oSeen.Add(Find(f, "cboHours").Text)
                    Type(f, "cboHours", strHours)

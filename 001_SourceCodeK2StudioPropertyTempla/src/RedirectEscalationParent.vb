@@ -14,7 +14,7 @@ Partial Public Class RedirectEscalationParent
     Dim oSummary As New RedirectEscalationSummary
     Dim oWelcome As New RedirectEscalationWelcome
     Public oEscalation As K2Studio.Escalation
-    Dim oRedirectWizardItem As Object
+    Dim oRedirectWizardItem As Object = New RedirectEscalationItem
     Dim oEscalationRuleItem As New WizardEscalationRuleItem
     Public oDefaultRuleObject As New DefaultEscalationRuleObject
     Public oActivity As K2Studio.Activity
@@ -46,6 +46,10 @@ Partial Public Class RedirectEscalationParent
             oRedirectWizardItem.oK2Proc = Me.oActivity.Process
             oRedirectWizardItem.oProperties = Me.oProperties
             Call oRedirectWizardItem.tvDest_Setup()
+            ' Saved destinations are loaded after the tree is attached, so they show in it.
+            If oEscalation.Action.PropertyTemplate.Data.Trim.Length > 0 Then
+                oProperties.XML = oEscalation.Action.PropertyTemplate.Data
+            End If
             Call oRedirectWizardItem.InitializeForm()
             Call oRedirectWizardItem.InitializeLifetimeService()
 
@@ -90,6 +94,8 @@ Partial Public Class RedirectEscalationParent
 
             oEscalation.Name = oWelcome.txtEscalationName.Text.Trim
             oEscalation.Description = oWelcome.txtEscalationDescription.Text.Trim
+            oEscalation.Action.PropertyTemplate.Data = oProperties.XML
+            oEscalation.Action.Code = oProperties.GenCode(oEscalation.Project.Language)
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information, "K2.net Studio")

@@ -12,7 +12,7 @@ Public Class RedirectRule
 	''' tvDest_Setup by name, so it must already hold a control with those members. GetControl
 	''' converts it to UserControl.
 	''' </summary>
-	Public m_control As Object
+	Public m_control As Object = New RedirectEscalationItem
 	Private m_FirstRule As Boolean
 
 	Private myCodeItem As K2Studio.CodeItem
@@ -389,7 +389,7 @@ Public Class RedirectRule
                End If
                cb.CodeBuilderObjects.Add(cboMain)
                cb.CodeBuilderObjects.Add(cboDestClasses)
-               Return cb.Code(1)
+               Return cb.Code(2)
            End Function
 
            ''' <summary>
@@ -527,7 +527,9 @@ Public Class RedirectRule
                End If
                cb.CodeBuilderObjects.Add(cboMain)
                cb.CodeBuilderObjects.Add(cboDestClasses)
-               Return cb.Code(1)
+               ' At depth 1 the destination classes' snippet would be asked for a negative tab count
+               ' (StringBuilder.Append throws), so the code is built one level deeper.
+               Return cb.Code(2)
            End Function
 #End Region
 

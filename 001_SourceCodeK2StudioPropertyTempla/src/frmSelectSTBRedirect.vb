@@ -53,25 +53,24 @@ Public Class frmSelectSTBRedirect
             For Each thisDest In Me.oDestination.Parent
                 If Me.oDestination.Name = thisDest.Name Then
                     iIndex = Me.cboDestinations.Items.Add(thisDest.Name)
+                    ' The behaviours listed are the given destination's.
+                    For Each tempSTB In thisDest.SendToBehaviours
+                        Me.cboSTB.Items.Add(tempSTB.Name)
+                    Next
                 Else
                     Me.cboDestinations.Items.Add(thisDest.Name)
                 End If
-                Me.cboSTB.Items.Clear()
-                For Each tempSTB In thisDest.SendToBehaviours
-                    Me.cboSTB.Items.Add(tempSTB.Name)
-                Next
             Next
         ElseIf Not (Me.oDestinationQ Is Nothing) Then
             For Each thisQ In Me.oDestinationQ.Parent
                 If Me.oDestinationQ.Name = thisQ.Name Then
                     iIndex = Me.cboDestinations.Items.Add(thisQ.Name)
+                    For Each thisSTB In thisQ.SendToBehaviours
+                        Me.cboSTB.Items.Add(thisSTB.Name)
+                    Next
                 Else
                     Me.cboDestinations.Items.Add(thisQ.Name)
                 End If
-                Me.cboSTB.Items.Clear()
-                For Each thisSTB In thisQ.SendToBehaviours
-                    Me.cboSTB.Items.Add(thisSTB.Name)
-                Next
             Next
         End If
         ' Setting SelectedIndex raises SelectedIndexChanged, which copies the name into

@@ -285,6 +285,48 @@ Public Class GotoEscalation
 
 End Class
 
+Public Class RedirectEscalation
+    Implements SourceCode.K2PTI.ITEscalation
+
+    ''' <summary>
+    ''' The wizard writes the destination settings and their code itself on Finish; this writes
+    ''' the rule. Blank action code selects the first pass, as for the goto escalation.
+    ''' </summary>
+    Public Function Execute(ByVal K2Obj As K2Studio.Escalation) As Boolean Implements SourceCode.K2PTI.ITEscalation.Execute
+        Dim oForm As New SourceCode.K2StudioPropertyTemplates.RedirectEscalationParent
+        Dim SetTemplate As New SourceCode.K2Utilities.SetTemplate
+        Dim bIsCodeEmpty As Boolean = K2Obj.Action.Code.Trim.Length = 0
+
+        Try
+            If bIsCodeEmpty Then
+                K2Obj.Template = SetTemplate.SetTemplate(K2Obj.Application, GetType(RedirectEscalation).FullName, SetTemplate.TypeEnum.Escalation)
+                K2Obj.Rule.PropertyTemplate = SetTemplate.SetPropertyTemplate(K2Obj.Application, GetType(SourceCode.K2StudioPropertyTemplates.EscalationRule).FullName, SetTemplate.TypeEnum.EscalationRule)
+                K2Obj.Action.PropertyTemplate = SetTemplate.SetPropertyTemplate(K2Obj.Application, GetType(SourceCode.K2StudioPropertyTemplates.RedirectRule).FullName, SetTemplate.TypeEnum.EscalationAction)
+            Else
+                'Its been here before
+                oForm.oDefaultRuleObject.XML = K2Obj.Rule.PropertyTemplate.Data
+            End If
+            oForm.oEscalation = K2Obj
+            oForm.oActivity = K2Obj.Activity
+
+            If oForm.ShowDialog = Windows.Forms.DialogResult.OK Then
+                K2Obj.Rule.PropertyTemplate.Data = oForm.oDefaultRuleObject.XML
+                K2Obj.Rule.Code = oForm.oDefaultRuleObject.GenerateCode(K2Obj.Project)
+            ElseIf bIsCodeEmpty Then
+                Return False
+            End If
+            Return True
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "K2.net Studio")
+        End Try
+    End Function
+
+    Public Function GetIcon() As Icon Implements SourceCode.K2PTI.ITEscalation.GetIcon
+        Return New Icon(Me.GetType(), "server_event2.ico")
+    End Function
+
+End Class
+
 Public Class EmptyEscalation
     Implements SourceCode.K2PTI.ITEscalation
 
