@@ -251,7 +251,7 @@ Public Class TemplateTests
                End Sub
     End Function
 
-    Private Shared Sub NextPage(ByVal oForm As Form)
+    Friend Shared Sub NextPage(ByVal oForm As Form)
         Click(oForm, "cmdNext")
     End Sub
 
@@ -310,14 +310,14 @@ Public Class TemplateTests
         Return Host.SampleActivity(oApp).Escalations(0)
     End Function
 
-    Private Shared Function Welcome(ByVal strName As String) As Action(Of Form)
+    Friend Shared Function Welcome(ByVal strName As String) As Action(Of Form)
         Return Sub(f)
                    Type(f, "txtEscalationName", strName)
                    NextPage(f)
                End Sub
     End Function
 
-    Private Shared Function Rule(ByVal strHours As String, ByVal oSeen As List(Of String)) As Action(Of Form)
+    Friend Shared Function Rule(ByVal strHours As String, ByVal oSeen As List(Of String)) As Action(Of Form)
         Return Sub(f)
                    oSeen.Add(Find(f, "cboHours").Text)
                    Type(f, "cboHours", strHours)
