@@ -7,7 +7,8 @@ export MONO_IOMAP=all
 packages=$(dotnet nuget locals global-packages -l | sed 's/^[^:]*: *//')
 runner="$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 set +e
-xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Debug/net48/K2Tests.dll -noshadow -parallel none -xml tests/bin/results.xml "$@"
+rm -f tests/bin/results.xml
+timeout 1500 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Debug/net48/K2Tests.dll -noshadow -parallel none -xml tests/bin/results.xml "$@"
 set -e
 python3 - <<'PY'
 import xml.etree.ElementTree as ET, sys
