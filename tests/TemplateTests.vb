@@ -7,7 +7,7 @@ Public Class TemplateTests
 
     ' Drives the modal dialogs: a timer ticking inside their message loops hands the newest open
     ' form to the next step once it is that step's form (a form or a wizard page by Name).
-    Private Class Driver
+    Friend Class Driver
         Private ReadOnly m_Steps As New Queue(Of KeyValuePair(Of String, Action(Of Form)))
         Private WithEvents m_Timer As New Timer With {.Interval = 100}
         Private m_Waited As Integer
@@ -99,7 +99,7 @@ Public Class TemplateTests
     End Sub
 
     ' Presses the button of a message box by its caption; False when the form has none.
-    Private Shared Function Press(ByVal oForm As Form, ByVal strCaption As String) As Boolean
+    Friend Shared Function Press(ByVal oForm As Form, ByVal strCaption As String) As Boolean
         For Each oControl As Control In oForm.Controls
             If TypeOf oControl Is Button AndAlso oControl.Text.Replace("&", "") = strCaption Then
                 CType(oControl, Button).PerformClick()
@@ -110,7 +110,7 @@ Public Class TemplateTests
     End Function
 
     ' Picks a field in the data browser a picker opened and presses OK.
-    Private Shared Sub Pick(ByVal oBrowser As Form, ByVal strField As String)
+    Friend Shared Sub Pick(ByVal oBrowser As Form, ByVal strField As String)
         Dim oTree As TreeView = CType(Find(oBrowser, "DataTree"), TreeView)
         oTree.SelectedNode = FindNode(oTree.Nodes, strField)
         Assert.NotNull(oTree.SelectedNode)
@@ -241,7 +241,7 @@ Public Class TemplateTests
         Assert.Equal("[{K2.StringTable(""SMTPServer"")}]", strPort)
     End Sub
 
-    Private Shared Function MailPage(ByVal strSubject As String) As Action(Of Form)
+    Friend Shared Function MailPage(ByVal strSubject As String) As Action(Of Form)
         Return Sub(f)
                    Type(f, "txtFrom", "k2@localhost")
                    Type(f, "txtEmailAddress", "ann@localhost")
@@ -251,7 +251,7 @@ Public Class TemplateTests
                End Sub
     End Function
 
-    Private Shared Sub NextPage(ByVal oForm As Form)
+    Friend Shared Sub NextPage(ByVal oForm As Form)
         Click(oForm, "cmdNext")
     End Sub
 
@@ -310,14 +310,14 @@ Public Class TemplateTests
         Return Host.SampleActivity(oApp).Escalations(0)
     End Function
 
-    Private Shared Function Welcome(ByVal strName As String) As Action(Of Form)
+    Friend Shared Function Welcome(ByVal strName As String) As Action(Of Form)
         Return Sub(f)
                    Type(f, "txtEscalationName", strName)
                    NextPage(f)
                End Sub
     End Function
 
-    Private Shared Function Rule(ByVal strHours As String, ByVal oSeen As List(Of String)) As Action(Of Form)
+    Friend Shared Function Rule(ByVal strHours As String, ByVal oSeen As List(Of String)) As Action(Of Form)
         Return Sub(f)
                    oSeen.Add(Find(f, "cboHours").Text)
                    Type(f, "cboHours", strHours)

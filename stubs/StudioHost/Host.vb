@@ -6,7 +6,7 @@ Public Module Host
     Public Const TEMPLATES_ASSEMBLY As String = "SourceCode.K2StudioTemplates"
     Public Const PAGES_ASSEMBLY As String = "SourceCode.K2StudioPropertyTemplates"
 
-    Public ReadOnly Verbs As String() = {"event <Template> [--again]", "escalation <Template> [--again]", "sheet <Object>", "strings", "templates", "choose <Object>"}
+    Public ReadOnly Verbs As String() = {"event <Template> [--again]", "escalation <Template> [--again]", "sheet <Object> [Template]", "strings", "templates", "choose <Object>"}
 
     Public Function Main(ByVal args As String()) As Integer
         Dim oApp As K2Studio.Application = CreateApplication()
@@ -52,7 +52,7 @@ Public Module Host
         With oApp.PropertyTemplates
             AddPage(.EventCodeItem, "ServerMailEvent", "ServerEvent", "ClientEvent")
             AddPage(.EscRule, "EscalationRule")
-            AddPage(.EscAction, "EscalationMailParent+EscalationMail", "GotoEscalation", "EmptyEscalation", "RedirectRule")
+            AddPage(.EscAction, "EscalationMail", "GotoEscalation", "EmptyEscalation", "RedirectRule")
             AddPage(.Exception, "Exceptions")
             AddPage(.References, "References", "ReferencesManual")
             AddPage(.DataFields, "DataFields")

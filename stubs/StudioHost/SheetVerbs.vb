@@ -33,7 +33,8 @@ Public Module SheetVerbs
                     End If
                     strClass &= "PropertyTemplates"
                 End If
-                oTarget = SampleObject(oApp, strObject)
+                oTarget = SampleObject(oApp, strObject, If(args.Length > 2, args(2), ""))
+                If oTarget Is Nothing Then Return 2
         End Select
         Dim oBefore As Dictionary(Of String, String) = Snapshot(oApp, oTarget)
         Console.WriteLine("Running IxreNo." & strClass & ".Execute")
@@ -51,9 +52,9 @@ Public Module SheetVerbs
     End Function
 
     ' The sample object of a kind, with the property templates of its kind (see ApplyTemplates).
-    ' The Event and Escalation are made here with the first page template of their code items;
-    ' getting them from their event/escalation templates (part 002/003) comes with issue 4.
-    Public Function SampleObject(ByVal oApp As K2Studio.Application, ByVal strObject As String) As Object
+    ' The Event and Escalation are added to the sample activity by their template (strTemplate, or
+    ' the mail ones), as the studio does; Nothing when the template's wizard took the event away.
+    Public Function SampleObject(ByVal oApp As K2Studio.Application, ByVal strObject As String, Optional ByVal strTemplate As String = "") As Object
         Dim oProject As K2Studio.Project = SampleProject(oApp)
         Dim oObject As Object
         Select Case strObject.ToLower
@@ -64,9 +65,11 @@ Public Module SheetVerbs
             Case "activity"
                 oObject = SampleActivity(oApp)
             Case "event"
-                oObject = SampleActivity(oApp).Events.Add("NotifyApprover")
+                If EventVerbs.RunEvent(oApp, {"event", If(strTemplate = "", "ServerMailEvent", strTemplate)}) <> 0 Then Return Nothing
+                oObject = Last(SampleActivity(oApp).Events)
             Case "escalation"
-                oObject = SampleActivity(oApp).Escalations.Add("ApprovalOverdue")
+                If EventVerbs.RunEscalation(oApp, {"escalation", If(strTemplate = "", "EMailEscalation", strTemplate)}) <> 0 Then Return Nothing
+                oObject = Last(SampleActivity(oApp).Escalations)
             Case "line"
                 oObject = New K2Studio.Line With {.Name = "ApproveToReview", .Parent = SampleProcess(oApp)}
             Case "codemodule"
@@ -80,8 +83,13 @@ Public Module SheetVerbs
                 oMacros.Imports.Parent = oMacros
                 oObject = oMacros
         End Select
+        If oObject Is Nothing Then Return Nothing
         ApplyTemplates(oApp, oObject)
         Return oObject
+    End Function
+
+    Private Function Last(ByVal oItems As Object) As Object
+        Return If(oItems.Count = 0, Nothing, oItems(oItems.Count - 1))
     End Function
 
     ' An object and its parts that have property pages, each with its label and the registry of
@@ -129,11 +137,11 @@ Public Module SheetVerbs
         Return oList
     End Function
 
-    ' Gives the object and each of its parts the first property template of its kind, when the
-    ' registry has one (the object keeps its own copy).
+    ' Gives the object and each of its parts that has none (a template may have set it) the first
+    ' property template of its kind, when the registry has one (the object keeps its own copy).
     Public Sub ApplyTemplates(ByVal oApp As K2Studio.Application, ByVal oObject As Object)
         For Each oPart In Parts(oApp, oObject)
-            If oPart.Item3.Count > 0 Then oPart.Item2.PropertyTemplate = oPart.Item3(0)
+            If oPart.Item3.Count > 0 AndAlso oPart.Item2.PropertyTemplate.Type = "" Then oPart.Item2.PropertyTemplate = oPart.Item3(0)
         Next
     End Sub
 
