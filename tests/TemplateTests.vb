@@ -110,7 +110,7 @@ Public Class TemplateTests
     End Function
 
     ' Picks a field in the data browser a picker opened and presses OK.
-    Private Shared Sub Pick(ByVal oBrowser As Form, ByVal strField As String)
+    Friend Shared Sub Pick(ByVal oBrowser As Form, ByVal strField As String)
         Dim oTree As TreeView = CType(Find(oBrowser, "DataTree"), TreeView)
         oTree.SelectedNode = FindNode(oTree.Nodes, strField)
         Assert.NotNull(oTree.SelectedNode)
@@ -241,7 +241,7 @@ Public Class TemplateTests
         Assert.Equal("[{K2.StringTable(""SMTPServer"")}]", strPort)
     End Sub
 
-    Private Shared Function MailPage(ByVal strSubject As String) As Action(Of Form)
+    Friend Shared Function MailPage(ByVal strSubject As String) As Action(Of Form)
         Return Sub(f)
                    Type(f, "txtFrom", "k2@localhost")
                    Type(f, "txtEmailAddress", "ann@localhost")
