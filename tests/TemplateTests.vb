@@ -101,7 +101,7 @@ Public Class TemplateTests
     ' Presses the button of a message box by its caption; False when the form has none.
     Friend Shared Function Press(ByVal oForm As Form, ByVal strCaption As String) As Boolean
         For Each oControl As Control In oForm.Controls
-            If TypeOf oControl Is Button AndAlso oControl.Text.Replace("&", "") = strCaption Then
+            If TypeOf oControl Is Button AndAlso oControl.Enabled AndAlso oControl.Text.Replace("&", "") = strCaption Then
                 CType(oControl, Button).PerformClick()
                 Return True
             End If

@@ -5,10 +5,14 @@ cd "$(dirname "$0")/.."
 dotnet build K2.slnx -nologo -v q -clp:ErrorsOnly
 export MONO_IOMAP=all
 packages=$(dotnet nuget locals global-packages -l | sed 's/^[^:]*: *//')
-runner="$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
+# The runner runs from the test folder with the tests' config as its own (binding redirects, settings),
+# in one app domain: unloading a second one times out on Mono's finalizers of undisposed forms.
+bin=tests/bin/Debug/net48
+cp "$packages"/xunit.runner.console/2.9.3/tools/net48/* $bin/
+cp $bin/K2Tests.dll.config $bin/xunit.console.exe.config
 set +e
 rm -f tests/bin/results.xml
-timeout 1500 xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" tests/bin/Debug/net48/K2Tests.dll -noshadow -parallel none -xml tests/bin/results.xml "$@"
+timeout 1500 xvfb-run -a -s "-screen 0 1280x1024x24" mono $bin/xunit.console.exe $bin/K2Tests.dll -noshadow -noappdomain -parallel none -xml tests/bin/results.xml "$@"
 set -e
 python3 - <<'PY'
 import xml.etree.ElementTree as ET, sys
