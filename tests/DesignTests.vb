@@ -1,9 +1,3 @@
-Imports System.ComponentModel
-Imports System.Drawing.Design
-Imports System.Windows.Forms.Design
-Imports SourceCode.K2SmartForms
-Imports FormDesigner
-
 ' Job W6: the smart-form design-time editors, called the way the property grid calls them, over the form
 ' designer stand-in's sample page.
 <Collection("WinForms")>

@@ -1,6 +1,3 @@
-Imports System.Net
-Imports System.Text.RegularExpressions
-
 ' Document attachments (job W5): K2DocAttachment on the example's client page against the document
 ' library stand-in (stubs/DocumentLibrary, served by the same host at _vti_bin/K2SpsList.asmx),
 ' driven as a browser posts the page (the whole form as multipart/form-data, with the file), and

@@ -1,10 +1,3 @@
-Imports System.Net
-Imports System.Threading
-Imports SourceCode.K2Utilities
-Imports SourceCode.K2Utilities.DataSourceObjects
-Imports SourceCode.K2Utilities.DataSourceObjects.AD
-Imports SourceCode.K2Utilities.DataSourceObjects.DestQueues
-
 ' Job S20: the 006 library classes that no part calls, used as a caller would use them.
 <Collection("WinForms")>
 Public Class LibraryTests
@@ -322,11 +315,11 @@ Public Class LibraryTests
 #Region "GeneralFunctions.HTTPPost, Encoding, K2CodeLineFactory"
 
     ' Serves one request on loopback: replies with the given status and "got:" + the body read, repeated to pass 256 chars.
-    Private Function Serve(ByVal status As Integer, ByRef url As String) As Thread
+    Private Function Serve(ByVal status As Integer, ByRef url As String) As System.Threading.Thread
         Dim l As New Sockets.TcpListener(IPAddress.Loopback, 0)
         l.Start()
         url = "http://127.0.0.1:" & CType(l.LocalEndpoint, IPEndPoint).Port & "/post/"
-        Dim th As New Thread(Sub()
+        Dim th As New System.Threading.Thread(Sub()
                                  Try
                                      Dim r As IAsyncResult = l.BeginAcceptTcpClient(Nothing, Nothing)
                                      If Not r.AsyncWaitHandle.WaitOne(10000) Then Exit Sub
@@ -358,7 +351,7 @@ Public Class LibraryTests
     <Fact>
     Public Sub HTTPPost_PostsDataAndReturnsWholeReply()
         Dim url As String = Nothing
-        Dim th As Thread = Serve(200, url)
+        Dim th As System.Threading.Thread = Serve(200, url)
         Dim reply As String = New GeneralFunctions().HTTPPost(url, "a=1&b=2")
         Assert.Equal("POST got:a=1&b=2" & New String("."c, 300), reply)
         th.Join(10000)
@@ -370,7 +363,7 @@ Public Class LibraryTests
     <Fact>
     Public Sub HTTPPost_ServerErrorIsThrown()
         Dim url As String = Nothing
-        Dim th As Thread = Serve(500, url)
+        Dim th As System.Threading.Thread = Serve(500, url)
         Dim ex As WebException = Assert.Throws(Of WebException)(Function() New GeneralFunctions().HTTPPost(url, "x"))
         Assert.Equal(HttpStatusCode.InternalServerError, CType(ex.Response, HttpWebResponse).StatusCode)
         th.Join(10000)

@@ -1,5 +1,3 @@
-Imports SourceCode.K2StudioPropertyTemplates
-
 ' Part 001: the code generators the wizards and pages rest on, each fed through the XML its edit
 ' path reads back (object -> XML -> object -> code).
 Public Class P001Tests

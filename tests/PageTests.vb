@@ -1,6 +1,3 @@
-Imports StudioHost
-Imports SourceCode.K2StudioPropertyTemplates
-
 ' Part 001's event and escalation pages in part 004's property sheet, reached as the studio host
 ' reaches them: `sheet Event|Escalation <Template>` runs the template (its wizard is driven here),
 ' then opens the sheet. The test edits a page as a user would, presses OK and checks what the

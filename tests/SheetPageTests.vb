@@ -1,6 +1,3 @@
-Imports StudioHost
-Imports SourceCode.K2StudioPropertyTemplates
-
 ' Part 001's process and project pages as the studio shows them: the host's sheet verb opens
 ' part 004's property sheet on the sample object, the page comes from the object's property
 ' template, the test edits it as a user would and presses OK, then checks what Save wrote.

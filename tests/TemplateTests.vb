@@ -1,5 +1,3 @@
-Imports StudioHost
-
 ' The event and escalation templates (parts 002 and 003) run as the studio host runs them: the
 ' verb adds an event or escalation to the sample activity and calls the template's Execute; the
 ' test drives the modal wizard the template opens and checks the code and data written.

@@ -1,6 +1,3 @@
-Imports SourceCode.K2Utilities
-Imports SourceCode.K2Utilities.TemplateController
-
 ' The 006 rules the wizards and pages rest on: field code strings, settings kept as XML, schemas built
 ' from the XML field tree, and the wizard controller's page order.
 Public Class UtilitiesTests
@@ -17,12 +14,12 @@ Public Class UtilitiesTests
         Public Property Name As String
         Public Property Enabled As Boolean
         Public Property Count As Integer
-        Public Property Extra As PropertyCollection
+        Public Property Extra As SourceCode.K2Utilities.PropertyCollection
     End Class
 
     <Fact>
     Public Sub SettingsRoundTripThroughXml()
-        Dim oSaved As New Settings With {.Name = "Mail <to>", .Enabled = True, .Count = 42, .Extra = New PropertyCollection}
+        Dim oSaved As New Settings With {.Name = "Mail <to>", .Enabled = True, .Count = 42, .Extra = New SourceCode.K2Utilities.PropertyCollection}
         oSaved.Extra.Add("Server", "localhost")
         Dim strXML As String = New XMLHelper().XMLFromClass(oSaved, "Settings")
 

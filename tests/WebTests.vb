@@ -1,6 +1,3 @@
-Imports System.Net
-Imports System.Text.RegularExpressions
-
 ' The smart forms (part 005) as their users meet them: the example site (example/) served by
 ' example/serve.sh (fastcgi-mono-server4 behind nginx on a loopback port), driven by posting its
 ' forms, and the workflow stand-in's store file read back.
