@@ -269,13 +269,16 @@ Namespace SourceCode.K2ROM
         End Sub
     End Class
 
-    Public Class DataFields
+    ' The fields of a process or activity: by 0-based index, or by name without regard to case.
+    Public Class StoreFields(Of T As StoreField)
         Implements IEnumerable
-        Private ReadOnly _fields As New List(Of DataField)
+        Private ReadOnly _fields As New List(Of T)
+        Private ReadOnly _kind As String
 
-        Friend Sub New(ByVal oOwner As XmlElement)
-            For Each oElement As XmlElement In oOwner.SelectNodes("DataField")
-                _fields.Add(New DataField(oElement))
+        Friend Sub New(ByVal oOwner As XmlElement, ByVal sTag As String, ByVal sKind As String, ByVal oMake As Func(Of XmlElement, T))
+            _kind = sKind
+            For Each oElement As XmlElement In oOwner.SelectNodes(sTag)
+                _fields.Add(oMake(oElement))
             Next
         End Sub
 
@@ -285,18 +288,18 @@ Namespace SourceCode.K2ROM
             End Get
         End Property
 
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As DataField
+        Default Public ReadOnly Property Item(ByVal Index As Integer) As T
             Get
                 Return _fields(Index)
             End Get
         End Property
 
-        Default Public ReadOnly Property Item(ByVal Name As String) As DataField
+        Default Public ReadOnly Property Item(ByVal Name As String) As T
             Get
-                For Each oField As DataField In _fields
+                For Each oField As T In _fields
                     If String.Compare(oField.Name, Name, True) = 0 Then Return oField
                 Next
-                Throw New ArgumentException("The data field " & Name & " does not exist.")
+                Throw New ArgumentException("The " & _kind & " " & Name & " does not exist.")
             End Get
         End Property
 
@@ -305,9 +308,9 @@ Namespace SourceCode.K2ROM
         End Function
     End Class
 
-    ' A typed value kept as text in its store element.
-    Public Class DataField
-        Private ReadOnly _element As XmlElement
+    ' A field kept in its store element, named by its name attribute.
+    Public MustInherit Class StoreField
+        Protected ReadOnly _element As XmlElement
 
         Friend Sub New(ByVal oElement As XmlElement)
             _element = oElement
@@ -318,6 +321,23 @@ Namespace SourceCode.K2ROM
                 Return _element.GetAttribute("name")
             End Get
         End Property
+    End Class
+
+    Public Class DataFields
+        Inherits StoreFields(Of DataField)
+        Friend Sub New(ByVal oOwner As XmlElement)
+            MyBase.New(oOwner, "DataField", "data field", Function(e) New DataField(e))
+        End Sub
+    End Class
+
+
+    ' A typed value kept as text in its store element.
+    Public Class DataField
+        Inherits StoreField
+
+        Friend Sub New(ByVal oElement As XmlElement)
+            MyBase.New(oElement)
+        End Sub
 
         ' Empty text reads as "" for a String field and Nothing for the other types. A value set
         ' is converted to the field's type (text in the current culture, as a user typed it), or
@@ -373,54 +393,19 @@ Namespace SourceCode.K2ROM
     End Class
 
     Public Class XmlFields
-        Implements IEnumerable
-        Private ReadOnly _fields As New List(Of XmlField)
-
+        Inherits StoreFields(Of XmlField)
         Friend Sub New(ByVal oOwner As XmlElement)
-            For Each oElement As XmlElement In oOwner.SelectNodes("XmlField")
-                _fields.Add(New XmlField(oElement))
-            Next
+            MyBase.New(oOwner, "XmlField", "XML field", Function(e) New XmlField(e))
         End Sub
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return _fields.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As XmlField
-            Get
-                Return _fields(Index)
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Name As String) As XmlField
-            Get
-                For Each oField As XmlField In _fields
-                    If String.Compare(oField.Name, Name, True) = 0 Then Return oField
-                Next
-                Throw New ArgumentException("The XML field " & Name & " does not exist.")
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return _fields.GetEnumerator()
-        End Function
     End Class
 
     ' An XML document kept as text, with the schema and metadata of its definition.
     Public Class XmlField
-        Private ReadOnly _element As XmlElement
+        Inherits StoreField
 
         Friend Sub New(ByVal oElement As XmlElement)
-            _element = oElement
+            MyBase.New(oElement)
         End Sub
-
-        Public ReadOnly Property Name() As String
-            Get
-                Return _element.GetAttribute("name")
-            End Get
-        End Property
 
         ' A value that is not well-formed XML is refused with the parser's XmlException.
         Public Property Value() As String
