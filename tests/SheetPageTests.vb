@@ -41,6 +41,28 @@ Public Class SheetPageTests
         oNode.Checked = True
     End Sub
 
+    ' The import wizard from the page's Import button: process Invoice, one field ticked, the
+    ' clashing name given anew.
+    Private Shared Function Import(ByVal oDriver As TemplateTests.Driver, ByVal strTick As String, ByVal strNewName As String) As TemplateTests.Driver
+        Return oDriver.On("DataFieldImportWelcome", Sub(f) Click(f, "cmdNext")) _
+            .On("DataFieldImportSelectProcAct", Sub(f) Click(f, "cmdBrowseProc")) _
+            .On("frmBrowseProcesses", Sub(f)
+                                          Dim oTree As TreeView = CType(Find(f, "tvSolution"), TreeView)
+                                          oTree.SelectedNode = TemplateTests.FindNode(oTree.Nodes, "Invoice")
+                                          Click(f, "cmdOK")
+                                      End Sub) _
+            .On("DataFieldImportSelectProcAct", Sub(f) Click(f, "cmdNext")) _
+            .On("DataFieldImportSelectDataFields", Sub(f)
+                                                       TickNode(f, "trDataFields", strTick)
+                                                       Click(f, "cmdNext")
+                                                   End Sub) _
+            .On("NewFieldName", Sub(f)
+                                    Type(f, "txtNewFieldName", strNewName)
+                                    Click(f, "cmdOK")
+                                End Sub) _
+            .On("DataFieldImportSummary", Sub(f) Click(f, "cmdNext"))
+    End Function
+
     Private Shared Function Variable(ByVal strName As String, ByVal strType As String, ByVal strBox As String, ByVal strValue As String) As Action(Of Form)
         Return Sub(f)
                    Type(f, "txtName", strName)
@@ -68,25 +90,8 @@ Public Class SheetPageTests
                                    TemplateTests.Check(f, "chkHiddenField")
                                    Variable("StringField", "", "txtInitialValue", "hello")(f)
                                End Sub) _
-            .On("PropSheet", Sub(f) Click(f, "cmdImport")) _
-            .On("DataFieldImportWelcome", Sub(f) Click(f, "cmdNext")) _
-            .On("DataFieldImportSelectProcAct", Sub(f) Click(f, "cmdBrowseProc")) _
-            .On("frmBrowseProcesses", Sub(f)
-                                          Dim oTree As TreeView = CType(Find(f, "tvSolution"), TreeView)
-                                          oTree.SelectedNode = TemplateTests.FindNode(oTree.Nodes, "Invoice")
-                                          Click(f, "cmdOK")
-                                      End Sub) _
-            .On("DataFieldImportSelectProcAct", Sub(f) Click(f, "cmdNext")) _
-            .On("DataFieldImportSelectDataFields", Sub(f)
-                                                       TickNode(f, "trDataFields", "StringField - String")
-                                                       Click(f, "cmdNext")
-                                                   End Sub) _
-            .On("NewFieldName", Sub(f)
-                                    Type(f, "txtNewFieldName", "InvoiceString")
-                                    Click(f, "cmdOK")
-                                End Sub) _
-            .On("DataFieldImportSummary", Sub(f) Click(f, "cmdNext")) _
-            .On("PropSheet", Sub(f) Click(f, "OK_cmd"))
+            .On("PropSheet", Sub(f) Click(f, "cmdImport"))
+        Import(oDriver, "StringField - String", "InvoiceString").On("PropSheet", Sub(f) Click(f, "OK_cmd"))
         RunSheet(oDriver, oProcess, "Process")
 
         With oProcess.DataFields
@@ -146,25 +151,8 @@ Public Class SheetPageTests
                                  Click(f, "cmdAdd")
                                  Click(f, "cmdOK")
                              End Sub) _
-            .On("PropSheet", Sub(f) Click(f, "cmdImport")) _
-            .On("DataFieldImportWelcome", Sub(f) Click(f, "cmdNext")) _
-            .On("DataFieldImportSelectProcAct", Sub(f) Click(f, "cmdBrowseProc")) _
-            .On("frmBrowseProcesses", Sub(f)
-                                          Dim oTree As TreeView = CType(Find(f, "tvSolution"), TreeView)
-                                          oTree.SelectedNode = TemplateTests.FindNode(oTree.Nodes, "Invoice")
-                                          Click(f, "cmdOK")
-                                      End Sub) _
-            .On("DataFieldImportSelectProcAct", Sub(f) Click(f, "cmdNext")) _
-            .On("DataFieldImportSelectDataFields", Sub(f)
-                                                       TickNode(f, "trDataFields", "Order")
-                                                       Click(f, "cmdNext")
-                                                   End Sub) _
-            .On("NewFieldName", Sub(f)
-                                    Type(f, "txtNewFieldName", "InvoiceOrder")
-                                    Click(f, "cmdOK")
-                                End Sub) _
-            .On("DataFieldImportSummary", Sub(f) Click(f, "cmdNext")) _
-            .On("PropSheet", Sub(f) Click(f, "OK_cmd"))
+            .On("PropSheet", Sub(f) Click(f, "cmdImport"))
+        Import(oDriver, "Order", "InvoiceOrder").On("PropSheet", Sub(f) Click(f, "OK_cmd"))
         RunSheet(oDriver, oProcess, "Process")
 
         Assert.Equal("Customer Name Credit", strTree)
