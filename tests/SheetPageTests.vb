@@ -42,9 +42,9 @@ Public Class SheetPageTests
     End Sub
 
     ' The import wizard from the page's Import button: process Invoice, one field ticked, the
-    ' clashing name given anew.
-    Private Shared Function Import(ByVal oDriver As TemplateTests.Driver, ByVal strTick As String, ByVal strNewName As String) As TemplateTests.Driver
-        Return oDriver.On("DataFieldImportWelcome", Sub(f) Click(f, "cmdNext")) _
+    ' clashing name given anew, after a name already taken, when one is given, is refused.
+    Private Shared Function Import(ByVal oDriver As TemplateTests.Driver, ByVal strTick As String, ByVal strNewName As String, Optional ByVal strTaken As String = Nothing) As TemplateTests.Driver
+        oDriver.On("DataFieldImportWelcome", Sub(f) Click(f, "cmdNext")) _
             .On("DataFieldImportSelectProcAct", Sub(f) Click(f, "cmdBrowseProc")) _
             .On("frmBrowseProcesses", Sub(f)
                                           Dim oTree As TreeView = CType(Find(f, "tvSolution"), TreeView)
@@ -55,12 +55,23 @@ Public Class SheetPageTests
             .On("DataFieldImportSelectDataFields", Sub(f)
                                                        TickNode(f, "trDataFields", strTick)
                                                        Click(f, "cmdNext")
-                                                   End Sub) _
-            .On("NewFieldName", Sub(f)
-                                    Type(f, "txtNewFieldName", strNewName)
-                                    Click(f, "cmdOK")
-                                End Sub) _
+                                                   End Sub)
+        If strTaken IsNot Nothing Then
+            oDriver.On("NewFieldName", Rename(strTaken)) _
+                .On("K2.net Studio", Sub(f)
+                                         Assert.Equal("Please enter the New Name for the Field to be imported as the selected name is already in use.", MessageText(f))
+                                         TemplateTests.Press(f, "OK")
+                                     End Sub)
+        End If
+        Return oDriver.On("NewFieldName", Rename(strNewName)) _
             .On("DataFieldImportSummary", Sub(f) Click(f, "cmdNext"))
+    End Function
+
+    Private Shared Function Rename(ByVal strName As String) As Action(Of Form)
+        Return Sub(f)
+                   Type(f, "txtNewFieldName", strName)
+                   Click(f, "cmdOK")
+               End Sub
     End Function
 
     Private Shared Function Variable(ByVal strName As String, ByVal strType As String, ByVal strBox As String, ByVal strValue As String) As Action(Of Form)
@@ -91,7 +102,7 @@ Public Class SheetPageTests
                                    Variable("StringField", "", "txtInitialValue", "hello")(f)
                                End Sub) _
             .On("PropSheet", Sub(f) Click(f, "cmdImport"))
-        Import(oDriver, "StringField - String", "InvoiceString").On("PropSheet", Sub(f) Click(f, "OK_cmd"))
+        Import(oDriver, "StringField - String", "InvoiceString", "StringField").On("PropSheet", Sub(f) Click(f, "OK_cmd"))
         RunSheet(oDriver, oProcess, "Process")
 
         With oProcess.DataFields

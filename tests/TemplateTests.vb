@@ -61,7 +61,12 @@ Public Class TemplateTests
                                                     End Sub))
             ElseIf Stuck IsNot Nothing Then
                 ' Close whatever is open so the test ends: answer boxes Yes/OK, cancel the rest.
-                If Not Press(oForm, "Yes") AndAlso Not Press(oForm, "OK") Then oForm.Close()
+                ' Posted too, as closing a form may ask first.
+                m_Posted = True
+                oForm.BeginInvoke(New MethodInvoker(Sub()
+                                                        m_Posted = False
+                                                        If Not Press(oForm, "Yes") AndAlso Not Press(oForm, "OK") Then oForm.Close()
+                                                    End Sub))
             ElseIf m_Steps.Count > 0 Then
                 m_Waited += 1
                 If m_Waited > 100 Then Stuck = "waiting for " & m_Steps.Peek.Key & ", found " & oForm.Name & " '" & oForm.Text & "'"

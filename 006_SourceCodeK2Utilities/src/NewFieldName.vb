@@ -29,9 +29,9 @@ Public Class NewFieldName
             Return False
         End If
 
-        ' CurrentFields must be assigned before OK is clicked. A trimmed name counts as taken only
-        ' when its key maps to a non-Nothing value.
-        If IsNothing(CurrentFields.Item(Me.txtNewFieldName.Text.Trim)) = False Then
+        ' CurrentFields must be assigned before OK is clicked. Its keys are lower-cased, so a
+        ' trimmed name counts as taken in any letter case when its key maps to a non-Nothing value.
+        If IsNothing(CurrentFields.Item(Me.txtNewFieldName.Text.Trim.ToLower)) = False Then
             MsgBox("Please enter the New Name for the Field to be imported as the selected name is already in use.", MsgBoxStyle.Information, "K2.net Studio")
             Me.txtNewFieldName.Focus()
             Return False

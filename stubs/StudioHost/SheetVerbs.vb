@@ -79,7 +79,7 @@ Public Module SheetVerbs
             Case Else
                 Dim oMacros As New K2Studio.Macros With {.Name = "Macros", .Parent = oProject}
                 oMacros.References.Parent = oMacros
-                oMacros.References.ReferenceFolder = oProject.References.ReferenceFolder
+                oMacros.References.ReferenceFolder = Path.Combine(Path.GetDirectoryName(oProject.References.ReferenceFolder), "MacroReferences")
                 oMacros.Imports.Parent = oMacros
                 oObject = oMacros
         End Select
