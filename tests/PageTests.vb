@@ -39,11 +39,6 @@ Public Class PageTests
         Ctl(Of Button)(oSheet, "OK_cmd").PerformClick()
     End Sub
 
-    ' The text of a message box (Mono's box draws it, it has no label).
-    Private Shared Function MessageText(ByVal oBox As Form) As String
-        Return oBox.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oBox)
-    End Function
-
     Private Shared Sub Answer(ByVal oBox As Form)
         TemplateTests.Press(oBox, "OK")
     End Sub
@@ -199,7 +194,7 @@ Public Class PageTests
             .On("PropSheet", ClientOptions(AddressOf ExchangeForm)) _
             .On("K2.net Studio", AddressOf Answer) _
             .On("K2.net Studio", Sub(f)
-                                     strMessage = MessageText(f)
+                                     strMessage = TemplateTests.MessageText(f)
                                      Answer(f)
                                  End Sub) _
             .On("PropSheet", Sub(f)
@@ -304,7 +299,7 @@ Public Class PageTests
                                  PressOK(f)
                              End Sub) _
             .On("K2.net Studio", Sub(f)
-                                     strMessage = MessageText(f)
+                                     strMessage = TemplateTests.MessageText(f)
                                      Answer(f)
                                  End Sub) _
             .On("PropSheet", Sub(f)

@@ -59,7 +59,7 @@ Public Class SheetPageTests
         If strTaken IsNot Nothing Then
             oDriver.On("NewFieldName", Rename(strTaken)) _
                 .On("K2.net Studio", Sub(f)
-                                         Assert.Equal("Please enter the New Name for the Field to be imported as the selected name is already in use.", MessageText(f))
+                                         Assert.Equal("Please enter the New Name for the Field to be imported as the selected name is already in use.", TemplateTests.MessageText(f))
                                          TemplateTests.Press(f, "OK")
                                      End Sub)
         End If
@@ -283,14 +283,9 @@ Public Class SheetPageTests
         End With
     End Sub
 
-    ' The text of Mono's message box, which draws it itself.
-    Private Shared Function MessageText(ByVal oBox As Form) As String
-        Return CStr(oBox.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oBox))
-    End Function
-
     Private Shared Function Refused(ByVal oSeen As List(Of String)) As Action(Of Form)
         Return Sub(f)
-                   oSeen.Add(MessageText(f))
+                   oSeen.Add(TemplateTests.MessageText(f))
                    TemplateTests.Press(f, "OK")
                End Sub
     End Function

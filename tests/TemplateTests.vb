@@ -45,32 +45,32 @@ Public Class TemplateTests
             Dim oForm As Form = TopForm()
             If oForm Is Nothing Then Return
             If m_Posted Then Return
+            Dim oAction As MethodInvoker = Nothing
             If Stuck Is Nothing AndAlso m_Steps.Count > 0 AndAlso IsStep(oForm, m_Steps.Peek.Key) Then
-                ' Posted, not run here: Mono does not tick a timer again while its Tick handler
-                ' waits in a dialog the step opened.
                 m_Waited = 0
-                m_Posted = True
                 Dim oStep As KeyValuePair(Of String, Action(Of Form)) = m_Steps.Dequeue
-                oForm.BeginInvoke(New MethodInvoker(Sub()
-                                                        m_Posted = False
-                                                        Try
-                                                            oStep.Value.Invoke(oForm)
-                                                        Catch ex As Exception
-                                                            Stuck = oStep.Key & ": " & ex.Message
-                                                        End Try
-                                                    End Sub))
+                oAction = Sub()
+                              Try
+                                  oStep.Value.Invoke(oForm)
+                              Catch ex As Exception
+                                  Stuck = oStep.Key & ": " & ex.Message
+                              End Try
+                          End Sub
             ElseIf Stuck IsNot Nothing Then
                 ' Close whatever is open so the test ends: answer boxes Yes/OK, cancel the rest.
-                ' Posted too, as closing a form may ask first.
-                m_Posted = True
-                oForm.BeginInvoke(New MethodInvoker(Sub()
-                                                        m_Posted = False
-                                                        If Not Press(oForm, "Yes") AndAlso Not Press(oForm, "OK") Then oForm.Close()
-                                                    End Sub))
+                oAction = Sub() If Not Press(oForm, "Yes") AndAlso Not Press(oForm, "OK") Then oForm.Close()
             ElseIf m_Steps.Count > 0 Then
                 m_Waited += 1
                 If m_Waited > 100 Then Stuck = "waiting for " & m_Steps.Peek.Key & ", found " & oForm.Name & " '" & oForm.Text & "'"
             End If
+            If oAction Is Nothing Then Return
+            ' Posted, not run here: Mono does not tick a timer again while its Tick handler waits
+            ' in a dialog the action opened (a step's dialog, or a form that asks before closing).
+            m_Posted = True
+            oForm.BeginInvoke(New MethodInvoker(Sub()
+                                                    m_Posted = False
+                                                    oAction()
+                                                End Sub))
         End Sub
     End Class
 
@@ -100,6 +100,11 @@ Public Class TemplateTests
     Friend Shared Sub Click(ByVal oForm As Form, ByVal strName As String)
         CType(Find(oForm, strName), Button).PerformClick()
     End Sub
+
+    ' The text of a message box (Mono's box draws it, it has no label).
+    Friend Shared Function MessageText(ByVal oBox As Form) As String
+        Return CStr(oBox.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oBox))
+    End Function
 
     ' Presses the button of a message box by its caption; False when the form has none.
     Friend Shared Function Press(ByVal oForm As Form, ByVal strCaption As String) As Boolean
