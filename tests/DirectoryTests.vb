@@ -64,8 +64,7 @@ Public Class DirectoryTests
         Dim h As New SourceCode.K2Utilities.DSHelper()
         Dim names As New List(Of String)
         For Each e As System.DirectoryServices.DirectoryEntry In h.GetUsersForGroup(h.FixDomainReference("CN=Sales Team," & SALES))
-            ' The entries come back closed; Mono cannot read a closed entry again, so it is bound anew.
-            names.Add(h.GetProperty(New System.DirectoryServices.DirectoryEntry(e.Path), "sAMAccountName"))
+            names.Add(h.GetProperty(e, "sAMAccountName"))
         Next
         names.Sort()
         Assert.Equal({"eeast", "jdoe", "jsmith"}, names)
@@ -99,6 +98,32 @@ Public Class DirectoryTests
         Assert.Equal("group", classes(1))
         Assert.Equal("CORP\", h.GetNetBiosNameFromDNS(h.FixDomainReference(JOHN)))
         Assert.Equal("CORP\jsmith", New SourceCode.K2Utilities.InternalSharedClasses.CSendToItem("jsmith", JOHN, "user").Name)
+    End Sub
+
+    <Fact>
+    Public Sub DomainNameIsTheNetBiosNameTheDirectoryHolds()
+        Dim h As New SourceCode.K2Utilities.DSHelper()
+        Assert.Equal("CORP\", h.GetDomainName(h.FixDomainReference(JOHN)))
+        Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Function() h.GetDomainName("LDAP://127.0.0.1:3890/DC=other,DC=example"))
+        Assert.Contains("could not be resolved", ex.Message)
+    End Sub
+
+    <Fact>
+    Public Sub DirectoryTreeExpandsUnitsToTheirMembers()
+        Using f As New Form, t As New SourceCode.K2Utilities.ADTreeView
+            f.Controls.Add(t)
+            f.Show()
+            t.RefreshObjects("LDAP://127.0.0.1:3890/" & BASE)
+            Dim names = Function(n As TreeNode) String.Join(",", n.Nodes.Cast(Of TreeNode)().Select(Function(c) c.Text))
+            Dim domain As TreeNode = t.Nodes(0).Nodes(0)
+            Assert.Equal("corp", domain.Text)
+            Assert.Equal("Sales,Engineering", names(domain))
+            domain.Nodes(0).Expand()
+            Assert.Equal("East,Sales Team,jdoe,jsmith,mmanager", names(domain.Nodes(0)))
+            ' A group expands to its members.
+            domain.Nodes(0).Nodes(1).Expand()
+            Assert.Equal("jsmith,jdoe,East Team", names(domain.Nodes(0).Nodes(1)))
+        End Using
     End Sub
 
     ' Exposes the tree's own drag and drop handlers to the test.

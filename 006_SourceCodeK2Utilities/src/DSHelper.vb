@@ -537,6 +537,7 @@ Public Class DSHelper
 				' Member values are DNs without the prefix, so ADPath is prepended before
 				' binding.
 				Dim oDirectoryEntry As New DirectoryEntry(Me.ADPath & oProperties("member")(l_MembersIndex).ToString)
+				oDirectoryEntry.RefreshCache()
 				If oDirectoryEntry.SchemaClassName.ToLower = "user" Then
 					retVal.Add(oDirectoryEntry)
 				ElseIf oDirectoryEntry.SchemaClassName.ToLower = "group" AndAlso pSearchScope = DirectoryServices.SearchScope.Subtree Then
@@ -567,6 +568,9 @@ Public Class DSHelper
 
 			For l_MembersIndex = 0 To l_Members - 1
 				Dim oDirectoryEntry As New DirectoryEntry(Me.ADPath & oProperties("member")(l_MembersIndex).ToString)
+				' Class and properties are read while the entry is bound, so they stay readable after Close.
+				Dim sSchemaClassName As String = oDirectoryEntry.SchemaClassName
+				oDirectoryEntry.RefreshCache()
 				retVal.Add(oDirectoryEntry)
 				oDirectoryEntry.Close()
 			Next
@@ -641,8 +645,9 @@ Public Class DSHelper
 					Else
 						oOthers.Add(oDirectoryEntry)
 					End If
-					' Each entry is closed before it is returned, so callers receive closed
-					' entries.
+					' Each entry is closed before it is returned, with its properties loaded
+					' while it is bound, so callers can still read them.
+					oDirectoryEntry.RefreshCache()
 					oDirectoryEntry.Close()
 				Next
 
