@@ -17,6 +17,7 @@ Public Class ClientEvent
             m_control.InitializeControl()
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information, "K2.net Studio")
+            Return False
         End Try
 
         Return True
