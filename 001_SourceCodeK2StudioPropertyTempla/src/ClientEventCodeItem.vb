@@ -63,6 +63,7 @@ Public Class ClientEventCodeItem
         frm.oK2CodeItem = oK2CodeItem
         frm.InitializeForm()
         frm.ShowDialog()
+        frm.Dispose()
 
     End Sub
 
@@ -223,7 +224,7 @@ Public Class ClientEventCodeItem
             End If
         Else
             ' In GUI mode, editing client code and generating code exclude each other.
-            If chkScript.Checked Then
+            If EnableDisableChecks Then
                 cmdEditClientScript.Enabled = True
                 cmdGenCode.Enabled = False
             Else
@@ -289,8 +290,7 @@ Public Class ClientEventCodeItem
             End If
         End If
 
-        ' Any failure from here on is swallowed. The controls stay partly filled, and no message
-        ' is shown.
+        ' Any failure from here on is reported in a message. The controls stay partly filled.
         Try
             m_oClientEventObject.XML = oK2CodeItem.PropertyTemplate.Data
             chkScript.Checked = m_oClientEventObject.ClientSideCode
@@ -325,7 +325,7 @@ Public Class ClientEventCodeItem
             Me.EnableDisableChecks(Me.chkScript.Checked, False)
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Information, "K2.net Studio")
         End Try
 
     End Function
@@ -390,6 +390,7 @@ Public Class ClientEventCodeItem
         frm.CallingForm = Me
         frm.strURL = txtInternet.Text
         frm.ShowDialog()
+        frm.Dispose()
         frm = Nothing
 
     End Sub
@@ -401,6 +402,7 @@ Public Class ClientEventCodeItem
         frm.CallingForm = Me
         frm.strURL = txtMobile.Text
         frm.ShowDialog()
+        frm.Dispose()
         frm = Nothing
 
     End Sub
@@ -443,6 +445,7 @@ Public Class ClientEventCodeItem
             cboProfile.Enabled = True
             txtExchange.Enabled = True
         Else
+            cmdExchange.Enabled = False
             cboProfile.Enabled = False
             ' Unchecking clears the profile and the form name, so they are not saved.
             cboProfile.Text = ""
@@ -469,8 +472,9 @@ Public Class ClientEventCodeItem
         ' The form name and the profile change only when the dialog ends with OK.
         If frm.ShowDialog = DialogResult.OK Then
             txtExchange.Text = frm.OrgFormName
-            lblProfile.Text = frm.ProfileName
+            cboProfile.Text = frm.ProfileName
         End If
+        frm.Dispose()
         frm = Nothing
 
     End Sub
