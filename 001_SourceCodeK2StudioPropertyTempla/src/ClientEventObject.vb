@@ -88,6 +88,7 @@ Public Class ClientEventObject
             Me.ExchangeProfile = oClientEventObject.ExchangeProfile
             Me.SMTPNotificationObject = oClientEventObject.SMTPNotificationObject
             Me.UseCode = oClientEventObject.UseCode
+            Me.InfoPathExchangeEvent = oClientEventObject.InfoPathExchangeEvent
             Me.VerifyCredentials = oClientEventObject.VerifyCredentials
             ClientEventSerializerObject = Nothing
         End Set
@@ -793,7 +794,7 @@ Public Class ClientEventObject
             bfile = Me.SMTPNotificationObject.UseFile
             strAttachmentPath = XmlConvert.DecodeName(Me.SMTPNotificationObject.AttachmentPath)
             bProcessData = Me.SMTPNotificationObject.UseProcessData
-            strProcessField = XmlConvert.DecodeName(XmlConvert.DecodeName(Me.SMTPNotificationObject.ProcessDataField))
+            strProcessField = XmlConvert.DecodeName(Me.SMTPNotificationObject.ProcessDataField)
             strTempDirectory = XmlConvert.DecodeName(Me.SMTPNotificationObject.TempDirectory)
             strFileName = XmlConvert.DecodeName(Me.SMTPNotificationObject.FileName)
             bDefaultMailServer = Me.SMTPNotificationObject.UseDefaultMailServer
