@@ -82,6 +82,7 @@ Public Class DataFieldControl
             ' The row is built by the dialog and added only on OK.
             lstData.Items.Add(oTemp.oListViewItem)
         End If
+        oTemp.Dispose()
         oTemp = Nothing
 
     End Sub
@@ -168,6 +169,7 @@ Public Class DataFieldControl
                 ' False puts the dialog into edit mode.
                 frmTemp.bAdd = False
                 frmTemp.ShowDialog()
+                frmTemp.Dispose()
                 frmTemp = Nothing
             End While
 
