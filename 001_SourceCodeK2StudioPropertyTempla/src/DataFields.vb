@@ -174,7 +174,7 @@ Public Class DataFields
                             ' shows the message and ends the loop, so later rows are not added.
                             CType(oDataField, K2Studio.IDataField).Value = CBool(item.SubItems(2).Text)
                         Case Is = K2Studio.EnumDataType.dtDecimal
-                            CType(oDataField, K2Studio.IDataField).Value = CDbl(item.SubItems(2).Text)
+                            CType(oDataField, K2Studio.IDataField).Value = CDec(item.SubItems(2).Text)
                         Case Is = K2Studio.EnumDataType.dtDouble
                             CType(oDataField, K2Studio.IDataField).Value = CDbl(item.SubItems(2).Text)
                         Case Is = K2Studio.EnumDataType.dtInteger

@@ -180,14 +180,14 @@ Partial Public Class frmVariable
         End If
 
         'validate initial value if not empty
-        Dim dec As Double
+        Dim dec As Decimal
         Dim dbl As Double
         Dim intg As Integer
         Dim lng As Long
         Select Case dataType
             Case "Decimal"
                 Try
-                    dec = CDbl(txtNumeric.Text)
+                    dec = CDec(txtNumeric.Text)
                 Catch ex As Exception
                     MsgBox("The initial value for the decimal data type is not valid, please re-enter.", MsgBoxStyle.Information, "K2.net Studio")
                     Me.txtNumeric.Focus()
