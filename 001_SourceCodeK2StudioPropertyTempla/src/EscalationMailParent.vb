@@ -137,8 +137,8 @@ Public Class EscalationMailParent
                oEscalation.Description = oWelcome.txtEscalationDescription.Text.Trim
 
            Catch ex As Exception
-               MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Information, "K2.net Studio")
                '9008
+               Throw
            End Try
 
            DialogResult = DialogResult.OK
@@ -176,7 +176,7 @@ Public Class EscalationMailParent
 
 
        ''' <summary>
-       ''' Errors are only reported in a message box, and the method still returns True.
+       ''' Errors are reported in a message box, and the method then returns False.
        ''' </summary>
        Public Function Initialize(ByVal K2Escalations As K2Studio.CodeItem, ByVal K2Parent As K2PTI.IPTParent) As Boolean Implements K2PTI.IPTEscalationAction.Initialize
            '9008
@@ -210,6 +210,7 @@ Public Class EscalationMailParent
            Catch ex As Exception
                MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Information, "K2.net Studio")
                '9008
+               Return False
            End Try
            Return True
        End Function
