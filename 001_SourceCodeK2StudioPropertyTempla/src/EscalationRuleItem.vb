@@ -572,6 +572,11 @@ Public Class EscalationRuleItem
                 Return ("Please select the number of times this escalation should repeat.")
             End If
 
+            If chkRepeat1.Checked And IsNumeric(cboRepeat1.Text) = False Then
+                cboRepeat1.Focus()
+                Return ("Please enter numeric values for: Repeat")
+            End If
+
         ElseIf optDate.Checked AndAlso chkTimeSpan.Checked Then
             If cboDays2.Text.Length = 0 And cboHours2.Text.Length = 0 And cboMinutes2.Text.Length = 0 And cboSeconds2.Text.Length = 0 Then
                 Return ("Please select at least one of following: Days, Hours, Minutes or Seconds for the Escalation Rule")
@@ -608,6 +613,11 @@ Public Class EscalationRuleItem
             If chkRepeat2.Checked And cboRepeat2.Text.Length = 0 Then
                 Return ("Please select the number of times this escalation should repeat.")
 
+            End If
+
+            If chkRepeat2.Checked And IsNumeric(cboRepeat2.Text) = False Then
+                cboRepeat2.Focus()
+                Return ("Please enter numeric values for: Repeat")
             End If
         End If
         Return ""
