@@ -57,9 +57,8 @@ Public Class PopulateCOMList
     Public Sub ReadRegistry(ByVal ParentKey As RegistryKey, ByVal SubKey As String, ByVal ValueName As String, ByRef Value As Object)
         Try
 
-            ' Opened with write access, so a caller without write rights fails here; that
-            ' failure and a missing key both end up as one error row in lstCOM.
-            Dim rKey As RegistryKey = ParentKey.OpenSubKey(SubKey, True)
+            ' Opened read-only; a missing key ends up as one error row in lstCOM.
+            Dim rKey As RegistryKey = ParentKey.OpenSubKey(SubKey, False)
             If rKey Is Nothing Then
                 Throw New Exception("The registry key doesn't exist")
             End If
@@ -151,8 +150,18 @@ Public Class PopulateCOMList
                     End If
                 Catch
 
+                Finally
+                    If rSubKey3 IsNot Nothing Then rSubKey3.Close()
+                    If rSubKey2 IsNot Nothing Then rSubKey2.Close()
+                    If rSubKey1 IsNot Nothing Then rSubKey1.Close()
+                    If rSubKey IsNot Nothing Then rSubKey.Close()
+                    rSubKey3 = Nothing
+                    rSubKey2 = Nothing
+                    rSubKey1 = Nothing
+                    rSubKey = Nothing
                 End Try
             Next
+            rKey.Close()
             rKey = Nothing
             rSubKey = Nothing
             rSubKey1 = Nothing
