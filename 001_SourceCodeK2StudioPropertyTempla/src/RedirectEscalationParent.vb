@@ -88,8 +88,8 @@ Partial Public Class RedirectEscalationParent
 
     Private Sub oController_ClickFinish() Handles oController.ClickFinish
         Try
-            ' The rule is saved first; if that throws, name and description are not written, yet
-            ' the dialog still closes with OK.
+            ' The rule is saved first; if that throws, name and description are not written and
+            ' the wizard stays open with the error shown.
             Me.oEscalationRuleItem.SaveForm()
 
             oEscalation.Name = oWelcome.txtEscalationName.Text.Trim
@@ -98,7 +98,7 @@ Partial Public Class RedirectEscalationParent
             oEscalation.Action.Code = oProperties.GenCode(oEscalation.Project.Language)
 
         Catch ex As Exception
-            MsgBox(ex.Message, MsgBoxStyle.Information, "K2.net Studio")
+            Throw
         End Try
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         Me.Close()
