@@ -32,7 +32,7 @@ Public Class ReferencesManual
 #Region "Initialize"
 
     ''' <summary>
-    ''' Only Name and GAC are copied here. FullName is not, yet Save passes FullName for every
+    ''' Name, FullName and GAC are copied here. Save passes FullName for every
     ''' entry.
     ''' </summary>
     Public Function Initialize(ByVal K2Ref As K2Studio.References, ByVal parent As K2PTI.IPTParent) As Boolean Implements K2PTI.IPTReferences.Initialize
