@@ -33,9 +33,11 @@ Public Class ReferencesControl
                 Call PopulateList()
                 Me.RefsChanged = True
             End If
-            oGUI = Nothing
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information, "K2.net Studio")
+        Finally
+            oGUI.Dispose()
+            oGUI = Nothing
         End Try
     End Sub
 
