@@ -106,11 +106,10 @@ Public Class SelectedList
                 If System.IO.File.Exists(strPath & "\" & oCollection(iVar).Name) Then
                     fi = New FileInfo(strPath & "\" & oCollection(iVar).Name)
                     Try
-                        ' There is no overwrite, so a file left over in TempLib under the same
-                        ' name makes this copy fail silently and the old file is kept.
-                        fi.CopyTo(strNewPath & "\" & oCollection(iVar).Name)
+                        ' A file left over in TempLib under the same name is overwritten.
+                        fi.CopyTo(strNewPath & "\" & oCollection(iVar).Name, True)
                     Catch ex1 As Exception
-
+                        MsgBox(ex1.Message, vbInformation, "K2.net Studio")
                     End Try
                 End If
             Next
@@ -152,23 +151,27 @@ Public Class SelectedList
             If di.Exists Then
                 ' First, copy to workspace
                 Dim fiA As FileInfo
+                Dim blnCopyFailed As Boolean = False
                 For Each fiA In di.GetFiles("*.*")
                     Try
                         fiA.CopyTo(strPath & "\" & fiA.Name, True)
                     Catch ex1 As Exception
-
+                        blnCopyFailed = True
+                        MsgBox(ex1.Message, vbInformation, "K2.net Studio")
                     End Try
 
                 Next
                 fiA = Nothing
-                ' Second, empty TempLib
-                For Each fiA In di.GetFiles("*.*")
-                    Try
-                        System.IO.File.Delete(CType(fiA, FileSystemInfo).FullName)
-                    Catch
+                ' Second, empty TempLib when every file was copied back
+                If Not blnCopyFailed Then
+                    For Each fiA In di.GetFiles("*.*")
+                        Try
+                            System.IO.File.Delete(CType(fiA, FileSystemInfo).FullName)
+                        Catch
 
-                    End Try
-                Next
+                        End Try
+                    Next
+                End If
 
             End If
 
