@@ -129,13 +129,15 @@ Public Class ServerMailCodeItem
                 Me.txtEmailAddress.Enabled = False
                 Me.cmdEmailAddress.Enabled = False
             End If
-            ' The file or process-data choice is taken from the saved oServerMailObj values, not
-            ' from the radios' current state. Switching to GUI therefore brings back the last
-            ' saved source.
+            ' The file or process-data choice is taken from the radios' current state, read
+            ' before the chkAttachment call resets the source to File. Switching to GUI therefore
+            ' keeps the current source.
+            Dim bUseFile As Boolean = Me.optFile.Checked
+            Dim bUseProcessData As Boolean = Me.optProcessData.Checked
             Call EnableDisableAttachment(Me.chkAttachment.Checked, "chkAttachment")
             If Me.chkAttachment.Checked = True Then
-                Call EnableDisableAttachment(Me.oServerMailObj.UseFile, "optFile")
-                Call EnableDisableAttachment(Me.oServerMailObj.UseProcessData, "optProcessData")
+                Call EnableDisableAttachment(bUseFile, "optFile")
+                Call EnableDisableAttachment(bUseProcessData, "optProcessData")
             End If
 
             If Me.chkUseDefaultMailServer.Checked Then
@@ -333,7 +335,7 @@ Public Class ServerMailCodeItem
     End Sub
     ''' <summary>
     ''' Checks run in a fixed order, and the first failure shows its message and returns False.
-    ''' Subject and body are optional. Only length is tested, so a From or address made only of
+    ''' Subject and body are optional. Only length is tested for From, so a From made only of
     ''' spaces passes the empty check.
     ''' </summary>
     Public Function ValidateForm() As Boolean
@@ -351,7 +353,7 @@ Public Class ServerMailCodeItem
             Return False
         End If
 
-        If Me.txtEmailAddress.Text.Length = 0 And Me.optEmailAddress.Checked = True Then
+        If Me.txtEmailAddress.Text.Trim().Length = 0 And Me.optEmailAddress.Checked = True Then
             strMessage = "Please enter the Email Address"
             MsgBox(strMessage, MsgBoxStyle.Information, "K2.net Studio")
             txtEmailAddress.Focus()
