@@ -37,9 +37,10 @@ Public Class ServerMailEvent
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "K2.net Studio")
+            Return False
         End Try
 
-        ' Returns True even when loading failed. The error is only shown in a message box.
+        ' Returns False when loading failed, after the error is shown in a message box.
         Return True
 
     End Function
