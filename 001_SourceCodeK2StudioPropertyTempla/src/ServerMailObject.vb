@@ -136,7 +136,7 @@ Public Function GenerateVBCode() As String
     strBuilder.Append(CodeLineItem("Dim objAttachment As System.Web.Mail.MailAttachment", 2))
     strBuilder.Append(CodeLineItem("Dim objSender As System.Web.Mail.SmtpMail", 2))
     strBuilder.Append(CodeLineItem("Dim strFrom as String", 2))
-    strBuilder.Append(CodeLineItem("Dim strEmail As String", 2))
+    strBuilder.Append(CodeLineItem("Dim strEmail As String = """"", 2))
     strBuilder.Append(CodeLineItem("Dim strSubject As String", 2))
     strBuilder.Append(CodeLineItem("Dim strBody As String", 2))
     ' The declarations here must match the branch that fills them and sends the mail
@@ -185,8 +185,8 @@ Public Function GenerateVBCode() As String
 
     ' The recipient is chosen in a fixed order: UseDestination wins over UseOriginator,
     ' and EmailAddress is used only when both are off. For an escalation every destination
-    ' is appended with a trailing ";", so two users give "a@x;b@x;". In VB, string
-    ' concatenation treats the unassigned strEmail as "".
+    ' is appended with a trailing ";", so two users give "a@x;b@x;". strEmail is
+    ' declared as "", so the concatenation starts from an empty string.
     If bDest Then
         If Me.EscalationMail Then
             strBuilder.Append(CodeLineItem("Dim oActDest As SourceCode.KO.ActivityInstanceDestination", 2))
@@ -309,15 +309,18 @@ Public Function GenerateVBCode() As String
             strBuilder.Append(CodeLineItem("Catch Ex as System.Exception", 2))
             strBuilder.Append(CodeLineItem("Throw New System.Exception(ex.Message)", 3))
             strBuilder.Append(CodeLineItem("End Try", 2))
-            strBuilder.Append(CodeLineItem("objSender.Send(objMsg)", 2))
+            strBuilder.Append(CodeLineItem("Try", 2))
+            strBuilder.Append(CodeLineItem("objSender.Send(objMsg)", 3))
             ' The temporary file is deleted only after Send, because the attachment refers
             ' to it by path. A failed delete is rethrown as an Exception that carries only
             ' the message.
-            strBuilder.Append(CodeLineItem("Dim oFile As System.IO.File", 2))
-            strBuilder.Append(CodeLineItem("Try", 2))
-            strBuilder.Append(CodeLineItem("oFile.Delete(strFilePath)", 3))
-            strBuilder.Append(CodeLineItem("Catch Ex as System.Exception", 2))
-            strBuilder.Append(CodeLineItem("Throw New System.Exception(ex.Message)", 3))
+            strBuilder.Append(CodeLineItem("Finally", 2))
+            strBuilder.Append(CodeLineItem("Dim oFile As System.IO.File", 3))
+            strBuilder.Append(CodeLineItem("Try", 3))
+            strBuilder.Append(CodeLineItem("oFile.Delete(strFilePath)", 4))
+            strBuilder.Append(CodeLineItem("Catch Ex as System.Exception", 3))
+            strBuilder.Append(CodeLineItem("Throw New System.Exception(ex.Message)", 4))
+            strBuilder.Append(CodeLineItem("End Try", 3))
             strBuilder.Append(CodeLineItem("End Try", 2))
         End If
     Else
@@ -543,16 +546,22 @@ Public Function GenerateCSharpCode() As String
             strBuilder.Append(CodeLineItem("{", 2))
             strBuilder.Append(CodeLineItem("throw new System.Exception(ex.Message);", 3))
             strBuilder.Append(CodeLineItem("}", 2))
-            strBuilder.Append(CodeLineItem("System.Web.Mail.SmtpMail.Send(objMsg);", 2))
-            ' The C# version also deletes the temporary file only after Send. Errors are
-            ' rethrown with the message alone.
             strBuilder.Append(CodeLineItem("try", 2))
             strBuilder.Append(CodeLineItem("{", 2))
-            strBuilder.Append(CodeLineItem("System.IO.File.Delete(strFilePath.ToString());", 3))
+            strBuilder.Append(CodeLineItem("System.Web.Mail.SmtpMail.Send(objMsg);", 3))
             strBuilder.Append(CodeLineItem("}", 2))
-            strBuilder.Append(CodeLineItem("catch (System.Exception ex)", 2))
+            ' The C# version also deletes the temporary file only after Send. Errors are
+            ' rethrown with the message alone.
+            strBuilder.Append(CodeLineItem("finally", 2))
             strBuilder.Append(CodeLineItem("{", 2))
-            strBuilder.Append(CodeLineItem("throw new System.Exception(ex.Message);", 3))
+            strBuilder.Append(CodeLineItem("try", 3))
+            strBuilder.Append(CodeLineItem("{", 3))
+            strBuilder.Append(CodeLineItem("System.IO.File.Delete(strFilePath.ToString());", 4))
+            strBuilder.Append(CodeLineItem("}", 3))
+            strBuilder.Append(CodeLineItem("catch (System.Exception ex)", 3))
+            strBuilder.Append(CodeLineItem("{", 3))
+            strBuilder.Append(CodeLineItem("throw new System.Exception(ex.Message);", 4))
+            strBuilder.Append(CodeLineItem("}", 3))
             strBuilder.Append(CodeLineItem("}", 2))
         End If
     Else
