@@ -78,7 +78,7 @@ Public Class ServerMailWiz1
     ''' </summary>
     Function IsValid(ByRef ErrorMessage As String) As Boolean Implements TemplateController.ITemplateItem.IsValid
         With Me
-            If txtFrom.Text.Length = 0 Then
+            If txtFrom.Text.Trim.Length = 0 Then
                 ErrorMessage = "Please enter the From Address"
                 txtFrom.Focus()
                 Return False
@@ -222,6 +222,7 @@ Public Class ServerMailWiz1
             If oDataBrowser.ShowDialog() = DialogResult.OK Then
                 SetDataInControl(oDataBrowser.oReturnDataField, oControl)
             End If
+            oDataBrowser.Dispose()
 
 
         ElseIf sParentForm = "EscalationMailParent" Then
@@ -231,6 +232,7 @@ Public Class ServerMailWiz1
             If oDataBrowser.ShowDialog() = DialogResult.OK Then
                 SetDataInControl(oDataBrowser.oReturnDataField, oControl)
             End If
+            oDataBrowser.Dispose()
 
             ' SendKeys goes to whichever control has focus after the dialog closes, not
             ' necessarily oControl.
