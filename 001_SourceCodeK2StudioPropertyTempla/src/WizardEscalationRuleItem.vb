@@ -174,6 +174,7 @@ Public Class WizardEscalationRuleItem
                 Me.cboSeconds2.Text = ""
                 Me.cboSeconds2.Enabled = False
 
+                Me.chkRepeat2.Checked = False
                 Me.chkRepeat2.Enabled = False
                 Me.cboRepeat2.Enabled = False
             ElseIf Me.chkTimeSpan.Checked = True Then
@@ -421,6 +422,10 @@ Public Class WizardEscalationRuleItem
             If Me.chkRepeat1.Checked = True And Me.cboRepeat1.Text.Length = 0 Then
                 Return "Please select the number of times this escalation should repeat."
             End If
+            If Me.cboRepeat1.Text.Length > 0 And IsNumeric(Me.cboRepeat1.Text) = False Then
+                Me.cboRepeat1.Focus()
+                Return "Please enter numeric values for: Repeat"
+            End If
         ElseIf Me.optDate.Checked = True AndAlso Me.chkTimeSpan.Checked = True Then
             If Me.cboDays2.Text.Length = 0 And Me.cboHours2.Text.Length = 0 And Me.cboMinutes2.Text.Length = 0 And Me.cboSeconds2.Text.Length = 0 Then
                 Return "Please select at least one of following: Days, Hours, Minutes or Seconds for the Escalation Rule"
@@ -444,6 +449,10 @@ Public Class WizardEscalationRuleItem
 
             If Me.chkRepeat2.Checked = True And Me.cboRepeat2.Text.Length = 0 Then
                 Return "Please select the number of times this escalation should repeat."
+            End If
+            If Me.cboRepeat2.Text.Length > 0 And IsNumeric(Me.cboRepeat2.Text) = False Then
+                Me.cboRepeat2.Focus()
+                Return "Please enter numeric values for: Repeat"
             End If
         End If
         Return ""
