@@ -82,6 +82,7 @@ Public Class XMLFieldControl
                 ' The row the dialog builds is added only when the user confirms with OK.
                 lstData.Items.Add(oDataFieldDetails.oListViewItem)
             End If
+            oDataFieldDetails.Dispose()
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information, "K2.net Studio")
         End Try
@@ -141,6 +142,7 @@ Public Class XMLFieldControl
                     xdfTemp.oListViewEditItem = oListViewItem
                     xdfTemp.oListView = lstData
                     xdfTemp.ShowDialog()
+                    xdfTemp.Dispose()
                 Else
                     Dim xdfTemp As New XMLFieldDetails
                     xdfTemp.oListView = lstData
@@ -172,6 +174,7 @@ Public Class XMLFieldControl
                     xdfTemp.oListViewEditItem = oListViewItem
                     xdfTemp.bAdd = False
                     xdfTemp.ShowDialog()
+                    xdfTemp.Dispose()
                 End If
             Next
         Catch ex As Exception
