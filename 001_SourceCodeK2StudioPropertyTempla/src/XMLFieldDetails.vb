@@ -687,6 +687,12 @@ Public Class XMLFieldDetails
                     oDataObject = e.Data
                     If oDataObject.GetDataPresent(GetType(TreeNode)) Then
                         oDraggedNode = oDataObject.GetData(GetType(TreeNode))
+                        ' A node cannot be dropped onto itself or onto one of its own descendants.
+                        Dim oCheckNode As TreeNode = oTargetNode
+                        Do While Not IsNothing(oCheckNode)
+                            If oCheckNode Is oDraggedNode Then Exit Sub
+                            oCheckNode = oCheckNode.Parent
+                        Loop
                         ' A clone, which carries its subtree and tag, is added under the target
                         ' before the dragged node is removed.
                         oDroppedNode = oDraggedNode.Clone
