@@ -27,6 +27,7 @@ Public Class XMLFields
             iCount = m_oXMLFields.Count
             For iDx = 0 To m_oXMLFields.Count - 1
                 bError = False
+                oDataField = Nothing
                 Try
                     oDataField = m_oXMLFields.Item(iDx)
                 Catch ex As Exception
