@@ -365,6 +365,7 @@ Public Class frmReferenceBrowser
             Try
                 oFileInfo.CopyTo(strTargetPath)
             Catch ex As Exception
+                Throw
             End Try
 
             If Strings.Right(oFileInfo.DirectoryName, 8).ToUpper = "TEMP\LIB" Then
