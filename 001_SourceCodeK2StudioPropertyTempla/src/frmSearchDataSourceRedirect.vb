@@ -202,6 +202,11 @@ Partial Public Class frmSearchDataSourceRedirect
 
         Throw ex
 
+      Finally
+
+        foDS.Dispose()
+        foDES.Dispose()
+
       End Try
 
       Return loSRC
@@ -257,6 +262,7 @@ Partial Public Class frmSearchDataSourceRedirect
 
           loSRCUsersD = dsSearcher.FindUsers(lsName, lsDesc, lsEmail)
 
+          Try
           For Each lostrDSE In loSRCUsersD
 
             With lvResults.Items.Add(GetProp(lostrDSE, "samAccountName"))
@@ -273,6 +279,9 @@ Partial Public Class frmSearchDataSourceRedirect
             Application.DoEvents()
 
           Next
+          Finally
+            loSRCUsersD.Dispose()
+          End Try
 
         Case 1, 2
 
@@ -291,6 +300,7 @@ Partial Public Class frmSearchDataSourceRedirect
 
           loSRCUsersD = dsSearcher.FindUsers(lsName, lsDesc, lsEmail)
 
+          Try
           For Each lostrDSE In loSRCUsersD
             With lvResults.Items.Add(GetProp(lostrDSE, "name"))
               .SubItems.Add(dsSearcher.ObjectCategory)
@@ -301,6 +311,9 @@ Partial Public Class frmSearchDataSourceRedirect
             End With
             Application.DoEvents()
           Next
+          Finally
+            loSRCUsersD.Dispose()
+          End Try
 
       End Select
 
