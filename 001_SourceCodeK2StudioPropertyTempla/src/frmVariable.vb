@@ -184,6 +184,7 @@ Partial Public Class frmVariable
         Dim dbl As Double
         Dim intg As Integer
         Dim lng As Long
+        If txtNumeric.Text.Length = 0 Then Return True
         Select Case dataType
             Case "Decimal"
                 Try
