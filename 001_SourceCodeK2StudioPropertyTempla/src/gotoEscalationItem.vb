@@ -85,8 +85,10 @@ Public Class GotoEscalationItem
 
         If IsNothing(oGotoEscalation) = False AndAlso oGotoEscalation.UseCode = True Then
             optCode.Checked = True
+            cmdEditCode.Enabled = True
         Else
             optGUI.Checked = True
+            cmdEditCode.Enabled = False
         End If
 
 
