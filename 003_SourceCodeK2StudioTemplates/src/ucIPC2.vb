@@ -159,15 +159,6 @@ Partial Public Class ucIPC2
             If myData.Server <> "" Then Me.txtServer.Text = myData.Server
             If myData.Port <> "" Then Me.txtPort.Text = myData.Port
 
-            ' If DisplayValue is blank, the display text from Process is used and copied back into
-            ' DisplayValue.
-            If myData.ProcessDesignTime.DisplayValue.Trim = "" Then
-                Me.txtProcess.Text = myData.Process.Display
-                myData.ProcessDesignTime.DisplayValue = myData.Process.Display
-            Else
-                Me.txtProcess.Text = myData.ProcessDesignTime.DisplayValue
-            End If
-
             If myData.Synchronous Then
                 optSynchronous.Checked = True
             Else
@@ -175,8 +166,17 @@ Partial Public Class ucIPC2
 
             End If
 
-        Catch ex As Exception
+            ' If DisplayValue is blank, the display text from Process is used and copied back into
+            ' DisplayValue.
+            If Trim(myData.ProcessDesignTime.DisplayValue) = "" Then
+                Me.txtProcess.Text = myData.Process.Display
+                myData.ProcessDesignTime.DisplayValue = myData.Process.Display
+            Else
+                Me.txtProcess.Text = myData.ProcessDesignTime.DisplayValue
+            End If
 
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Information, "K2.net Studio")
         End Try
 
 
@@ -187,7 +187,7 @@ Partial Public Class ucIPC2
 
     Private Sub cmdBrowseProcesses_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBrowseProcesses.Click
         Try
-            Dim myfrmBrowse As New frmBrowseProcesses
+            Using myfrmBrowse As New frmBrowseProcesses
             Dim myDataLink As New cIpcDataLink
             With myfrmBrowse
                 .Execute(CType(CType(myData.K2Event, K2Studio.IEvent).Application, K2Studio.IApplication).Solution)
@@ -201,6 +201,7 @@ Partial Public Class ucIPC2
                     myData.ProcessDesignTime.SetData(cmdProcess.GetDesignFieldReturnDF(myData.ProcessDesignTime.XPath))
                 End If
             End With
+            End Using
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information, "K2.net Studio")
