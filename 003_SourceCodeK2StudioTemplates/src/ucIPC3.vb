@@ -86,9 +86,9 @@ Partial Public Class ucIPC3
             If lvDataLink.SelectedItems.Count > 0 Then
                 Dim li As Short = lvDataLink.SelectedIndices(0)
                 Dim HS As New frmLinkData
-                ' The row index is used as the index into myDataLinks, so row li and link li must
-                ' be the same link.
-                Dim DL As cIpcDataLink = myDataLinks.Item(li)
+                ' The link is found by the row's IPC data text, so the row order need not match
+                ' the order of myDataLinks.
+                Dim DL As cIpcDataLink = FindDataLink(lvDataLink.Items(li).SubItems(1).Text)
                 HS.Execute(ThisProcessData, IpcProcessData, frmLinkData.BuildAction.Edit, myDataLinks, DL)
                 If HS.DialogResult = Windows.Forms.DialogResult.OK Then
                     lvDataLink.Items(li).Text = DL.ProcessData
@@ -121,6 +121,13 @@ Partial Public Class ucIPC3
         End If
         ToggleEditRemove()
     End Sub
+
+    Private Function FindDataLink(ByVal Key As String) As cIpcDataLink
+        For I As Integer = 0 To myDataLinks.Count - 1
+            If myDataLinks.Item(I).IPCData.ToUpper.Trim = Key.ToUpper.Trim Then Return myDataLinks.Item(I)
+        Next
+        Return Nothing
+    End Function
 
     Private Sub RemoveDataLink(ByVal Key As String)
         For I As Integer = 0 To myDataLinks.Count - 1
@@ -286,7 +293,7 @@ Partial Public Class ucIPC3
                                 Dim LI As New ListViewItem
                                 LI.Text = DL.ProcessData
                                 LI.SubItems.Add(DL.IPCData)
-                                LI.SubItems.Add(cIpcDataLink.DataDirection.InOut.ToString)
+                                LI.SubItems.Add("In/Out")
                                 lvDataLink.Items.Add(LI)
                                 Exit For
                             End If
