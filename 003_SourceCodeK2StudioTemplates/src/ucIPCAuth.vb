@@ -200,7 +200,8 @@ Partial Public Class ucIPCAuth
 
             End If
 
-        Catch
+        Catch ex As Exception
+            Throw
         End Try
 
     End Sub
