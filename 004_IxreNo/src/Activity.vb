@@ -41,6 +41,8 @@ Public Class Activity
         ' The sheet is shown modally only after every page has been added, so no page can be added
         ' while the dialog is open.
         x.ShowDialog()
+        x.Dispose()
+        x = New PropSheet
     End Function
 
 
