@@ -41,9 +41,6 @@ Public Class CodeModulePropertyTemplates
         Dim PropTemplate As K2Studio.PropertyTemplate
 
         Try
-            'get the template that is currently set as the default property template
-            strModTemplateName = m_Mod.PropertyTemplate.Name
-
             'loop through the templates collection for codemodules and add 
             'the names of the template to the frm collection that should show in the form combo
             For i = 0 To templates.CodeModule.Count - 1
@@ -57,6 +54,8 @@ Public Class CodeModulePropertyTemplates
             'if no template was set for this module this expression will fail
             'and nothing will be added to the selectedtemplatecollectoin
             'which in turn sets everything to template
+            'get the template that is currently set as the default property template
+            strModTemplateName = m_Mod.PropertyTemplate.Name
             frm.m_SelectedTemplateColl.Add(strModTemplateName, "Module General")
 
         Catch ex As Exception
