@@ -48,12 +48,12 @@ Public Class LinePropertyTemplates
         ' If the current template name can't be read, no selected entry is recorded, but the list
         ' is still added.
         Try
-            Dim seltemplate As String = m_Line.PropertyTemplate.Name
             'add templates for the object
             For i As Integer = 0 To templates.Line.Count() - 1
                 LineTemplate = templates.Line.Item(i)
                 objtemplatecoll.Add(LineTemplate.Name)
             Next
+            Dim seltemplate As String = m_Line.PropertyTemplate.Name
 
             'add the selected template
             frm.m_SelectedTemplateColl.Add(seltemplate, "Line General")
@@ -72,12 +72,12 @@ Public Class LinePropertyTemplates
         Dim LineRuleTemplate As K2Studio.PropertyTemplate
 
         Try
-            Dim seltemplate As String = m_Rule.PropertyTemplate.Name
             'add templates for the object
             For i As Integer = 0 To templates.LineRule.Count() - 1
                 LineRuleTemplate = templates.LineRule.Item(i)
                 objtemplatecoll.Add(LineRuleTemplate.Name)
             Next
+            Dim seltemplate As String = m_Rule.PropertyTemplate.Name
 
             'add the selected template
             frm.m_SelectedTemplateColl.Add(seltemplate, "Line Rule")
