@@ -63,13 +63,13 @@ Public Class ProcessPropertyTemplates
         ' entry, and the list may be cut short. The list collection is still registered below
         ' under the same key.
         Try
-            Dim seltemplate As String = m_Proc.PropertyTemplate.Name
             'add templates for the object
             For i As Integer = 0 To templates.Process.Count() - 1
                 procTemplate = templates.Process.Item(i)
                 objtemplatecoll.Add(procTemplate.Name)
             Next
 
+            Dim seltemplate As String = m_Proc.PropertyTemplate.Name
             'add the selected template
             frm.m_SelectedTemplateColl.Add(seltemplate, "Process General")
         Catch ex As Exception
