@@ -58,11 +58,11 @@ Public Class ProjectPropertyTemplates
         Dim colTemp As New Collection
         Try
             Dim projTemp2 As K2Studio.PropertyTemplate
-            Dim strTemp As String = m_Proj.PropertyTemplate.Name
             For i As Integer = 0 To templates.Project.Count - 1
                 projTemp2 = templates.Project.Item(i)
                 colTemp.Add(projTemp2.Name)
             Next
+            Dim strTemp As String = m_Proj.PropertyTemplate.Name
             frm.m_SelectedTemplateColl.Add(strTemp, "Project General")
         Catch
         End Try
