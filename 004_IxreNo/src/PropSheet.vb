@@ -97,8 +97,15 @@ Public Class PropSheet
         idx.Visible = True
     End Sub
 
+    Private Function GetNothingControl() As NothingControl
+        For Each c As Control In Panel1.Controls
+            If TypeOf c Is NothingControl Then Return CType(c, NothingControl)
+        Next
+        Return New NothingControl()
+    End Function
+
     Function SelectNode(ByRef obj As Object) As System.Windows.Forms.UserControl
-        Dim OtherControl As NothingControl = New NothingControl()
+        Dim OtherControl As NothingControl = GetNothingControl()
         Dim oTag As Object
         Dim ucTreeNode As UserControl
 
@@ -154,6 +161,7 @@ Public Class PropSheet
                             Catch ex As Exception
                                 Me.Cursor = Cursors.Default
                                 MsgBox(ex.Message)
+                                Return False
                             End Try
                         End If
                     Catch ex As Exception
@@ -230,7 +238,11 @@ Public Class PropSheet
                         Try
                             obj = System.Activator.CreateInstance(types(i))
                         Catch excp As System.Exception
-                            MsgBox(excp.InnerException.Message)
+                            If excp.InnerException Is Nothing Then
+                                MsgBox(excp.Message)
+                            Else
+                                MsgBox(excp.InnerException.Message)
+                            End If
                         End Try
 
                     Catch excp As System.Exception
@@ -259,10 +271,10 @@ Public Class PropSheet
                 Catch
                     'do nothing
                 End Try
-            ElseIf i_MselectedNode.Parent.IsExpanded = True Then
-                i_MselectedNode.Parent.Collapse()
+            ElseIf tn.IsExpanded = True Then
+                tn.Collapse()
             Else
-                i_MselectedNode.Parent.Expand()
+                tn.Expand()
             End If
         End If
     End Sub
