@@ -701,8 +701,8 @@ Public Class PropTemplates
     End Sub
 
     ''' <summary>
-    ''' Adds the imp templates under "Imports". It reads imp.Count first, so imp must have been
-    ''' assigned in Execute.
+    ''' Adds the imp templates under "Imports". It returns at once when imp is Nothing, which is the
+    ''' case when Execute could not read the Imports templates.
     ''' </summary>
     Private Sub InitImports()
         Dim iCounter As Integer
@@ -711,7 +711,7 @@ Public Class PropTemplates
         Dim sTempName As String
         Dim propTypes As Collection
         Dim pTypeColl As New Collection
-        If imp.Count < 1 Then Exit Sub
+        If imp Is Nothing OrElse imp.Count < 1 Then Exit Sub
         For iCounter = 0 To imp.Count - 1
             propTypes = New Collection
             ipTemplates = imp.Item(iCounter)
@@ -729,8 +729,8 @@ Public Class PropTemplates
     End Sub
 
     ''' <summary>
-    ''' Adds the Esc templates under "Escalation General". It reads Esc.Count first, so Esc must
-    ''' have been assigned in Execute.
+    ''' Adds the Esc templates under "Escalation General". It returns at once when Esc is Nothing,
+    ''' which is the case when Execute could not read the Escalation templates.
     ''' </summary>
     Private Sub InitEsc()
         Dim iCounter As Integer
@@ -739,7 +739,7 @@ Public Class PropTemplates
         Dim sTempName As String
         Dim propTypes As Collection
         Dim pTypeColl As New Collection
-        If Esc.Count < 1 Then Exit Sub
+        If Esc Is Nothing OrElse Esc.Count < 1 Then Exit Sub
         For iCounter = 0 To Esc.Count - 1
             propTypes = New Collection
             ipTemplates = Esc.Item(iCounter)
@@ -757,8 +757,8 @@ Public Class PropTemplates
     End Sub
 
     ''' <summary>
-    ''' Adds the EscAct templates under "Escalation Action". It reads EscAct.Count first, so EscAct
-    ''' must have been assigned in Execute.
+    ''' Adds the EscAct templates under "Escalation Action". It returns at once when EscAct is
+    ''' Nothing, which is the case when Execute could not read the EscAction templates.
     ''' </summary>
     Private Sub InitEscAction()
         Dim iCounter As Integer
@@ -767,7 +767,7 @@ Public Class PropTemplates
         Dim sTempName As String
         Dim propTypes As Collection
         Dim pTypeColl As New Collection
-        If EscAct.Count < 1 Then Exit Sub
+        If EscAct Is Nothing OrElse EscAct.Count < 1 Then Exit Sub
         For iCounter = 0 To EscAct.Count - 1
             propTypes = New Collection
             ipTemplates = EscAct.Item(iCounter)
