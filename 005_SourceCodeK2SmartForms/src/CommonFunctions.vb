@@ -90,7 +90,11 @@ Module CommonFunctions
                     If InStr(ProcName, "\") > 0 Then
                         slist = ProcName.Split("\")
                         For iCounter = 0 To slist.Length - 2
-                            oProcessFolder = oProcessFolder.ProcessFolders.Item(slist(iCounter))
+                            Try
+                                oProcessFolder = oProcessFolder.ProcessFolders.Item(slist(iCounter))
+                            Catch
+                                Return Nothing
+                            End Try
                         Next
                         LoadProcesses(oProcessFolder)
                         ProcName = slist(slist.Length - 1)
@@ -267,9 +271,7 @@ Module CommonFunctions
                                 If ActName = "" Then
                                     oAct = Nothing
                                 Else
-                                    For iCounter = 2 To owfprocess.Activities.Count
-                                        oAct = owfprocess.Activities.Item(ActName)
-                                    Next
+                                    oAct = owfprocess.Activities.Item(ActName)
 
                                 End If
                             End If
@@ -376,8 +378,8 @@ Module CommonFunctions
                     ' The prefix is declared only on the root; every descendant reuses "K2:".
                     XMLString &= "<" & strNodeName & " xmlns:K2=""" & TNS & """>"
                 End If
-                oType = CType(oElement.SchemaType, XmlSchemaComplexType)
-                If TypeOf oType.Particle Is XmlSchemaSequence Then
+                oType = TryCast(oElement.SchemaType, XmlSchemaComplexType)
+                If oType IsNot Nothing AndAlso TypeOf oType.Particle Is XmlSchemaSequence Then
                     oSeq = CType(oType.Particle, XmlSchemaSequence)
                     For Each certItemOrder As XmlSchemaElement In oSeq.Items
                         Try
@@ -609,7 +611,10 @@ Module CommonFunctions
                         Dim MSO As String
 
                         Try
-                            MSO = meta.Attributes("progid").Value
+                            Dim piDoc As New System.Xml.XmlDocument
+                            piDoc.XmlResolver = Nothing
+                            piDoc.LoadXml("<pi " & meta.Value & "/>")
+                            MSO = piDoc.DocumentElement.GetAttribute("progid")
                             If MSO = "InfoPath.Document" Then
                                 Return "INFOPATH"
                             Else
@@ -624,6 +629,7 @@ Module CommonFunctions
                     End If
                 End If
             Next
+            Return "XML"
         Catch
             Return "NONXML"
         End Try
