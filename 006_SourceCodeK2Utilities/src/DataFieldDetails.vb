@@ -193,13 +193,13 @@ Public Class DataFieldDetails
                         Case K2Studio.EnumDataType.Boolean
                             oDataField.Value = CBool(strInitialValue)
                         Case K2Studio.EnumDataType.Decimal
-                            oDataField.Value = CDbl(strInitialValue)
+                            oDataField.Value = CDec(strInitialValue)
                         Case K2Studio.EnumDataType.Double
                             oDataField.Value = CDbl(strInitialValue)
                         Case K2Studio.EnumDataType.Integer
                             oDataField.Value = CInt(strInitialValue)
                         Case K2Studio.EnumDataType.Long
-                            oDataField.Value = CInt(strInitialValue)
+                            oDataField.Value = CLng(strInitialValue)
                         Case K2Studio.EnumDataType.String
                             oDataField.Value = CStr(strInitialValue)
                         Case K2Studio.EnumDataType.Binary
@@ -288,7 +288,7 @@ Public Class DataFieldDetails
                     End Try
                 Case "Long"
                     Try
-                        longNum = CInt(Me.txtNumeric.Text)
+                        longNum = CLng(Me.txtNumeric.Text)
                     Catch
                         MsgBox("The initial value for the long data type is not valid, please re-enter", MsgBoxStyle.Information, "K2.net Studio")
                         Me.txtNumeric.Focus()
