@@ -39,6 +39,7 @@ Namespace Design
 
                     If EditorService IsNot Nothing Then
 
+                        _K2Page = Nothing
                         For Each lComponent As Object In Context.Container.Components
                             If TypeOf lComponent Is K2SmartForm Then
                                 _K2Page = lComponent
@@ -92,7 +93,7 @@ Namespace Design
                         Dim dataFieldProc As String = dataFieldXpath.Split(":"c)(0).Trim
                         Select Case dataFieldProc.ToUpper
                             Case "PROCXML", "ACTXML"
-                                Dim xmlSchemaBrowserDialog As New frmXMLSchemaBrowser()
+                                Using xmlSchemaBrowserDialog As New frmXMLSchemaBrowser()
                                 If Not _K2Page Is Nothing Then
                                     xmlSchemaBrowserDialog.Text = CStr(Context.Instance.ID & "." & Context.PropertyDescriptor.DisplayName)
                                     xmlSchemaBrowserDialog.ParentPage = CType(_K2Page, K2SmartForm)
@@ -103,6 +104,7 @@ Namespace Design
                                         ReturnValue = xmlSchemaBrowserDialog.XPath
                                     End If
                                 End If
+                                End Using
                             Case Else
                                 ReturnValue = ""
                         End Select
@@ -249,7 +251,7 @@ Namespace Design
                             End If
                         Next
 
-                        Dim dlgSPSLibBrowser As New frmSelectGotoActivities
+                        Using dlgSPSLibBrowser As New frmSelectGotoActivities
 
                         If K2Page IsNot Nothing Then
                             dlgSPSLibBrowser.Text = Context.Instance.Id & " Activity List"
@@ -265,6 +267,7 @@ Namespace Design
                             Dim dlgResult As DialogResult = EditorService.ShowDialog(dlgSPSLibBrowser)
 
                         End If
+                        End Using
                     End If
                 Finally
                     EditorService = Nothing
@@ -307,7 +310,7 @@ Namespace Design
                 Try
                     EditorService = CType(Provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
                     If EditorService IsNot Nothing Then
-                        Dim PropertyBindingsDialog As New frmSPSSitePropertyBindings
+                        Using PropertyBindingsDialog As New frmSPSSitePropertyBindings
                         For Each lComponent As Object In Context.Container.Components
                             If TypeOf lComponent Is K2SmartForm Then
                                 _K2Page = lComponent
@@ -324,6 +327,7 @@ Namespace Design
                                 ReturnValue = PropertyBindingsDialog.Value
                             End If
                         End If
+                        End Using
                     End If
                 Finally
                     EditorService = Nothing
