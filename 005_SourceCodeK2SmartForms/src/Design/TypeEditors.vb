@@ -273,6 +273,7 @@ Friend Class K2DataFieldTypeEditor
 				If EditorService Is Nothing = False Then
 					' The last K2SmartForm found in the container is the one passed to the dialog;
 					' with none, no dialog opens and the value is kept.
+					_K2Page = Nothing
 					For Each _SingleComponent In Context.Container.Components
 						If TypeOf _SingleComponent Is K2SmartForm Then
 							_K2Page = _SingleComponent
@@ -368,6 +369,7 @@ Friend Class K2PropertyBindingsTypeEditor
                 If EditorService Is Nothing = False Then
                     Dim FolioFrom As New frmPropertyBindings
                     Dim _SingleComponent As Object
+                    _K2Page = Nothing
                     For Each _SingleComponent In Context.Container.Components
                         If TypeOf _SingleComponent Is K2SmartForm Then
                             _K2Page = _SingleComponent
