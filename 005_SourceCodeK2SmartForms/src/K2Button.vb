@@ -229,7 +229,9 @@ Public Class K2Button
                     If WebPage.XMLDocIndex.Contains(DataField.Trim) = True Then
                         XMLIndex = WebPage.XMLDocIndex.IndexOf(DataField.Trim)
                     Else
-                        XMLIndex = 0
+                        ' No document is registered under this key, so there is nothing to write.
+                        XMLIndex = -1
+                        Return ""
                     End If
 
                     ' The value is written into the shared document and the method returns "".
