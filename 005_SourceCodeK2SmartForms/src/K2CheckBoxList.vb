@@ -117,6 +117,7 @@ Public Class K2CheckboxList
         Dim Aid As ActivityInstanceDestination
         Dim pid As ProcessInstance
         Dim DataType, FieldName As String
+        Dim DocBound As Boolean = False
         For Each o As Object In Data
             If TypeOf o Is ProcessInstance Then
                 pid = CType(o, ProcessInstance)
@@ -132,6 +133,7 @@ Public Class K2CheckboxList
             Select Case DataType.ToUpper
                 Case "PROCXML"
                     If Not pid Is Nothing Then
+                        DocBound = True
                         Dim Values As String
                         Values = pid.XmlFields(FieldName).Value
                         If Values Is Nothing Then
@@ -169,6 +171,7 @@ Public Class K2CheckboxList
                     End If
                 Case "ACTXML"
                     If Not Aid Is Nothing Then
+                        DocBound = True
                         Dim Values As String
                         Values = Aid.XmlFields(FieldName).Value
                         If Values Is Nothing Then
@@ -200,7 +203,7 @@ Public Class K2CheckboxList
             ' Selection is only ever set here, never cleared. Items with no stored value keep
             ' whatever state they already had. Matching is an exact, case-sensitive string
             ' compare.
-            Value = BuildData(Pg.XMLDocuments.Item(XMLIndex), XmlTargetNamespace)
+            If DocBound Then Value = BuildData(Pg.XMLDocuments.Item(XMLIndex), XmlTargetNamespace)
             If Me.Enabled Then
                 For Each item As ListItem In Me.Items
                     For Each i As String In Value
