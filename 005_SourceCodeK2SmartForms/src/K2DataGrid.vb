@@ -761,7 +761,7 @@ Public Class K2DataGrid
                                         If DG.Cells(cellcount).Text = "&nbsp;" Then
                                             DG.Cells(cellcount).Text = ""
                                         End If
-                                        ColumnNode.InnerText = DG.Cells(cellcount).Text
+                                        ColumnNode.InnerText = System.Web.HttpUtility.HtmlDecode(DG.Cells(cellcount).Text)
                                     End If
                                 End If
                                 ourNode.AppendChild(ColumnNode)
@@ -780,9 +780,9 @@ Public Class K2DataGrid
                     End If
                 Next
             Catch ex As Exception
-                ' A failure here stops the remaining rows, but the nodes built so far are still
-                ' saved below.
-                Me.Page.Response.Write("GetData: " & ex.Message & "<br>")
+                ' A failure here stops the remaining rows and is passed to the outer handler, so
+                ' the partly rebuilt document is not saved.
+                Throw
             End Try
 
 
@@ -832,6 +832,9 @@ Public Class K2DataGrid
                 If TargetNamespace = "" Then
                     XMLDocumentNode = XMLDoc.CreateElement(ActualXMLData)
                 Else
+                    If ActualXMLData.IndexOf(":") > 0 Then
+                        ActualXMLData = Mid(ActualXMLData, ActualXMLData.IndexOf(":") + 2)
+                    End If
                     XMLDocumentNode = XMLDoc.CreateElement(NodePrefix, ActualXMLData, TargetNamespace)
                 End If
 
@@ -1032,7 +1035,7 @@ Public Class K2DataGrid
                                 If strout.ToUpper = "&NBSP;" Then
                                     strout = ""
                                 End If
-                                Me.Items(j).Cells(i).Text = strout
+                                Me.Items(j).Cells(i).Text = System.Web.HttpUtility.HtmlEncode(strout)
                             End If
 
                         Next
