@@ -257,6 +257,8 @@ Public Class K2GridFormula
             End Select
         End If
 
+        If IsNumeric(objValue) Then Me.Value = CType(objValue, Double)
+
         ' Both branches write the same text. In the disabled case, Enabled is set True only
         ' while Text is assigned and is then restored to False.
         If Me.Enabled = True Then
@@ -650,7 +652,8 @@ Public Class K2GotoButton
                     If SmartF.XMLDocIndex.Contains(DataField.Trim) Then
                         XMLIndex = SmartF.XMLDocIndex.IndexOf(DataField.Trim)
                     Else
-                        XMLIndex = 0
+                        XMLIndex = -1
+                        Return Nothing
                     End If
                     SmartF.XMLDocuments(XMLIndex) = CommonFunctions.SetSingleValueToXML(SmartF.XMLDocuments.Item(XMLIndex), Me.DataXPath, Me.XmlTargetNamespace, Me.DataValue)
                     Return SmartF.XMLDocuments.Item(XMLIndex)
