@@ -198,9 +198,9 @@ Public Class K2Hyperlink : Inherits System.Web.UI.WebControls.HyperLink
                         Case "PROC"
                             If mydatatext = "Folio" AndAlso Not K2Proc Is Nothing Then mydatavalue = K2Proc.Folio
                         Case "PROCDATA"
-                            mydatavalue = CType(K2Proc.DataFields(mydatatext).Value, String)
+                            If Not K2Proc Is Nothing Then mydatavalue = CType(K2Proc.DataFields(mydatatext).Value, String)
                         Case "ACTDATA"
-                            mydatavalue = CType(K2Act.DataFields(mydatatext).Value, String)
+                            If Not K2Act Is Nothing Then mydatavalue = CType(K2Act.DataFields(mydatatext).Value, String)
                         Case "PROCXML"
                             If Not K2Proc Is Nothing Then
                                 XmlDoc = K2Proc.XmlFields(mydatatext).Value
