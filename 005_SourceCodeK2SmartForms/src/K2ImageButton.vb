@@ -164,7 +164,7 @@ Public Class K2ImageButton
                     Me.Page.Response.Redirect(Me.Page.Request.Path & "?closepage=true")
                 End If
             Case K2Enum.K2ButtonAfterClickAction.Redirect
-                If Me.Type = K2Enum.K2ButtonType.FinishButton Or Me.Type = K2Enum.K2ButtonType.PlanButton Then
+                If (Me.Type = K2Enum.K2ButtonType.FinishButton Or Me.Type = K2Enum.K2ButtonType.PlanButton) AndAlso Not Me.RedirectURL Is Nothing Then
                     If Not Me.RedirectURL.StartsWith("http://") AndAlso Not Me.RedirectURL.StartsWith("https://") Then Me.RedirectURL = "http://" & Me.RedirectURL
                     Me.Page.Response.Redirect(Me.RedirectURL)
                 End If
