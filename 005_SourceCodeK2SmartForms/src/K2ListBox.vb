@@ -137,10 +137,10 @@ Public Class K2Listbox
 
         Select Case sFieldSubType
             Case "PROCXML"
-                sDoc = oProcessInstance.XmlFields.Item(sFieldName).Value
-                If sDoc Is Nothing Then sDoc = ""
-
                 If Not oProcessInstance Is Nothing Then
+                    sDoc = oProcessInstance.XmlFields.Item(sFieldName).Value
+                    If sDoc Is Nothing Then sDoc = ""
+
                     ' XMLDocIndex and XMLDocuments are parallel page-level lists: a key's
                     ' position in one is its document's position in the other. Both Adds must
                     ' stay paired and in this order. Controls bound to the same field share
@@ -172,13 +172,14 @@ Public Class K2Listbox
                     ' NodeOrder records element order from the document so BuildXML can place
                     ' new nodes in schema position. It is kept in ViewState for the postback.
                     NodeOrder = CreateNodeOrder(oCurrentObject.XMLDocuments(XMLIndex), DataXPath, XmlTargetNamespace)
+                Else
+                    Exit Sub
                 End If
             ' These are the same steps as PROCXML, run against the activity instance's field.
             Case "ACTXML"
-                sDoc = oActivityInstanceDestination.XmlFields.Item(sFieldName).Value
-                If sDoc Is Nothing Then sDoc = ""
-
                 If Not oActivityInstanceDestination Is Nothing Then
+                    sDoc = oActivityInstanceDestination.XmlFields.Item(sFieldName).Value
+                    If sDoc Is Nothing Then sDoc = ""
 
                     If oCurrentObject.XMLDocIndex.Contains(DataField.Trim) Then
                         XMLIndex = oCurrentObject.XMLDocIndex.IndexOf(DataField.Trim)
@@ -203,8 +204,12 @@ Public Class K2Listbox
 
                     NodeOrder = CreateNodeOrder(oCurrentObject.XMLDocuments(XMLIndex), DataXPath, XmlTargetNamespace)
 
+                Else
+                    Exit Sub
                 End If
 
+            Case Else
+                Exit Sub
         End Select
 
         ' Stored values are decoded with XmlConvert.DecodeName, so they compare directly with
