@@ -197,6 +197,8 @@ Imports System.Drawing.Design
             End Select
         End If
 
+        If value Is Nothing Then Exit Sub
+
         If Me.Enabled Then
             ' "True" and "TRUE" show the panel. "1", "yes" or any other text hides it.
             Select Case value.ToUpper
