@@ -281,6 +281,7 @@ Imports System.ComponentModel
     <DefaultValue(GetType(Boolean), "True"), Bindable(False), Category("K2")> _
     Public Property HandleLoadErrors() As Boolean
         Get
+            If ViewState("HandleLoadErrors") Is Nothing Then Return True
             _handleErrors = ViewState("HandleLoadErrors")
             Return _handleErrors
         End Get
@@ -473,6 +474,7 @@ Imports System.ComponentModel
                                                 Connected = True
                                             Catch ex As Exception
                                                 Connected = False
+                                                Throw
                                             End Try
                                         End While
                                     End If
@@ -1061,6 +1063,7 @@ Imports System.ComponentModel
 
             Return True
         Catch ex As Exception
+            Page.Response.Write(Server.HtmlEncode(ex.Message) & "<br>")
             Return False
         End Try
 
