@@ -101,7 +101,7 @@ Imports SourceCode.K2SmartForms.Design
 
 #Region " Class Level Methods "
     Protected Overrides Sub RenderContents(ByVal output As HtmlTextWriter)
-        output.Write(Text)
+        output.Write(HttpUtility.HtmlEncode(Text))
     End Sub
 
     Public Sub Bind(ByVal Data As Collection)
