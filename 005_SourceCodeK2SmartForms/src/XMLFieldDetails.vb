@@ -783,6 +783,14 @@ Public Class XMLFieldDetails
                     Dim dPaste As DataObject = CType(e.Data, DataObject)
                     If dPaste.GetDataPresent(GetType(System.Windows.Forms.TreeNode)) Then
                         Dim oTreeNode As TreeNode = CType(dPaste.GetData(GetType(System.Windows.Forms.TreeNode)), TreeNode)
+                        ' A node cannot be moved onto itself or under one of its own descendants.
+                        Dim oWalk As TreeNode = DropTarget
+                        Do While Not IsNothing(oWalk)
+                            If oWalk Is oTreeNode Then
+                                Exit Sub
+                            End If
+                            oWalk = oWalk.Parent
+                        Loop
                         ' The clone carries the child nodes and shares the same Tag objects, so
                         ' data types and schema types move with it.
                         Dim fNode As TreeNode = CType(oTreeNode.Clone, TreeNode)
