@@ -238,6 +238,7 @@ Public Class frmActivity
                     DialogResult = DialogResult.OK
                     Me.Close()
                 End If
+                frmEvent.Dispose()
             Else
                 Activity = Me.tvActivity.SelectedNode.Text
 
