@@ -32,8 +32,8 @@ Public Class frmData
         Me.Refresh()
     End Sub
     ''' <summary>
-    ''' This must be set before load. If it is Nothing, ToUpper throws during loading and the empty
-    ''' Catch stops the tree after the folio node.
+    ''' This must be set before load. If it is Nothing, ToUpper throws during loading and the Catch
+    ''' shows a message and stops the tree after the folio node.
     ''' </summary>
     Public Property ControlName() As String
         Get
@@ -142,8 +142,8 @@ Public Class frmData
                             If InStr(proctag, "\") > 0 Then
                                 Dim arFolders() As String = proctag.Split("\"c)
                                 For i = 0 To arFolders.Length - 2
-                                    ' Any failure while walking folders ends in the empty Catch
-                                    ' with the tree still empty.
+                                    ' Any failure while walking folders ends in the Catch, which
+                                    ' shows a message with the tree still empty.
                                     rootProcFolder = rootProcFolder.ProcessFolders().Item(arFolders(i))
                                 Next
                                 CommonFunctions.LoadProcesses(rootProcFolder)
@@ -216,7 +216,8 @@ Public Class frmData
 
                 End If
 
-            Catch
+            Catch ex As Exception
+                MsgBox(ex.Message)
             End Try
         End With
     End Sub
@@ -611,6 +612,7 @@ Public Class frmData
     'Click on the OK button
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
         Dim s1 As String
+        If Me.tvData.SelectedNode Is Nothing Then Exit Sub
         ' This dot check guards the Split here and in BuildReturnData.
         If InStr(Me.tvData.SelectedNode.Tag, ".") > 0 Then
             'check if datafield is selected,
