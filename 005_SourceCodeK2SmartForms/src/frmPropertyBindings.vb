@@ -569,7 +569,7 @@ Partial Public Class frmPropertyBindings
                         Exit Sub
                 End Select
 
-                If bDisplay Then Me.mnuPopup.Show(Me, New System.Drawing.Point(e.X, e.Y))
+                If bDisplay Then Me.mnuPopup.Show(Me.tvData, New System.Drawing.Point(e.X, e.Y))
             End If
         End If
     End Sub
