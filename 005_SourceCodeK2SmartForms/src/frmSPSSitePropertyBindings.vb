@@ -73,28 +73,32 @@ Public Class frmSPSSitePropertyBindings
 	Public Property SharePointServer() As String
 		Get
 			Dim sTemp As String
+			Dim sScheme As String = "http://"
 			sTemp = _spsserver
 			If Trim(sTemp) <> "" Then
-				sTemp = Replace(sTemp, "http://", "")
-				sTemp = Replace(sTemp, "HTTP://", "")
+				If sTemp.ToLower.StartsWith("https://") Then sScheme = "https://"
+				sTemp = Replace(sTemp, "https://", "", Compare:=CompareMethod.Text)
+				sTemp = Replace(sTemp, "http://", "", Compare:=CompareMethod.Text)
 				sTemp = sTemp & "/"
 				sTemp = Replace(sTemp, "//", "/")
-				sTemp = "http://" & sTemp
+				sTemp = sScheme & sTemp
 			End If
 			Return sTemp
 		End Get
 		Set(ByVal Value As String)
 			Dim sTemp As String
+			Dim sScheme As String = "http://"
 			sTemp = Value
 			If Trim(sTemp) <> "" Then
-				sTemp = Replace(sTemp, "http://", "")
-				sTemp = Replace(sTemp, "HTTP://", "")
+				If sTemp.ToLower.StartsWith("https://") Then sScheme = "https://"
+				sTemp = Replace(sTemp, "https://", "", Compare:=CompareMethod.Text)
+				sTemp = Replace(sTemp, "http://", "", Compare:=CompareMethod.Text)
 				sTemp = sTemp & "/"
 				' Appending "/" first and then collapsing "//" leaves exactly one trailing slash
 				' whether or not the input had one. It also collapses any doubled slash inside the
 				' path.
 				sTemp = Replace(sTemp, "//", "/")
-				sTemp = "http://" & sTemp
+				sTemp = sScheme & sTemp
 			End If
 			_spsserver = sTemp
 		End Set
@@ -220,23 +224,22 @@ Public Class frmSPSSitePropertyBindings
                     Next
                 Next
                 optBound.Checked = True
-            ' Any other value is taken as a library path. Only the children of the first site
-            ' under the first root node are compared, by Text against the whole Value.
+            ' Any other value is taken as a library path. Sites on the path are loaded as
+            ' needed and nodes are compared by the path in their Tag against the whole Value.
             Case Else
                 'should be a library property
                 Me.optUnBound.Checked = True
-                For Each tNode In Me.tvLibrary.Nodes
-                    For Each sNode In tNode.Nodes
-                        For Each tNode2 In sNode.Nodes
-                            If tNode2.Text.ToUpper = sLongDisplay.ToUpper Then
-                                Me.tvLibrary.SelectedNode = tNode2
-                                Exit For
+                If sLongDisplay <> "" Then
+                    For Each tNode In Me.tvLibrary.Nodes
+                        For Each sNode In tNode.Nodes
+                            If SelectLibraryNode(sNode, sLongDisplay) Then
+                                Exit Sub
                             End If
                         Next
-                        Exit For
                     Next
-                    Exit Sub
-                Next
+                    Me.tvLibrary.SelectedNode = Nothing
+                    Me.cmdOK.Enabled = False
+                End If
         End Select
     End Sub
 
@@ -255,6 +258,28 @@ Public Class frmSPSSitePropertyBindings
 		' Returns the text after the last "/", so "/sites/hr" shows as "hr". A path with no "/"
 		' shows whole.
 		Return URL.Substring(URL.LastIndexOf("/") + 1)
+    End Function
+
+    Private Function SelectLibraryNode(ByVal Node As TreeNode, ByVal Path As String) As Boolean
+        Dim sNodePath As String = CStr(Node.Tag).Split("|"c)(1)
+        Dim oChild As TreeNode
+        If sNodePath.ToUpper = Path.ToUpper Then
+            Me.tvLibrary.SelectedNode = Node
+            Return True
+        End If
+        If Not Path.ToUpper.StartsWith(sNodePath.ToUpper & "/") Then
+            Return False
+        End If
+        ' Selecting a site loads its children on first use.
+        If Node.Nodes.Count = 0 Then
+            Me.tvLibrary.SelectedNode = Node
+        End If
+        For Each oChild In Node.Nodes
+            If SelectLibraryNode(oChild, Path) Then
+                Return True
+            End If
+        Next
+        Return False
     End Function
 
     Private Sub LoadServerSites()
@@ -298,10 +323,9 @@ Public Class frmSPSSitePropertyBindings
                         xSites = xDoc.DocumentElement.SelectNodes("Site")
                         For Each xNode In xSites
                             sSite = xNode.InnerText
-                            ' This skips the "/" root, anything starting with "/personal" in any
-                            ' case, and any path of 8 characters or fewer. The length test keeps
-                            ' Substring(0, 9) from throwing.
-                            If sSite <> "/" AndAlso sSite.Length > 8 AndAlso sSite.Substring(0, 9).ToLower <> "/personal" Then
+                            ' This skips the "/" root, an empty path, and anything starting with
+                            ' "/personal" in any case.
+                            If sSite <> "/" AndAlso sSite.Length > 0 AndAlso Not sSite.ToLower.StartsWith("/personal") Then
                                 oNode = New TreeNode
                                 With oNode
                                     .Text = GetSiteDisplay(sSite)
@@ -810,10 +834,11 @@ Public Class frmSPSSitePropertyBindings
                 End If
             End If
 
-            ' Any exception is swallowed and the function returns the default False. Nodes added
-            ' before the failure stay in the tree.
+            ' Any exception is shown as a message and the function returns the default False.
+            ' Nodes added before the failure stay in the tree.
             Return True
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, Me.Text)
         End Try
     End Function
 
@@ -865,6 +890,7 @@ Public Class frmSPSSitePropertyBindings
 
             Return True
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, Me.Text)
         End Try
 
     End Function
