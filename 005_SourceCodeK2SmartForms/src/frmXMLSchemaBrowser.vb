@@ -111,9 +111,13 @@ Public Class frmXMLSchemaBrowser
                     If InStr(ProcessName, "\") > 0 Then
                         'get processpath from Project node
                         arrThePath = ProcessName.Split("\")
-                        For i = 0 To arrThePath.Length - 2
-                            pFolder = pFolder.ProcessFolders.Item(arrThePath(i))
-                        Next
+                        Try
+                            For i = 0 To arrThePath.Length - 2
+                                pFolder = pFolder.ProcessFolders.Item(arrThePath(i))
+                            Next
+                        Catch
+                            Exit Sub
+                        End Try
                         'call function to get processes
                         CommonFunctions.LoadProcesses(pFolder)
                         ProcessName = arrThePath(arrThePath.Length - 1)
@@ -261,13 +265,17 @@ Public Class frmXMLSchemaBrowser
             If TypeOf xsdct.Particle Is XmlSchemaSequence Then
                 xsds = xsdct.Particle
                 For Each xsdObj In xsds.Items
-                    xsde = xsdObj
-                    If Not xsde.Name = "" Then
-                        TempNode = oTreeNode.Nodes.Add(xsde.Name)
+                    If TypeOf xsdObj Is XmlSchemaElement Then
+                        xsde = xsdObj
+                        If Not xsde.Name = "" Then
+                            TempNode = oTreeNode.Nodes.Add(xsde.Name)
+                        Else
+                            TempNode = oTreeNode.Nodes.Add(xsde.RefName.Name)
+                        End If
+                        TempNode.ImageIndex = 5
+                        TempNode.SelectedImageIndex = 5
+                        ReadXSDElement(xsde, TempNode)
                     End If
-                    TempNode.ImageIndex = 5
-                    TempNode.SelectedImageIndex = 5
-                    ReadXSDElement(xsde, TempNode)
                 Next
             ElseIf TypeOf xsdct.Particle Is XmlSchemaChoice Then
                 Dim xsds2 As XmlSchemaChoice
