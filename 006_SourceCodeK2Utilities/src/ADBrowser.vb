@@ -140,13 +140,19 @@ Public Class ADBrowser
             Folder.ImageIndex = INDEX_DIRECTORY
             Folder.SelectedImageIndex = INDEX_DIRECTORY
             DomainNode = New Windows.Forms.TreeNode(oDSHelper.DefaultDomain.DisplayName)
+        Else
+            Folder = New System.Windows.Forms.TreeNode("Active Directory")
+            Folder.ImageIndex = INDEX_DIRECTORY
+            Folder.SelectedImageIndex = INDEX_DIRECTORY
+            DomainNode = New Windows.Forms.TreeNode(RootReference)
         End If
 
         Folder.Expand()
 
-        ' This Path is the bare distinguished name from defaultNamingContext. Child items instead
+        ' For the default domain this Path is the bare distinguished name from defaultNamingContext;
+        ' a custom root uses RootReference as it is given. Child items instead
         ' store the full path returned by the search.
-        Dim o As Object = New ADBrowserItem(oDSHelper.DefaultDomain.DisplayName, oDSHelper.DefaultDomain.deDomain.Properties("defaultNamingContext").Item(0).ToString, "domainDNS")
+        Dim o As Object = If(RootMethod = RootMethodEnum.DefaultDomain, New ADBrowserItem(oDSHelper.DefaultDomain.DisplayName, oDSHelper.DefaultDomain.deDomain.Properties("defaultNamingContext").Item(0).ToString, "domainDNS"), New ADBrowserItem(RootReference, RootReference, "domainDNS"))
 
         DomainNode.Tag = o
         ' The placeholder makes the domain expandable without searching until the user opens it.
@@ -219,8 +225,9 @@ Public Class ADBrowser
                 TreeNodeToRefresh.Nodes.Add(ChildNode)
             Next
 
-        Catch
+        Catch ex As Exception
             Me.Cursor = System.Windows.Forms.Cursors.Default
+            MsgBox(ex.Message, MsgBoxStyle.Information, "K2.net Studio")
         Finally
             Me.Cursor = System.Windows.Forms.Cursors.Default
         End Try
