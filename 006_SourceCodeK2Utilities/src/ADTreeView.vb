@@ -205,6 +205,8 @@ Public Class ADTreeView
             nParentNode.Nodes.Add(nChildNode)
         End If
 
+        deEntireDirectory.Dispose()
+
         ' populate from this node down
         Me.PopulateFromNode(nChildNode)
 
@@ -271,6 +273,7 @@ Public Class ADTreeView
                     End If
                 End If
                 node.Nodes.Add(nChildNode)
+                de.Dispose()
             Next
 
 
