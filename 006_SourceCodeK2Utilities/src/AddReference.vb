@@ -135,6 +135,7 @@ Public Class AddReference
             ' missing, it becomes \IEXPLORE.EXE.
             If Not IsNothing(oKey) Then
                 strIEPath = oKey.GetValue("Path", "") & "\IEXPLORE.EXE"
+                oKey.Close()
             End If
 
             If strTempPath.Trim.Length > 0 Then
