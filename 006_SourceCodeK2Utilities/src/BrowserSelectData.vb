@@ -235,7 +235,6 @@ Public Class BrowserSelectData
         strXSD = strXSD & vbTab & "</xs:element>"
         strXSD = strXSD & "</xs:schema>"
 
-        strXSD = strXSD & "</DataFields>"
         Dim objMDoc As System.Xml.XmlDocument = New System.Xml.XmlDocument
 
         Return strXSD
@@ -281,7 +280,6 @@ Public Class BrowserSelectData
         strXSD = strXSD & vbTab & "</xs:element>"
         strXSD = strXSD & "</xs:schema>"
 
-        strXSD = strXSD & "</DataFields>"
         System.Console.WriteLine(strXSD)
 
         Return strXSD
@@ -664,17 +662,18 @@ Public Class BrowserSelectData
                         End Try
                         Dim item As Object
 
-                        Try
-                            ' An item that is not an element, such as xs:any or a nested group,
-                            ' fails the cast and ends this loop silently, so the remaining
-                            ' siblings are not shown. An exception from the recursive call ends it
-                            ' the same way.
-                            For Each item In oSequence.Items
-                                Dim childElement As XmlSchemaElement = CType(item, XmlSchemaElement)
-                                strToken = strToken & ReadXSDElement(childElement, oTempNode, oK2Object, strTargetNameSpace, strParentType)
-                            Next
-                        Catch ex As Exception
-                        End Try
+                        ' An item that is not an element, such as xs:any or a nested group,
+                        ' is skipped and the remaining siblings are still shown. An exception
+                        ' from the recursive call skips only that child.
+                        For Each item In oSequence.Items
+                            If TypeOf item Is XmlSchemaElement Then
+                                Try
+                                    Dim childElement As XmlSchemaElement = CType(item, XmlSchemaElement)
+                                    strToken = strToken & ReadXSDElement(childElement, oTempNode, oK2Object, strTargetNameSpace, strParentType)
+                                Catch ex As Exception
+                                End Try
+                            End If
+                        Next
                     ElseIf TypeOf oComplexType.Particle Is XmlSchemaChoice Then
                         Dim oChoice As XmlSchemaChoice
                         oChoice = CType(oComplexType.Particle, XmlSchemaChoice)
@@ -684,7 +683,7 @@ Public Class BrowserSelectData
                             For Each item In oChoice.Items
                                 Dim childElement As XmlSchemaElement = CType(item, XmlSchemaElement)
                                 strToken = strToken & ReadXSDElement(childElement, oTempNode, oK2Object, strTargetNameSpace, strParentType)
-                                strToken = strToken & "Element Data Type: " & oElement.SchemaTypeName.Name & vbNewLine
+                                strToken = strToken & "Element Data Type: " & childElement.SchemaTypeName.Name & vbNewLine
                             Next
                         Catch ex As Exception
 
