@@ -146,7 +146,7 @@ Public Class CCodeBuilderObject
 
             'Append code
             If type.ToString.ToLower = "codesnippet" Then
-                retVal.Append(MyBase.Code(TabCount - 1))
+                retVal.Append(MyBase.Code(Math.Max(TabCount - 1, 0)))
             Else
                 retVal.Append(MyBase.Code(TabCount))
             End If
