@@ -224,10 +224,9 @@ Public Class DSHelper
 					'Append to the DataSources node
 					xTopNodes.AppendChild(xNewNode)
 
-					' The new element goes under the document's first node, so the file is
-					' expected to start with its root element rather than a declaration or
-					' comment.
-					doc.FirstChild.AppendChild(xTopNodes)
+					' The new element goes under the document's root element, after any
+					' declaration or comment.
+					doc.DocumentElement.AppendChild(xTopNodes)
 					DoSave = True
 				End If
 			End If
@@ -308,15 +307,18 @@ Public Class DSHelper
 		If sClass = "user" Then
 			If oRoot.Properties.Contains("manager") Then
 				Dim oDir As New DirectoryEntry(FixDomainReference(oRoot.Properties("manager").Item(0).ToString))
+				oRoot.Close()
 				Return oDir
 			End If
 				'Check if the Object is a group/ou
 		ElseIf (sClass = "group") OrElse (sClass = "organizationalunit") Then
 			If oRoot.Properties.Contains("managedBy") Then
 				Dim oDir As New DirectoryEntry(FixDomainReference(oRoot.Properties("managedBy").Item(0).ToString))
+				oRoot.Close()
 				Return oDir
 			End If
 		End If
+		oRoot.Close()
 	End Function
 
        Public Function GetContainersForManager(ByVal psDomainReference As String) As Collection
@@ -449,6 +451,12 @@ Public Class DSHelper
 	Public Function GetGroups() As DataSet
 		' A dotted ADServer becomes a DN here, e.g. "domain1.domain2" turns into
 		' "DC=domain1,DC=domain2".
+		If Me.ADServer.Length = 0 Then
+			Me.ADServer = GetDefaultLDAPDomain()
+		End If
+		If InStr(Me.ADServer.ToUpper, "DC=") > 0 Then
+			Return GetGroups(Me.ADServer, DirectoryServices.SearchScope.Subtree)
+		End If
 		Return GetGroups(GetLDAPDomain.ToString, DirectoryServices.SearchScope.Subtree)
 	End Function
 
@@ -461,7 +469,7 @@ Public Class DSHelper
 		Dim oSearcher As New DirectorySearcher
 		Dim ds As New DataSet
 		'create query
-		oSearcher.SearchRoot = GetDirectoryObject(psDomainReference)
+		oSearcher.SearchRoot = New DirectoryEntry(FixDomainReference(psDomainReference))
 		With Me.ExpBuilder
 			.ExpressionObjects.Clear()
 			.ExpressionObjects.Add(New ExpressionBuilder.Expression("objectCategory", "=", "group"))
@@ -483,6 +491,8 @@ Public Class DSHelper
 				dt.Rows.Add(dr)
 			Next
 		End If
+		src.Dispose()
+		oSearcher.Dispose()
 		Return ds
 	End Function
 
@@ -501,13 +511,16 @@ Public Class DSHelper
 		'oResult is set to the first user object returned
 
 		Try
-			' FindOne returns Nothing when nothing matches, so reading Path throws. The catch
-			' then makes the function return Nothing, as it does for any bind or search error.
+			' FindOne returns Nothing when nothing matches, and the function then returns
+			' Nothing. Bind and search errors are passed on to the caller.
 			oResult = oSearcher.FindOne
+			If oResult Is Nothing Then
+				Return Nothing
+			End If
 			oGroup = New DirectoryEntry(oResult.Path)
 			Return oGroup
 		Catch ex As Exception
-
+			Throw
 		End Try
 	End Function
 
@@ -527,6 +540,11 @@ Public Class DSHelper
 
 	Public Function GetUsersForGroup(ByVal psDomainReference As String, ByVal pSearchScope As DirectoryServices.SearchScope) As Collection
 		Dim retVal As New Collection()
+		Dim sGroupKey As String = psDomainReference.ToUpper
+		If m_GroupPath.Contains(sGroupKey) Then
+			Return retVal
+		End If
+		m_GroupPath.Add(sGroupKey)
 		Try
 			Dim oGroup As New DirectoryEntry(psDomainReference)
 			Dim oProperties As System.DirectoryServices.PropertyCollection = oGroup.Properties
@@ -555,6 +573,8 @@ Public Class DSHelper
 			Return retVal
 		Catch ex As Exception
 			Throw ex
+		Finally
+			m_GroupPath.Remove(sGroupKey)
 		End Try
 	End Function
 
@@ -650,6 +670,7 @@ Public Class DSHelper
 					oDirectoryEntry.RefreshCache()
 					oDirectoryEntry.Close()
 				Next
+				src.Dispose()
 
 				' Results come back as organizational units, then groups, then everything
 				' else, each in search order.
@@ -903,6 +924,7 @@ Public Class DSHelper
 
 	Private mDomainHolder As ArrayList
 	Private m_ExpBuilder As ExpressionBuilder
+	Private m_GroupPath As New ArrayList
 
 #End Region
 
