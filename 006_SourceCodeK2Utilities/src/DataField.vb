@@ -374,7 +374,6 @@ Friend Class SelectData
         strWorkXML += "		</xs:complexType>"
         strWorkXML += "	</xs:element>"
         strWorkXML += "</xs:schema>"
-        strWorkXML += "</DataFields>"
         Return strWorkXML
 
     End Function
@@ -408,7 +407,6 @@ Friend Class SelectData
         strWorkXML += "		</xs:complexType>"
         strWorkXML += "	</xs:element>"
         strWorkXML += "</xs:schema>"
-        strWorkXML += "</DataFields>"
         Console.WriteLine(strWorkXML)
         Return strWorkXML
 
@@ -660,12 +658,13 @@ Friend Class SelectData
                         Debug.Print(ex.Message)
                     End Try
                     Try
-                        ' A non-element item, such as xs:any or a nested group, fails the cast.
-                        ' The exception is only printed, and the rest of this sequence is not
-                        ' added.
+                        ' A non-element item, such as xs:any or a nested group, is passed over
+                        ' and the rest of this sequence is still added.
                         For Each oSchemaObject As System.Xml.Schema.XmlSchemaObject In xss.Items
-                            Dim theElement As System.Xml.Schema.XmlSchemaElement = CType(oSchemaObject, System.Xml.Schema.XmlSchemaElement)
-                            buf += ReadXSDElement(theElement, oNode, oK2Object, strTargetNameSpace, strParentType)
+                            If TypeOf (oSchemaObject) Is System.Xml.Schema.XmlSchemaElement Then
+                                Dim theElement As System.Xml.Schema.XmlSchemaElement = CType(oSchemaObject, System.Xml.Schema.XmlSchemaElement)
+                                buf += ReadXSDElement(theElement, oNode, oK2Object, strTargetNameSpace, strParentType)
+                            End If
                         Next
                     Catch ex As Exception
                         Debug.Print(ex.Message)
