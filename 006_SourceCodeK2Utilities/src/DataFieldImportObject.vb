@@ -175,6 +175,8 @@ Public Class DataFieldImportObject
                                         ' Shows the day, a three-letter month and a four-digit
                                         ' year, then a 12-hour time with seconds and AM/PM.
                                         oItem.SubItems.Add(Format(oDate.Date, "dd MMM yyyy") & " " & Format(oDate, "hh:mm:ss tt"))
+                                    Else
+                                        oItem.SubItems.Add("")
                                     End If
                                 End If
                             Case Else
@@ -452,6 +454,7 @@ Public Class DataFieldImportObject
             End If
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information, "K2.net Studio")
+            Return True
         End Try
     End Function
 
@@ -519,11 +522,12 @@ Public Class DataFieldImportObject
     ''' nothing is left to import, the result is an error.
     ''' </summary>
     Public Function ValidateFieldsToBeImported(ByRef ErrorMessage As String)
+        Dim frmFieldName As NewFieldName = Nothing
         Try
             ErrorMessage = ""
             Dim DFField, XMLField As Object
 
-            Dim frmFieldName As New NewFieldName
+            frmFieldName = New NewFieldName
             DataFieldsToBeImported.Clear()
             XMLFieldsToBeImported.Clear()
             If TempDataFieldstoBeImported.Count > 0 Then
@@ -616,6 +620,8 @@ L2:                         frmFieldName.lblCurrentName.Text = XMLField.value.na
         Catch ex As Exception
             ErrorMessage = ex.Message
             Return False
+        Finally
+            If Not IsNothing(frmFieldName) Then frmFieldName.Dispose()
         End Try
     End Function
 
