@@ -58,13 +58,15 @@ Public Class DataFieldImportSelectProcAct
             ' Cancelling the dialog leaves the earlier selection and SomethingChanged unchanged.
             If ofrm.DialogResult = Windows.Forms.DialogResult.OK Then
                 oNode = ofrm.SelectedNode
-                txtProcess.Text = oNode.Project + "\" + oNode.ProcessFolder + oNode.Process
                 oDataImport.GetImportProcess(oNode.Project, oNode.ProcessFolder, oNode.Process)
+                txtProcess.Text = oNode.Project + "\" + oNode.ProcessFolder + oNode.Process
                 SomethingChanged = True
             End If
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.ApplicationModal + MsgBoxStyle.Information, "K2.net Studio")
+        Finally
+            If Not ofrm Is Nothing Then ofrm.Dispose()
         End Try
     End Sub
 
