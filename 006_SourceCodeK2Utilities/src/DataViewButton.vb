@@ -208,13 +208,13 @@ Public Class DataViewButton
     Private m_ShowActivityDataFields As Boolean = True
     Private m_ShowActivityXMLFields As Boolean = True
     Private m_ShowActivityXMLFieldNamesOnly As Boolean = False
-    Private m_ShowXMLFieldsAttributes As Boolean = True
+    Private m_ShowXMLFieldsAttributes As Boolean = False
     Private m_ShowClientEventURL As Boolean = False
     Private m_ClientEventURLString As String = ""
     Private m_PreviousSelection As String = ""
     Private m_MultipleField As Boolean = True
 
-    Private m_ShowOriginator As Boolean = False
+    Private m_ShowOriginator As Boolean = True
 
     Private m_TextBox As TextBox
     Private m_ComboBox As ComboBox
@@ -452,6 +452,7 @@ Public Class DataViewButton
                 End If
             End If
         End If
+        oBrowser.Dispose()
     End Sub
 
 End Class
