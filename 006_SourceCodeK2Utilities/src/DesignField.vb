@@ -102,7 +102,7 @@ Imports SourceCode.K2Utilities.TemplateFunctions
                     Case FieldHelper.K2FieldType.StringTable
                         'The lXPath already has a value so there's no reason to resolve it again.
                         Dim LookupArray() As String = lXPath.Split("/")
-                        If LookupArray.Length > 1 Then
+                        If LookupArray.Length > 2 Then
                             lDesignValue = GeneralMod.GetStringTableValue(K2Process, LookupArray(1), LookupArray(2))
                         Else
                             Try
