@@ -484,7 +484,7 @@ Public Class DestinationTreeView
                     Select Case blnResult2
                         Case TypeOf nodeTarget.Tag Is DestinationResolver.Destination
                             nodeReturn = nodeTarget.FirstNode
-                        Case nodeTarget.Tag = CONTAINER_PEERS, nodeTarget.Tag = CONTAINER_MANAGER, nodeTarget.Tag = CONTAINER_EXCLUDE, nodeTarget.Tag = CONTAINER_NONE
+                        Case strType = CONTAINER_PEERS, strType = CONTAINER_MANAGER, strType = CONTAINER_EXCLUDE, strType = CONTAINER_NONE
                             nodeReturn = nodeTarget
                         Case Else
                             nodeReturn = nodeTarget.Parent
