@@ -193,6 +193,22 @@ Public Class ExpressionBuilder
 	End Function
 
 	''' <summary>
+	''' True when the opening parenthesis at the start closes at the last character.
+	''' </summary>
+	Private Function OuterParensMatch(ByVal value As String) As Boolean
+		Dim depth As Integer = 0
+		For i As Integer = 0 To value.Length - 1
+			If value(i) = "("c Then
+				depth += 1
+			ElseIf value(i) = ")"c Then
+				depth -= 1
+			End If
+			If depth = 0 Then Return i = value.Length - 1
+		Next
+		Return False
+	End Function
+
+	''' <summary>
 	''' ExpressionObjects must have been read at least once before this call, since that property
 	''' creates the collection used here.
 	''' </summary>
@@ -201,7 +217,7 @@ Public Class ExpressionBuilder
 		If BuildMethod = ExpressionBuildMethodEnum.TSQL Then
 			' Strips doubled outer parentheses one pair at a time, e.g. "((a=1 AND b=2))" becomes
 			' "(a=1 AND b=2)". A single outer pair is kept.
-			While Left(value, 2) = "((" And Right(value, 2) = "))"
+			While Left(value, 2) = "((" AndAlso Right(value, 2) = "))" AndAlso OuterParensMatch(Mid(value, 2, Len(value) - 2))
 				value = Left(value, Len(value) - 1)
 				value = Right(value, Len(value) - 1)
 			End While
@@ -262,13 +278,17 @@ Public Class ExpressionBuilder
 
 		Next
 		If BuildMethod = ExpressionBuildMethodEnum.LDAP Then
-			' A single LDAP term is left as "(x)" with no operator prefix.
-			If lexpressionCount > 1 Then
+			' A single LDAP term, unless negated, is left as "(x)" with no operator prefix.
+			If lexpressionCount > 1 Or boolOp = GetBoolOpText(BoolOpEnum.boNOT) Then
 				scratchSB.Insert(0, "(" & boolOp)
 				scratchSB.Append(")")
 			End If
 		Else
-			scratchSB.Insert(0, "(")
+			If lexpressionCount = 1 And boolOp = GetBoolOpText(BoolOpEnum.boNOT) Then
+				scratchSB.Insert(0, "(" & boolOp & " ")
+			Else
+				scratchSB.Insert(0, "(")
+			End If
 			scratchSB.Append(")")
 		End If
 
