@@ -71,13 +71,14 @@ Public Module GeneralMod
     Function CreateClientEventXML() As String
         Dim strXMLString As String = ""
         strXMLString += "<ClientEvent>"
-        strXMLString += "<ClientEventFunction Execute=' & bClientEventFunction & '/>"
-        strXMLString += "<HTTPFunction Execute=' & bHTTPFunction & '/>"
-        strXMLString += "<MSNFunction Execute=' & bMSNFunction & '/>"
-        strXMLString += "<SMTPFunction Execute=' & bSMTPFunction & '/>"
-        strXMLString += "<OfficeFunction Execute=' & bOfficeFunction & '/>"
-        strXMLString += "<ExchangeFunction Execute=' & bExchangeFunction & '/>"
+        strXMLString += "<ClientEventFunction Execute='" & bClientEventFunction & "'/>"
+        strXMLString += "<HTTPFunction Execute='" & bHTTPFunction & "'/>"
+        strXMLString += "<MSNFunction Execute='" & bMSNFunction & "'/>"
+        strXMLString += "<SMTPFunction Execute='" & bSMTPFunction & "'/>"
+        strXMLString += "<OfficeFunction Execute='" & bOfficeFunction & "'/>"
+        strXMLString += "<ExchangeFunction Execute='" & bExchangeFunction & "'/>"
         strXMLString += "</ClientEvent>"
+        Return strXMLString
     End Function
 
     ''' <summary>
@@ -150,7 +151,7 @@ Public Module GeneralMod
                         i = InStr(i, strIn, "}]") + 1
                     Case vbCrLf
                         If GetK2Str = "" Then
-                            GetK2Str = "System.Environment.NewLine & "
+                            GetK2Str = "System.Environment.NewLine & """
                         Else
                             GetK2Str = GetK2Str & """ & System.Environment.NewLine & """
                         End If
@@ -158,7 +159,10 @@ Public Module GeneralMod
                     Case Else
                         tmp = Left(strChar, 1)
                         ' A quote in the text is doubled, as a VB literal needs.
-                        If tmp = """" Then GetK2Str = GetK2Str & """"
+                        If tmp = """" Then
+                            If GetK2Str = "" Then GetK2Str = Chr(34)
+                            GetK2Str = GetK2Str & """"
+                        End If
                         ' The first literal character opens the quote; later ones append to the
                         ' open literal.
                         If GetK2Str = "" Then
@@ -212,7 +216,7 @@ Public Module GeneralMod
 
     ''' <summary>
     ''' C# form of GetK2Str. Parts are joined with +, and quotes and backslashes are escaped with a
-    ''' backslash. After each placeholder, the parentheses in every +-separated part containing K2.
+    ''' backslash. Within each placeholder, the parentheses in every +-separated part containing K2.
     ''' become square brackets, so K2.StringTable("A") becomes K2.StringTable["A"].
     ''' </summary>
     Function GetK2StrCSharp(ByVal strIn As String, Optional ByVal oProcess As K2Studio.Process = Nothing) As String
@@ -238,14 +242,10 @@ Public Module GeneralMod
                     Case "[{"
                         j = InStr(i, strIn, "}]")
                         strReturn = ""
-                        If GetK2StrCSharp = "" Then
-                            GetK2StrCSharp = Mid(strIn, i + 2, j - i - 2) & " + """
-                        Else
-                            GetK2StrCSharp = GetK2StrCSharp & """ + " & Mid(strIn, i + 2, j - i - 2) & " + """
-                        End If
+                        s = Mid(strIn, i + 2, j - i - 2)
                         ' Each part is trimmed and rejoined with " + ", and the final " + " added
                         ' by the loop is cut off.
-                        strArray = GetK2StrCSharp.Split(New [Char]() {Chr(43)})
+                        strArray = s.Split(New [Char]() {Chr(43)})
 
 
                         If strArray.Length > 0 Then
@@ -256,13 +256,18 @@ Public Module GeneralMod
                                 End If
                                 strReturn += strArray.GetValue(ii).ToString().Trim & " + "
                             Next
-                            GetK2StrCSharp = Left(strReturn, strReturn.Length - 3)
+                            s = Left(strReturn, strReturn.Length - 3)
+                        End If
+                        If GetK2StrCSharp = "" Then
+                            GetK2StrCSharp = s & " + """
+                        Else
+                            GetK2StrCSharp = GetK2StrCSharp & """ + " & s & " + """
                         End If
 
                         i = InStr(i, strIn, "}]") + 1
                     Case vbCrLf
                         If GetK2StrCSharp = "" Then
-                            GetK2StrCSharp = "System.Environment.NewLine + "
+                            GetK2StrCSharp = "System.Environment.NewLine + """
                         Else
                             GetK2StrCSharp = GetK2StrCSharp & """ + System.Environment.NewLine + """
                         End If
@@ -405,7 +410,7 @@ Public Module GeneralMod
             ' Resolve K2 Standard Fields
 
             ' Get all spparate segments seperated by &
-            a1 = strK2Field.Split(New [Char]() {Chr(38)})
+            a1 = SplitOutsideQuotes(strK2Field, Chr(38))
             ' With several &-separated parts, every line, the first included, appends to the
             ' variable, so it keeps the value it held before. Dropping the last two characters of
             ' the assignment head and trimming gives the variable name: "s = " yields s, so lines
@@ -509,6 +514,24 @@ Public Module GeneralMod
         GenerateXMLCodeVB = code
         code = Nothing
         c = Nothing
+    End Function
+
+    Private Function SplitOutsideQuotes(ByVal strIn As String, ByVal chSep As Char) As String()
+        Dim alParts As New ArrayList
+        Dim bInQuote As Boolean = False
+        Dim iStart As Integer = 0
+        Dim ix As Integer
+
+        For ix = 0 To strIn.Length - 1
+            If strIn.Chars(ix) = Chr(34) Then
+                bInQuote = Not bInQuote
+            ElseIf strIn.Chars(ix) = chSep AndAlso Not bInQuote Then
+                alParts.Add(strIn.Substring(iStart, ix - iStart))
+                iStart = ix + 1
+            End If
+        Next
+        alParts.Add(strIn.Substring(iStart))
+        Return CType(alParts.ToArray(GetType(String)), String())
     End Function
 
     ''' <summary>
@@ -975,13 +998,10 @@ Public Module GeneralMod
                                     If Not IsNothing(xmlNodeAttribute) Then
                                         If xmlNodeAttribute.Value = ProcessWizardKey.Trim Then
                                             Return (xmlProcessDataNode.InnerXml)
-                                        Else
-                                            Return ""
                                         End If
-                                    Else
-                                        Return ""
                                     End If
                                 Next
+                                Return ""
                             Else
                                 Return ""
                             End If
@@ -1755,7 +1775,7 @@ Public Module GeneralMod
 
         If (AssignItem.Length <= 2) Then
             Value = Display
-        ElseIf (AssignItem.Substring(0, 2) = "[{" AndAlso AssignItem.Substring(2, 14).ToUpper <> "K2.StringTable".ToUpper) Then
+        ElseIf (AssignItem.Substring(0, 2) = "[{" AndAlso Mid(AssignItem, 3, 14).ToUpper <> "K2.StringTable".ToUpper) Then
             Value = Display
         Else
             Try
