@@ -74,6 +74,10 @@ Public Class WebReference
 
         Catch ex As Exception
             MsgBox("The .NET SDK is not installed on this machine, you will not be able to add Com or Web References to this project", 64, "K2.net Studio")
+        Finally
+            If Not tlbimppath Is Nothing Then
+                tlbimppath.Close()
+            End If
         End Try
 
     End Sub
@@ -87,6 +91,8 @@ Public Class WebReference
         strTempProjectsDirectory = strProjectDir + "\Temp"
 
         strPURL = strURL
+        strPFilePath = ""
+        strPName = ""
         ' The output path is quoted so that a project folder with spaces stays one argument.
         strTemp = strTemp + ("""" & strTempProjectsDirectory & """")
 
@@ -112,7 +118,7 @@ Public Class WebReference
         End Try
         '~End of cleaning out temp directory
 
-        If SDKBinFolder = "bin" Then
+        If SDKBinFolder = "bin" Or SDKBinFolder = "" Then
             MsgBox("The .NET SDK is not installed on this machine, you will not be able to add Com or Web References to this project", 64, "K2.net Studio")
             Exit Sub
         End If
@@ -244,17 +250,19 @@ Public Class WebReference
                 'Deleted Temp Directory
                 Try
                     oDirectoryInfo = New DirectoryInfo(strTempProjectsDirectory)
-                    ' Only top-level files are removed, and the Lib subfolder is kept.
+                    ' Only top-level files other than WSDL files are removed, and the Lib subfolder is kept.
                     For Each oFileInfo In oDirectoryInfo.GetFiles("*.*")
                         Try
-                            oFileInfo.Delete()
+                            If String.Compare(oFileInfo.Extension, ".wsdl", True) <> 0 Then
+                                oFileInfo.Delete()
+                            End If
                         Catch
                         End Try
                     Next
                 Catch x As Exception
                     MsgBox(x.Message, 64, "K2.net Studio")
                 End Try
-                ' The outputs are set only after the DLL exists and Temp has been emptied.
+                ' The outputs are set only after the DLL exists and Temp has been cleaned.
                 strPFilePath = strTempWebProxyDirectory
                 strPName = strDLLName
             Else
