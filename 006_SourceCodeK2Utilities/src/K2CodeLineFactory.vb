@@ -48,9 +48,11 @@ Public Class K2CodeLineFactory
                 NewArr.Add(VarValue.Substring(0, PosVal))
                 VarValue = VarValue.Substring(PosVal)
             End If
-            ' A token always starts at index 0 here and runs through its closing "}]" inclusive.
+            ' A token always starts at index 0 here and runs through its closing "}]" inclusive,
+            ' or to the end of the string when no closing "}]" follows.
             If PosVal = 0 Then
                 iVal = VarValue.IndexOf("}]")
+                If iVal < 0 Then iVal = VarValue.Length - 2
                 NewArr.Add(VarValue.Substring(0, iVal + 2))
                 VarValue = VarValue.Substring(iVal + 2)
             End If
