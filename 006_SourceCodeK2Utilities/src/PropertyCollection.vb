@@ -43,12 +43,14 @@ Public Class PropertyCollection
 	''' caller.
 	''' </summary>
 	Public Sub Add(ByVal name As String, ByVal value As Object)
+		Dim added As Boolean = False
 		Try
 			Dictionary.Add(CType(name, Object), CType(value, Object))
+			added = True
 			PropertyNamesList.Add(name)
 		Catch
 			Try
-				PropertyNamesList.Add(name)
+				If added Then PropertyNamesList.Add(name)
 			Catch
 			End Try
 			Throw
