@@ -38,7 +38,19 @@ Public Class QueueBrowser
 	End Sub
 
 	Public Sub RefreshTree()
+		Me.Nodes.Clear()
 		Me.Nodes.AddRange(CType(CreateQueue(), TreeNode()))
+		For Each root As TreeNode In Me.Nodes
+			For Each de As DictionaryEntry In CType(root.Tag, QueueBrowserItems)
+				Dim itm As QueueBrowserItem = CType(de.Value, QueueBrowserItem)
+				Dim child As TreeNode = root.Nodes.Add(itm.Name)
+				Dim idx As Integer = Array.IndexOf(New String() {"user", "group", "organizationalunit"}, itm.Type.ToLower)
+				If (idx < 0) Then idx = 0
+				child.Tag = itm
+				child.ImageIndex = idx
+				child.SelectedImageIndex = idx
+			Next
+		Next
 	End Sub
 
 	Public Sub RefreshTree(ByVal XML As String)
