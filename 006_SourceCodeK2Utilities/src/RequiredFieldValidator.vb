@@ -166,10 +166,11 @@ Public Class RequiredFieldValidator
             If Not (ToolTipString.Length = 0) Then
                 'There are problems with this entry
                 draw(ctrl, False)
+                Dim PreviousTip As String = ttip.GetToolTip(ctrl)
                 ttip.SetToolTip(ctrl, ToolTipString)
                 ' This runs on every key release, every text change and every parent repaint of a
-                ' Required field, so the box opens again each time while the entry stays invalid.
-                If Not (prop.ShowMessageBox = False) Then
+                ' Required field, so the box opens only when the message differs from the one shown.
+                If Not (prop.ShowMessageBox = False) AndAlso Not (PreviousTip = ToolTipString) Then
                     MessageBox.Show(ToolTipString, "Validation", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 End If
             Else
@@ -203,6 +204,8 @@ Public Class RequiredFieldValidator
                 p = New Pen(Color.Red, 2.0!)
                 g.DrawLine(p, c.Location.X, c.Location.Y + c.Size.Height, c.Location.X + c.Size.Width, c.Location.Y + c.Size.Height)
             End If
+            p.Dispose()
+            g.Dispose()
         Catch ex As Exception
 
         End Try
@@ -284,10 +287,10 @@ Public Class RequiredFieldValidator
     End Function
 
 #Region "Message Box"
-    Public Function SetMessageBox(ByVal ctrl As Control, ByVal value As Boolean) As Boolean
-        If GetAddControl(ctrl, False) Is Nothing Then Exit Function
+    Public Sub SetMessageBox(ByVal ctrl As Control, ByVal value As Boolean)
+        If GetAddControl(ctrl, False) Is Nothing Then Exit Sub
         GetAddControl(ctrl, False).ShowMessageBox = value
-    End Function
+    End Sub
     ''' <summary>
     ''' Unlike the other getters, this one registers the control, because it goes through
     ''' GetAddControl.
@@ -304,17 +307,17 @@ Public Class RequiredFieldValidator
     ''' returned before any other check, so the control stays marked while it is enabled and
     ''' visible.
     ''' </summary>
-    Public Function SetCustomMessage(ByVal ctrl As Control, ByVal value As String) As String
+    Public Sub SetCustomMessage(ByVal ctrl As Control, ByVal value As String)
         If (value Is Nothing) Then
             value = String.Empty
         End If
         If (Not (value = String.Empty)) Then
-            If GetAddControl(ctrl, True) Is Nothing Then Exit Function
+            If GetAddControl(ctrl, True) Is Nothing Then Exit Sub
             GetAddControl(ctrl, True).CustomMessage = value
             HookControl(ctrl)
             Me.draw(ctrl, False)
         End If
-    End Function
+    End Sub
 #End Region
 
     ''' <summary>
@@ -489,7 +492,7 @@ Public Class RequiredFieldValidator
 
     ''' <summary>
     ''' Returns the control's settings, creating and storing defaults on first use. A control with
-    ''' no parent at that moment never gets its parent's Paint hooked here.
+    ''' no parent at that moment gets its parent's Paint hooked once it is added to one.
     ''' </summary>
     Private Function GetAddControl(ByVal ctrl As Control, ByVal ShouldAdd As Boolean) As ControlValidatorProvidedProperties
         If TypeOf ctrl.Parent Is System.Windows.Forms.Form Then myForm = CType(ctrl.Parent, System.Windows.Forms.Form)
@@ -499,6 +502,7 @@ Public Class RequiredFieldValidator
             Dim cp As ControlValidatorProvidedProperties = New ControlValidatorProvidedProperties
 
             htProvidedProperties.Add(ctrl, cp)
+            If ctrl.Parent Is Nothing Then AddHandler ctrl.ParentChanged, New EventHandler(AddressOf Me.ParentChangedHandler)
             If (Not (ctrl.Parent Is Nothing) AndAlso Not (htParentProperties.Contains(ctrl.Parent))) Then
                 Dim parent As Control = ctrl.Parent
                 RemoveHandler parent.Paint, New PaintEventHandler(AddressOf Me.FormPaintHandler)
@@ -509,24 +513,33 @@ Public Class RequiredFieldValidator
         End If
     End Function
 
+    Private Sub ParentChangedHandler(ByVal sender As Object, ByVal e As EventArgs)
+        Dim parent As Control = CType(sender, Control).Parent
+        If (Not (parent Is Nothing) AndAlso Not (htParentProperties.Contains(parent))) Then
+            AddHandler parent.Paint, New PaintEventHandler(AddressOf FormPaintHandler)
+            htParentProperties.Add(parent, htProvidedProperties(sender))
+        End If
+    End Sub
+
 #End Region
 
 #Region "getInvalidMessages"
     ''' <summary>
-    ''' Messages come back ordered by TabIndex. SortedList.Add throws ArgumentException on a
-    ''' duplicate key. Two invalid controls sharing a TabIndex, as controls in different containers
-    ''' can, therefore make this property throw.
+    ''' Messages come back ordered by TabIndex. Two invalid controls sharing a TabIndex, as controls
+    ''' in different containers can, keep the order in which they are enumerated.
     ''' </summary>
     <Browsable(False)> _
     Public ReadOnly Property InvalidMessages() As ArrayList
         Get
             Dim slist As New SortedList
+            Dim n As Long = 0
             For Each entry As Control In htProvidedProperties.Keys
                 Dim ToolTipString As String = GetErrorMessage(entry)
                 If Not (ToolTipString = String.Empty) Then
                     'There are problems with this entry
-                    slist.Add(entry.TabIndex, ToolTipString)
+                    slist.Add(CLng(entry.TabIndex) * htProvidedProperties.Count + n, ToolTipString)
                 End If
+                n += 1
             Next
             Dim List As New ArrayList
             For Each entry As Object In slist.Values
