@@ -139,17 +139,20 @@ Public Class StringTableFieldDetails
                             End Try
 
                         Else
+                            Dim oExistingEntry As K2Studio.StringTableEntry = Nothing
                             Try
-                                ' Servers with no entry under the original name are skipped, and
-                                ' errors for a single server are ignored.
-                                If Not IsNothing(oStringTable.Item(CurrentName.Trim)) Then
-                                    oStringTableEntry = oStringTable.Item(CurrentName.Trim)
-                                    oStringTableEntry.Name = txtValue.Text.Trim
-                                    oStringTableEntry.Value = txtReplaceWith.Text.Trim
-                                End If
+                                ' Servers with no entry under the original name are skipped.
+                                ' Failures while renaming or updating go to the outer handler.
+                                oExistingEntry = oStringTable.Item(CurrentName.Trim)
 
                             Catch ex As Exception
                             End Try
+
+                            If Not IsNothing(oExistingEntry) Then
+                                oStringTableEntry = oExistingEntry
+                                oStringTableEntry.Name = txtValue.Text.Trim
+                                oStringTableEntry.Value = txtReplaceWith.Text.Trim
+                            End If
                         End If
                     Next
                 Else
