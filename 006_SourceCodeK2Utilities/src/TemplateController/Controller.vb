@@ -261,10 +261,16 @@ Namespace TemplateController
                         m_ContainerForm.Close()
                         Exit Function
                     Catch ex As Exception
+                        m_FinishButtonClicked = False
                         MsgBox(ex.Message, MsgBoxStyle.Information + MsgBoxStyle.OKOnly, "K2.net Studio")
                     End Try
                 Else
-                    RaiseEvent ClickNext(PreviousIndex)
+                    Try
+                        RaiseEvent ClickNext(PreviousIndex)
+                    Catch
+                        m_CurrentIndex = PreviousIndex
+                        Throw
+                    End Try
                 End If
 
                 SkipMe = True
@@ -277,7 +283,16 @@ Namespace TemplateController
                     If itm.SkipMe Then
                         m_CurrentIndex += 1
                         If m_CurrentIndex >= m_TemplateItems.Count Then
-                            m_CurrentIndex = m_TemplateItems.Count - 1
+                            m_CurrentIndex = PreviousIndex
+                            m_FinishButtonClicked = True
+                            Try
+                                RaiseEvent ClickFinish()
+                                m_ContainerForm.Close()
+                                Exit Function
+                            Catch ex As Exception
+                                m_FinishButtonClicked = False
+                                MsgBox(ex.Message, MsgBoxStyle.Information + MsgBoxStyle.OKOnly, "K2.net Studio")
+                            End Try
                             SkipMe = False
                         End If
                     Else
@@ -304,6 +319,7 @@ Namespace TemplateController
 
                 Exit Try
             Catch ex As Exception
+                MsgBox(ex.Message)
             Finally
                 NextButton.Enabled = True
                 m_ContainerForm.Cursor = Cursors.Default
