@@ -123,7 +123,7 @@ Public Class FieldHelper
 
                     aType.FieldName = sTmp.Split("/")(0)
 
-                    If sTmp.IndexOf("@") > 0 Then
+                    If sTmp.Substring(sTmp.LastIndexOf("/") + 1).StartsWith("@") Then
                         ' The + 2 skips "/@" so only the attribute name is kept. The attribute is
                         ' taken as the last segment, and the next line cuts it off the path.
                         aType.Attribute = sTmp.Substring(sTmp.LastIndexOf("/") + 2)
@@ -253,6 +253,11 @@ Public Class FieldHelper
             End If
             Return sb.ToString
         End If
+
+        If FieldTypeDef.FieldType = K2FieldType.Folio Then
+            sb.Append("K2.ProcessInstance.Folio = " & Value)
+        End If
+        Return sb.ToString
     End Function
 
     ''' <summary>
@@ -357,6 +362,11 @@ Public Class FieldHelper
             End If
             Return sb.ToString
         End If
+
+        If FieldTypeDef.FieldType = K2FieldType.Folio Then
+            sb.Append("K2.ProcessInstance.Folio = " & Value & ";")
+        End If
+        Return sb.ToString
     End Function
 
     ''' <summary>
