@@ -190,6 +190,7 @@ Public Class XMLFieldDetails
                 chkHiddenField.Checked = oXMLField.Hidden
                 chkDataOnDemand.Checked = oXMLField.OnDemand
                 txtXSLTDefinition.Text = oXMLField.Xsl.Trim
+                txtMetaData.Text = oXMLField.MetaData
                 ' An empty file path is passed because the schema comes from the stored field, not
                 ' from a file.
                 oXMLObject.LoadXSDTree(txtSchema.Text, DataTree, "")
@@ -760,11 +761,18 @@ Public Class XMLFieldDetails
                                 nSource = oDataObject.GetData(GetType(TreeNode))
                                 ' The dragged node is cloned with its subtree and attached under
                                 ' the target, and only then is the original removed, so the moved
-                                ' branch keeps its children and tags.
-                                nCopy = nSource.Clone
-                                oNode.Nodes.Add(nCopy)
-                                DataTree.Nodes.Remove(nSource)
-                                oNode.Expand()
+                                ' branch keeps its children and tags. A drop onto the dragged node
+                                ' or one of its descendants is ignored.
+                                Dim nWalk As TreeNode = oNode
+                                Do While Not IsNothing(nWalk) AndAlso Not nWalk Is nSource
+                                    nWalk = nWalk.Parent
+                                Loop
+                                If IsNothing(nWalk) Then
+                                    nCopy = nSource.Clone
+                                    oNode.Nodes.Add(nCopy)
+                                    DataTree.Nodes.Remove(nSource)
+                                    oNode.Expand()
+                                End If
                             End If
                         End If
                     End If
