@@ -141,6 +141,7 @@ Public Class XMLHelper
 
           xe = xd.CreateNode(XmlNodeType.Element, m.Name, "")
           Dim v As Object = CallByName(o, m.Name, CallType.Get)
+          If v Is Nothing Then Continue For
 
           If InternalObjectsToHandle.Contains(v.GetType) Then
 
