@@ -250,7 +250,7 @@ Public Class XMLObject
 
         Next
 
-        ' Top-level elements are written directly under xs:schema, with minOccurs 0 on leaves, and
+        ' Top-level elements are written directly under xs:schema, and
         ' root-level attributes follow as global attribute declarations. When there are only
         ' attributes, they are wrapped in a complexType instead.
         If oElementCollection.Count > 0 Then
@@ -262,7 +262,7 @@ Public Class XMLObject
                         sbXSDString.Append(Space(1))
                         ' GetDataString maps user-defined types to "string", so a leaf typed with
                         ' a named type is written back as xs:string.
-                        sbXSDString.Append("<xs:element name=""" & oXMLObject.Node.Text & """ type=""xs:" & GetDataString((DataTypeEnum), strUserDataType) & """ minOccurs=""0""/>" & vbNewLine)
+                        sbXSDString.Append("<xs:element name=""" & oXMLObject.Node.Text & """ type=""xs:" & GetDataString((DataTypeEnum), strUserDataType) & """/>" & vbNewLine)
                     Else
                         sbXSDString.Append(Space(1))
                         sbXSDString.Append("<xs:element name=""" & oXMLObject.Node.Text & """>" & vbNewLine)
@@ -424,8 +424,8 @@ Public Class XMLObject
         ' name after the last backslash and looked for in the folder of FilePath; if it is not
         ' there, the user may browse for it. Each loaded schema's text is added to
         ' IncludesCollection, and its own imports and includes are followed, still relative to the
-        ' first file's folder. Any exception ends this entry silently and keeps what was already
-        ' added.
+        ' first file's folder. A text already in the collection is not followed again. Any
+        ' exception is shown in a message box, ends this entry and keeps what was already added.
         Try
             Dim oLoadFileDialog As New System.Windows.Forms.OpenFileDialog
             Dim oIncludeSchemaObject As XmlSchemaObject
@@ -443,9 +443,8 @@ Public Class XMLObject
                     RootPath = FilePath.Substring(0, FilePath.LastIndexOf("\"))
                 End If
 
-                ' An import without schemaLocation has Nothing here, which throws and skips the
-                ' entry.
-                If oImportObject.SchemaLocation.Trim.Length > 0 Then
+                ' An import without schemaLocation has Nothing here and is skipped.
+                If Not oImportObject.SchemaLocation Is Nothing AndAlso oImportObject.SchemaLocation.Trim.Length > 0 Then
                     If InStr(oImportObject.SchemaLocation, "\") > 0 Then
                         ImportsFileName = oImportObject.SchemaLocation.Substring(oImportObject.SchemaLocation.LastIndexOf("\") + 1)
                     Else
@@ -463,6 +462,7 @@ Public Class XMLObject
                     ' DetermineXSDString also sets the schema and metadata properties of this
                     ' instance. After imports are followed, those properties hold the last file
                     ' loaded, not the main one.
+                    If Me.IncludesCollection.Contains(NewXSDString) Then Exit Function
                     Me.IncludesCollection.Add(NewXSDString)
                     xsdStringReader = New System.IO.StringReader(NewXSDString)
                     oXmlSchema = XmlSchema.Read(xsdStringReader, Nothing)
@@ -479,6 +479,7 @@ Public Class XMLObject
                             oLoadFileDialog.Filter = "XML, XSD files|*.xml;*.xsd;"
                             If oLoadFileDialog.ShowDialog = System.Windows.Forms.DialogResult.OK And Trim(oLoadFileDialog.FileName) <> "" Then
                                 NewXSDString = DetermineXSDString(oLoadFileDialog.FileName)
+                                If Me.IncludesCollection.Contains(NewXSDString) Then Exit Function
                                 Me.IncludesCollection.Add(NewXSDString)
                                 xsdStringReader = New System.IO.StringReader(NewXSDString)
                                 oXmlSchema = XmlSchema.Read(xsdStringReader, Nothing)
@@ -516,6 +517,7 @@ Public Class XMLObject
                 If System.IO.File.Exists(RootPath & "\" & ImportsFileName) = True Then
                     ' Load the new XSD file to string and convert into a schema
                     NewXSDString = DetermineXSDString(RootPath & "\" & ImportsFileName)
+                    If Me.IncludesCollection.Contains(NewXSDString) Then Exit Function
                     Me.IncludesCollection.Add(NewXSDString)
                     xsdStringReader = New System.IO.StringReader(NewXSDString)
                     oXmlSchema = XmlSchema.Read(xsdStringReader, Nothing)
@@ -528,6 +530,7 @@ Public Class XMLObject
                             oLoadFileDialog.Filter = "XML, XSD files|*.xml;*.xsd;"
                             If oLoadFileDialog.ShowDialog = System.Windows.Forms.DialogResult.OK And Trim(oLoadFileDialog.FileName) <> "" Then
                                 NewXSDString = DetermineXSDString(oLoadFileDialog.FileName)
+                                If Me.IncludesCollection.Contains(NewXSDString) Then Exit Function
                                 Me.IncludesCollection.Add(NewXSDString)
                                 xsdStringReader = New System.IO.StringReader(NewXSDString)
                                 oXmlSchema = XmlSchema.Read(xsdStringReader, Nothing)
@@ -544,7 +547,7 @@ Public Class XMLObject
             End If
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Information, "K2.net Studio")
         End Try
     End Function
 
@@ -629,9 +632,9 @@ Public Class XMLObject
     End Function
 
     ''' <summary>
-    ''' Adds the elements of a fragment schema under an existing node without clearing it. It also
-    ''' replaces XSDString and, when the fragment has an xs:element, strSchemaHeader. Later
-    ''' GetComplexType lookups and BuildXSDSchema therefore work from this fragment.
+    ''' Adds the elements of a fragment schema under an existing node without clearing it. While the
+    ''' fragment is read it replaces XSDString and, when the fragment has an xs:element,
+    ''' strSchemaHeader, and both are restored afterwards, so later lookups keep the earlier schema.
     ''' </summary>
     Function LoadXSDTree(ByVal lXSDString As String, ByVal oTreeNode As System.Windows.Forms.TreeNode)
         Dim sbOutput As New System.Text.StringBuilder
@@ -646,6 +649,8 @@ Public Class XMLObject
         xsdStringReader = New System.IO.StringReader(lXSDString)
         xSchema = XmlSchema.Read(xsdStringReader, Nothing)
 
+        Dim strSavedHeader As String = strSchemaHeader
+        Dim strSavedXSDString As String = XSDString
         If InStr(lXSDString, "<xs:element") > 0 Then
             strSchemaHeader = Left(lXSDString, InStr(lXSDString, "<xs:element") - 1)
         End If
@@ -679,6 +684,8 @@ Public Class XMLObject
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information, "K2.net Studio")
         End Try
+        strSchemaHeader = strSavedHeader
+        XSDString = strSavedXSDString
         sbOutput = Nothing
         xsdStringReader = Nothing
         xsdStringReader = Nothing
@@ -726,8 +733,8 @@ Public Class XMLObject
             oSchemaComplexType = CType(oElement, XmlSchemaComplexType)
 
             Try
-                ' A complex type with no particle is read only for the attributes of a
-                ' complexContent extension. The base type's content is not followed, and a
+                ' With no particle and complexContent, only the attributes of the extension are
+                ' read. The base type's content is not followed, and a
                 ' restriction fails the cast and goes to the message box.
                 If oSchemaComplexType.Particle Is Nothing Then
 
@@ -736,8 +743,8 @@ Public Class XMLObject
                         oComplexContentExtension = CType(oComplexContentElement.Content, XmlSchemaComplexContentExtension)
 
                         If oComplexContentExtension.Attributes.Count > 0 Then
-                            oXMLAttribute = New XMLObject
                             For Each oAttribute In oComplexContentExtension.Attributes
+                                oXMLAttribute = New XMLObject
                                 If Not IsNothing(oAttribute.Name) Then
                                     oOtherFileNode = oTreeNode.Nodes.Add(oAttribute.Name)
                                     oOtherFileNode.ImageIndex = 3
@@ -798,6 +805,24 @@ Public Class XMLObject
                         End If
                     Next
                 End If
+
+                ' The type's own attributes follow its elements.
+                For Each oXSDSchemaType In oSchemaComplexType.Attributes
+                    oXMLAttribute = New XMLObject
+                    oAttribute = CType(oXSDSchemaType, XmlSchemaAttribute)
+                    If Not IsNothing(oAttribute.Name) Then
+                        strImportNodeName = oAttribute.Name
+                    Else
+                        strImportNodeName = oAttribute.RefName.Name
+                    End If
+                    oOtherFileNode = oTreeNode.Nodes.Add(strImportNodeName)
+                    oOtherFileNode.ImageIndex = 3
+                    oXMLAttribute.DataType = GetDataEnum(oAttribute.SchemaTypeName.Name)
+                    oXMLAttribute.SchemaType = SchemaTypeEnum.dAttribute
+                    oXMLAttribute.UserDataType = ""
+                    oXMLAttribute.ExtendedXPath = CreateExtendedXPath(oTreeNode, strImportNodeName, RootNameSpaceURI)
+                    oOtherFileNode.Tag = oXMLAttribute
+                Next
 
             Catch ex As Exception
                 MsgBox(ex.Message, MsgBoxStyle.Information, "K2.net Studio")
@@ -927,7 +952,7 @@ Public Class XMLObject
                                         oXMLSimpleAttribute.DataType = GetDataEnum(oSimpleTypeSchemaAttribute.SchemaTypeName.Name)
                                         oXMLSimpleAttribute.SchemaType = SchemaTypeEnum.dAttribute
                                         oXMLSimpleAttribute.UserDataType = ""
-                                        oXMLSimpleAttribute.ExtendedXPath = CreateExtendedXPath(oTreeNode, oSimpleTypeSchemaAttribute.Name, RootNameSpaceURI)
+                                        oXMLSimpleAttribute.ExtendedXPath = CreateExtendedXPath(oTreeNode, strSimpleAttributeNodeName, RootNameSpaceURI)
                                         oOtherFileNode2.Tag = oXMLSimpleAttribute
                                     End If
                                 End If
@@ -938,6 +963,7 @@ Public Class XMLObject
                         End Try
 
                     Catch ex As Exception
+                        MsgBox(ex.Message, MsgBoxStyle.Information, "K2.net Studio")
                     End Try
 
                 ElseIf TypeOf oSchemaComplexType.ContentModel Is XmlSchemaSimpleContent Then
@@ -946,8 +972,8 @@ Public Class XMLObject
                         oSimpleContentExtension = CType(oXSDSimpleContent.Content, XmlSchemaSimpleContentExtension)
 
                         If oSimpleContentExtension.Attributes.Count > 0 Then
-                            oXMLSimpleAttribute = New XMLObject
                             For Each oSimpleTypeSchemaAttribute In oSimpleContentExtension.Attributes
+                                oXMLSimpleAttribute = New XMLObject
                                 If Not IsNothing(oSimpleTypeSchemaAttribute.Name) Then
                                     oOtherFileNode = oTreeNode.Nodes.Add(oSimpleTypeSchemaAttribute.Name)
                                     oOtherFileNode.ImageIndex = 3
@@ -964,7 +990,7 @@ Public Class XMLObject
                                         oXMLSimpleAttribute.DataType = GetDataEnum(oSimpleTypeSchemaAttribute.SchemaTypeName.Name)
                                         oXMLSimpleAttribute.SchemaType = SchemaTypeEnum.dAttribute
                                         oXMLSimpleAttribute.UserDataType = ""
-                                        oXMLSimpleAttribute.ExtendedXPath = CreateExtendedXPath(oTreeNode, oSimpleTypeSchemaAttribute.Name, RootNameSpaceURI)
+                                        oXMLSimpleAttribute.ExtendedXPath = CreateExtendedXPath(oTreeNode, strImportNodeName, RootNameSpaceURI)
                                         oOtherFileNode.Tag = oXMLSimpleAttribute
                                     End If
                                 End If
@@ -1147,18 +1173,18 @@ LoadComplexIncludes:
     Private Function GetDataEnum(ByVal strDataType As String) As DataTypeEnum
 
         ' Matching is case-insensitive. An empty name, as for elements with an inline type, counts
-        ' as string. Every other name, including built-ins such as int or float, counts as user
-        ' defined, which makes callers look for a complex type of that name.
+        ' as string. Every other name counts as user defined, which makes callers look for a
+        ' complex type of that name.
         Select Case strDataType.ToLower
             Case "boolean"
                 Return DataTypeEnum.dBoolean
             Case "date", "datetime", "time"
                 Return DataTypeEnum.dDate
-            Case "double"
+            Case "double", "float"
                 Return DataTypeEnum.dDouble
             Case "decimal"
                 Return DataTypeEnum.dDecimal
-            Case "integer", "unsignedshort", "byte"
+            Case "integer", "unsignedshort", "byte", "int", "short", "unsignedbyte", "unsignedint", "unsignedlong", "nonnegativeinteger", "positiveinteger", "negativeinteger", "nonpositiveinteger"
                 Return DataTypeEnum.dInteger
             Case "long"
                 Return DataTypeEnum.dLong
@@ -1338,7 +1364,7 @@ LoadComplexIncludes:
         Else
             If oNameSpaceHolder.Count > 0 Then
                 Dim xOBJNameSpace As NameSpacePrefix = oNameSpaceHolder(0)
-                If Not xOBJNameSpace Is Nothing Then
+                If Not xOBJNameSpace Is Nothing AndAlso xOBJNameSpace.Prefix.Length > 0 Then
                     Return xOBJNameSpace.Prefix & ":" & FieldName
                 Else
                     Return FieldName
