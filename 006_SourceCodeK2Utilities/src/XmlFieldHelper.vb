@@ -12,7 +12,7 @@ Public Module XMLFieldMod
         Dim sRetVal As String = ""
 
         For Each oXmlNode In oXmlNodeList
-            If CStr(oXmlNode.Attributes(AttributeName).Value).ToUpper = AttributeValue.ToUpper Then
+            If oXmlNode.Attributes IsNot Nothing AndAlso oXmlNode.Attributes(AttributeName) IsNot Nothing AndAlso CStr(oXmlNode.Attributes(AttributeName).Value).ToUpper = AttributeValue.ToUpper Then
                 sRetVal = oXmlNode.InnerText
                 Exit For
             End If
