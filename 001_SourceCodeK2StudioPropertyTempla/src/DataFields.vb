@@ -32,8 +32,9 @@ Public Class DataFields
             iItems = CType(m_data, K2Studio.IDataFields).Count
             For i = 0 To (CType(m_data, K2Studio.IDataFields).Count - 1)
                 QRule = False
-                ' QRule is reset for each row and set only when fetching the item throws while
-                ' oDataField is still Nothing; such a row is skipped.
+                oDataField = Nothing
+                ' QRule is reset for each row and set when fetching the item throws; such a row is
+                ' skipped.
                 Try
                     oDataField = CType(m_data, K2Studio.IDataFields).Item(i)
                 Catch ex As Exception
@@ -114,9 +115,9 @@ Public Class DataFields
 
             Next
         Catch ex As Exception
-            ' Any failure here stops loading the remaining rows, and the page still reports
-            ' success.
+            ' Any failure here stops loading the remaining rows, and the page reports failure.
             MsgBox(ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "K2.net Studio")
+            Return False
         End Try
 
         Return True

@@ -28,6 +28,7 @@ Public Class GotoEscalation
 
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information + MsgBoxStyle.OKOnly, "K2.net Studio")
+            Return False
         End Try
         Return True
     End Function

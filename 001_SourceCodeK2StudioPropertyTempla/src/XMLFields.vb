@@ -63,9 +63,8 @@ Public Class XMLFields
             Next
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information, "K2.net Studio")
+            Return False
         End Try
-        ' Returns True even when loading fails. Errors only reach the user through the message
-        ' box.
         Return True
     End Function
 
