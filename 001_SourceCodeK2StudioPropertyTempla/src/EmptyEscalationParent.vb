@@ -65,7 +65,7 @@ Public Class EmptyEscalationParent
     End Sub
 
     ''' <summary>
-    ''' Errors during saving are shown but do not stop the dialog from closing with OK.
+    ''' Errors during saving go back to the wizard, which shows them and stays open.
     ''' </summary>
     Private Sub oController_ClickFinish() Handles oController.ClickFinish
         Try
@@ -74,7 +74,7 @@ Public Class EmptyEscalationParent
             oEscalation.Name = oWelcome.txtEscalationName.Text.Trim
             oEscalation.Description = oWelcome.txtEscalationDescription.Text.Trim
         Catch ex As Exception
-            MsgBox(ex.Message, MsgBoxStyle.Information + MsgBoxStyle.OKOnly, "K2.net Studio")
+            Throw
         End Try
 
         Me.DialogResult = Windows.Forms.DialogResult.OK

@@ -77,7 +77,7 @@ Public Class GotoEscalationParent
     End Sub
 
     ''' <summary>
-    ''' Errors during saving are shown but do not stop the dialog from closing with OK.
+    ''' Errors during saving go back to the wizard, which shows them and stays open.
     ''' </summary>
     Private Sub oController_ClickFinish() Handles oController.ClickFinish
         Try
@@ -91,7 +91,7 @@ Public Class GotoEscalationParent
             oEscalation.Name = oWelcome.txtEscalationName.Text.Trim
             oEscalation.Description = oWelcome.txtEscalationDescription.Text.Trim
         Catch ex As Exception
-            MsgBox(ex.Message, MsgBoxStyle.Information + MsgBoxStyle.OKOnly, "K2.net Studio")
+            Throw
         End Try
 
         Me.DialogResult = Windows.Forms.DialogResult.OK

@@ -119,11 +119,9 @@ Public Class ServerMailParent
             SourceCode.K2Utilities.GeneralMod.AddSMTPMailReferences(Me.oK2Event.Project)
 
         Catch ex As Exception
-            MsgBox(ex.Message, MsgBoxStyle.OkOnly + MsgBoxStyle.Information, "K2.net Studio")
+            Throw
         End Try
 
-        ' This runs even when a step above failed and showed a message, so the dialog still
-        ' returns OK.
         Me.DialogResult = DialogResult.OK
         Me.Close()
 
