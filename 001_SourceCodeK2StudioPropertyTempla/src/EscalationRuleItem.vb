@@ -245,6 +245,7 @@ Public Class EscalationRuleItem
                     cboSeconds2.Enabled = False
 
 
+                    chkRepeat2.Checked = False
                     chkRepeat2.Enabled = False
 
                     cboRepeat2.Enabled = False

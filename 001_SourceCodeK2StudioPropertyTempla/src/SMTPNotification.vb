@@ -174,7 +174,7 @@ Public Class SMTPNotification
     Private Function ValidateData() As Boolean
         Dim Valid As Boolean = False
 
-        If txtFrom.Text.Length = 0 Then
+        If txtFrom.Text.Trim.Length = 0 Then
             MsgBox("Please enter the From Address", CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
             txtFrom.Focus()
             ' Exit Function here returns False, the default value of the Boolean result.
@@ -184,7 +184,7 @@ Public Class SMTPNotification
             txtFrom.Focus()
             Return False
         ElseIf optEmailAddress.Checked = True AndAlso _
-            txtEmailAddress.Text.Length = 0 Then
+            txtEmailAddress.Text.Trim.Length = 0 Then
             MsgBox("Please enter the Email Address", CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
             txtEmailAddress.Focus()
             Exit Function

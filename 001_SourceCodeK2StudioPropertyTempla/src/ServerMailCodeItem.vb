@@ -335,12 +335,11 @@ Public Class ServerMailCodeItem
     End Sub
     ''' <summary>
     ''' Checks run in a fixed order, and the first failure shows its message and returns False.
-    ''' Subject and body are optional. Only length is tested for From, so a From made only of
-    ''' spaces passes the empty check.
+    ''' Subject and body are optional.
     ''' </summary>
     Public Function ValidateForm() As Boolean
         Dim strMessage As String = ""
-        If Me.txtFrom.Text.Length = 0 Then
+        If Me.txtFrom.Text.Trim().Length = 0 Then
             strMessage = "Please enter the From Address"
             MsgBox(strMessage, MsgBoxStyle.Information, "K2.net Studio")
             txtFrom.Focus()

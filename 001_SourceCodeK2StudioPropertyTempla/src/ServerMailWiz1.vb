@@ -92,7 +92,7 @@ Public Class ServerMailWiz1
 
             ' An address is required only for the Specify option, because the other two
             ' options clear and disable the box.
-            If (txtEmailAddress.Text.Length = 0 And optEmailAddress.Checked) Then
+            If (txtEmailAddress.Text.Trim.Length = 0 And optEmailAddress.Checked) Then
                 ErrorMessage = "Please enter the Email Address"
                 txtEmailAddress.Focus()
                 Return False
