@@ -259,12 +259,12 @@ Public Class DataFieldDetails
             Me.cmbData.Focus()
             Return False
         Else
-            ' An empty numeric box also fails conversion here, so a blank number never reaches the
-            ' save step.
+            ' An empty numeric box passes and is saved as 0.
+            If Me.txtNumeric.Text.Length = 0 Then Return True
             Select Case cmbData.Text
                 Case "Decimal"
                     Try
-                        dblNum = CDbl(Me.txtNumeric.Text)
+                        dblNum = CDec(Me.txtNumeric.Text)
                     Catch
                         MsgBox("The initial value for the decimal data type is not valid, please re-enter", MsgBoxStyle.Information, "K2.net Studio")
                         Me.txtNumeric.Focus()
