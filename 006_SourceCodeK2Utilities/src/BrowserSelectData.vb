@@ -681,9 +681,11 @@ Public Class BrowserSelectData
                         Try
                             Dim item As Object
                             For Each item In oChoice.Items
-                                Dim childElement As XmlSchemaElement = CType(item, XmlSchemaElement)
-                                strToken = strToken & ReadXSDElement(childElement, oTempNode, oK2Object, strTargetNameSpace, strParentType)
-                                strToken = strToken & "Element Data Type: " & childElement.SchemaTypeName.Name & vbNewLine
+                                If TypeOf item Is XmlSchemaElement Then
+                                    Dim childElement As XmlSchemaElement = CType(item, XmlSchemaElement)
+                                    strToken = strToken & ReadXSDElement(childElement, oTempNode, oK2Object, strTargetNameSpace, strParentType)
+                                    strToken = strToken & "Element Data Type: " & childElement.SchemaTypeName.Name & vbNewLine
+                                End If
                             Next
                         Catch ex As Exception
 

@@ -680,9 +680,11 @@ Friend Class SelectData
                     Dim xsc As System.Xml.Schema.XmlSchemaChoice = CType(theComplexType.Particle, System.Xml.Schema.XmlSchemaChoice)
                     Try
                         For Each oSchemaObject As System.Xml.Schema.XmlSchemaObject In xsc.Items
-                            Dim theElement As System.Xml.Schema.XmlSchemaElement = CType(oSchemaObject, System.Xml.Schema.XmlSchemaElement)
-                            buf += ReadXSDElement(theElement, oNode, oK2Object, strTargetNameSpace, strParentType)
-                            buf = buf & "Element Data Type: " + oElement.SchemaTypeName.Name & vbCrLf
+                            If TypeOf (oSchemaObject) Is System.Xml.Schema.XmlSchemaElement Then
+                                Dim theElement As System.Xml.Schema.XmlSchemaElement = CType(oSchemaObject, System.Xml.Schema.XmlSchemaElement)
+                                buf += ReadXSDElement(theElement, oNode, oK2Object, strTargetNameSpace, strParentType)
+                                buf = buf & "Element Data Type: " + theElement.SchemaTypeName.Name & vbCrLf
+                            End If
                         Next
                     Catch ex As Exception
                         Debug.Print(ex.Message)
