@@ -20,13 +20,16 @@ Public Class Resolver
         If loSchemaClassName = "user" Then
             Dim lsParent As String
             lsParent = loEntry.Parent.Path
+            loEntry.Close()
             loEntry = New DirectoryEntry(lsParent)
         End If
 
         If loEntry.Properties.Contains("managedBy") Then
             loDirectoryEntry = New DirectoryEntry(New SourceCode.K2Utilities.DSHelper().FixDomainReference(loEntry.Properties("managedBy")(0).ToString))
+            loEntry.Close()
             Return loDirectoryEntry
         Else
+            loEntry.Close()
             Return Nothing
         End If
 
@@ -106,6 +109,7 @@ Public Class Resolver
                                     'Item has already been added to the destination queue
                                 End Try
                             Next
+                            loSearchResultCollection.Dispose()
                             Try
                                 loExcludeItems.Add(loDirectoryEntry.Path, loDirectoryEntry.Path)
                             Catch
@@ -141,6 +145,7 @@ Public Class Resolver
                                         End Try
                                     Next
                             End Select
+                            loSearchResultCollection.Dispose()
                         Case ItemBehaviourEnum.SendToManagerOf
                             ' For a unit, the manager is read from the unit's own managedBy.
                             loManagerDirectoryEntry = GetManager(loADHelper.FixDomainReference(loItem.Properties("path").ToString))
