@@ -516,14 +516,16 @@ Public Module GeneralMod
         c = Nothing
     End Function
 
-    Private Function SplitOutsideQuotes(ByVal strIn As String, ByVal chSep As Char) As String()
+    Private Function SplitOutsideQuotes(ByVal strIn As String, ByVal chSep As Char, Optional ByVal bBackslashEscapes As Boolean = False) As String()
         Dim alParts As New ArrayList
         Dim bInQuote As Boolean = False
         Dim iStart As Integer = 0
         Dim ix As Integer
 
         For ix = 0 To strIn.Length - 1
-            If strIn.Chars(ix) = Chr(34) Then
+            If bBackslashEscapes AndAlso bInQuote AndAlso strIn.Chars(ix) = "\"c Then
+                ix += 1
+            ElseIf strIn.Chars(ix) = Chr(34) Then
                 bInQuote = Not bInQuote
             ElseIf strIn.Chars(ix) = chSep AndAlso Not bInQuote Then
                 alParts.Add(strIn.Substring(iStart, ix - iStart))
@@ -554,7 +556,7 @@ Public Module GeneralMod
             ' Resolve K2 Standard Fields
 
             ' Get all spparate segments seperated by +
-            a1 = strK2Field.Split(New [Char]() {Chr(43)})
+            a1 = SplitOutsideQuotes(strK2Field, Chr(43), True)
             If a1.GetUpperBound(0) > 0 Then
                 For i = 0 To a1.GetUpperBound(0)
                     If InStr(CType(a1.GetValue(i), String), "XmlFields") > 0 Then
