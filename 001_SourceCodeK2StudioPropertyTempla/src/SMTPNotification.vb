@@ -385,6 +385,7 @@ Public Class SMTPNotification
         If frmDataBrowser.ShowDialog = Windows.Forms.DialogResult.OK Then
             GeneralMod.SetDataInControl(frmDataBrowser.oReturnDataField, txtProcessDataField)
         End If
+        frmDataBrowser.Dispose()
 
     End Sub
 
@@ -459,6 +460,7 @@ Public Class SMTPNotification
                 GeneralMod.SetDataInControl(oDataBrowser.oReturnDataField, txtFrom) 'K2.net 2003
 
             End If
+            oDataBrowser.Dispose()
 
         Catch ex As Exception
             MsgBox(ex.Message, CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
@@ -475,6 +477,7 @@ Public Class SMTPNotification
                 GeneralMod.SetDataInControl(oDataBrowser.oReturnDataField, txtEmailAddress) 'K2.net 2003
 
             End If
+            oDataBrowser.Dispose()
 
         Catch ex As Exception
             MsgBox(ex.Message, CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
@@ -491,6 +494,7 @@ Public Class SMTPNotification
                 GeneralMod.SetDataInControl(oDataBrowser.oReturnDataField, txtSubject) 'K2.net 2003
 
             End If
+            oDataBrowser.Dispose()
 
         Catch ex As Exception
             MsgBox(ex.Message, CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
@@ -520,6 +524,7 @@ Public Class SMTPNotification
             If oDataBrowser.ShowDialog = Windows.Forms.DialogResult.OK Then
                 GeneralMod.SetDataInControl(oDataBrowser.oReturnDataField, txtBody) 'K2.net 2003
             End If
+            oDataBrowser.Dispose()
 
         Catch ex As Exception
             MsgBox(ex.Message, CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
@@ -537,6 +542,7 @@ Public Class SMTPNotification
                 GeneralMod.SetDataInControl(oDataBrowser.oReturnDataField, txtMailServer) 'K2.net 2003
 
             End If
+            oDataBrowser.Dispose()
 
         Catch ex As Exception
             MsgBox(ex.Message, CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
@@ -553,6 +559,7 @@ Public Class SMTPNotification
                 GeneralMod.SetDataInControl(oDataBrowser.oReturnDataField, txtAttachmentPath) 'K2.net 2003
 
             End If
+            oDataBrowser.Dispose()
 
         Catch ex As Exception
             MsgBox(ex.Message, CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
@@ -569,6 +576,7 @@ Public Class SMTPNotification
                 GeneralMod.SetDataInControl(oDataBrowser.oReturnDataField, txtTempDirectory) 'K2.net 2003
 
             End If
+            oDataBrowser.Dispose()
 
         Catch ex As Exception
             MsgBox(ex.Message, CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
@@ -585,6 +593,7 @@ Public Class SMTPNotification
                 GeneralMod.SetDataInControl(oDataBrowser.oReturnDataField, txtFileName) 'K2.net 2003
 
             End If
+            oDataBrowser.Dispose()
 
         Catch ex As Exception
             MsgBox(ex.Message, CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")

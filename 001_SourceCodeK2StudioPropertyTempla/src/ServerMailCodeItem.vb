@@ -516,6 +516,7 @@ Public Class ServerMailCodeItem
             If oPD.ShowDialog() = DialogResult.OK Then
                 SourceCode.K2Utilities.GeneralMod.SetDataInControl(oPD.oReturnDataField, oControl)
             End If
+            oPD.Dispose()
             Exit Sub
         End If
 
@@ -524,6 +525,7 @@ Public Class ServerMailCodeItem
         If oPD2.ShowDialog() = DialogResult.OK Then
             SourceCode.K2Utilities.GeneralMod.SetDataInControl(oPD2.oReturnDataField, oControl)
         End If
+        oPD2.Dispose()
 
     End Sub
 End Class

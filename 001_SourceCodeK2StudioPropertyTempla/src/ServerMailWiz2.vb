@@ -234,12 +234,14 @@ Public Class ServerMailWiz2
                 If frmOriginator.ShowDialog() = DialogResult.OK Then
                     K2Utilities.SetDataInControl(frmOriginator.oReturnDataField, oControl)
                 End If
+                frmOriginator.Dispose()
             Case "EscalationMailParent"
                 Dim frmDataField As New DataBrowser(Me.oServerMailObject.oActivity.Process)
                 frmDataField.ShowOriginator = True
                 If frmDataField.ShowDialog = DialogResult.OK Then
                     K2Utilities.SetDataInControl(frmDataField.oReturnDataField, oControl)
                 End If
+                frmDataField.Dispose()
                 ' The END keystroke is sent even when the browser is cancelled, and only in the
                 ' escalation branch.
                 System.Windows.Forms.SendKeys.Send("{END}")

@@ -68,6 +68,7 @@ Public Class frmURLEditor
         If oK2DB.ShowDialog = DialogResult.OK Then
             SourceCode.K2Utilities.GeneralMod.SetDataInControl(oK2DB.oReturnDataField, txtURL)
         End If
+        oK2DB.Dispose()
     End Sub
 
 End Class
