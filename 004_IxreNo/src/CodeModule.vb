@@ -10,6 +10,8 @@ Public Class CodeModule
         x.AddRootNode("Title")
         GetModuleProject()
         x.ShowDialog()
+        x.Dispose()
+        x = New PropSheet
     End Function
 
     Sub GetModuleProject()

@@ -10,6 +10,8 @@ Public Class DestQueue
         x.AddRootNode("Title")
         GetDQGeneral()
         x.ShowDialog()
+        x.Dispose()
+        x = New PropSheet
     End Function
 
     Sub GetDQGeneral()

@@ -15,6 +15,8 @@ Public Class Escalation
         GetEscalationRule()
         GetEscalationAction()
         x.ShowDialog()
+        x.Dispose()
+        x = New PropSheet
     End Function
 
     Sub GetEscalationGeneral()

@@ -15,6 +15,8 @@ Public Class [Event]
         GetCodeItem()
         GetExceptions()
         x.ShowDialog()
+        x.Dispose()
+        x = New PropSheet
     End Function
 
     Sub GetGeneralEvent()

@@ -22,6 +22,8 @@ Public Class Line
         GetGeneralLine()
         GetLineRule()
         x.ShowDialog()
+        x.Dispose()
+        x = New PropSheet
 
     End Function
 #End Region

@@ -27,6 +27,8 @@ Public Class Macros
         GetImports()
 
         x.ShowDialog()
+        x.Dispose()
+        x = New PropSheet
 
     End Function
 

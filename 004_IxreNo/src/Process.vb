@@ -43,6 +43,8 @@ Public Class Process
 
         ' Modal. It returns only after the sheet is closed.
         x.ShowDialog()
+        x.Dispose()
+        x = New PropSheet
 
     End Function
 

@@ -24,6 +24,8 @@ Public Class Project
         Me.GetImports()
 
         x.ShowDialog()
+        x.Dispose()
+        x = New PropSheet
 
     End Function
 
