@@ -103,15 +103,14 @@ Public Class ActivityPropertyTemplates
         Dim PropTemplate As K2Studio.PropertyTemplate
 
         Try
-            ' This is read before the loop. If it throws because there is no current template, the
-            ' loop is skipped too and this section's list stays empty.
-            strAct = m_Act.PropertyTemplate.Name
+            ' The current name is read after the list, so a missing template leaves the list filled.
 
             For i = 0 To templates.Activity.Count - 1
                 PropTemplate = templates.Activity.Item(i)
                 ' Names go in without keys, so duplicate template names are all kept.
                 col.Add(PropTemplate.Name)
             Next
+            strAct = m_Act.PropertyTemplate.Name
 
 
             ' Only reached when both the current name and the whole list were read without error.
@@ -135,14 +134,12 @@ Public Class ActivityPropertyTemplates
         Dim PropTemplate As K2Studio.PropertyTemplate
 
         Try
-            ' Same order as the activity section: a missing working-hours template also leaves
-            ' this list empty.
-            strWH = m_WH.PropertyTemplate.Name
 
             For i = 0 To templates.WorkingHours.Count - 1
                 PropTemplate = templates.WorkingHours.Item(i)
                 col.Add(PropTemplate.Name)
             Next
+            strWH = m_WH.PropertyTemplate.Name
 
             frm.m_SelectedTemplateColl.Add(strWH, "Working Hours")
 
@@ -161,13 +158,12 @@ Public Class ActivityPropertyTemplates
         Dim PropTemplate As K2Studio.PropertyTemplate
 
         Try
-            ' Read before the loop, so a failure here leaves the data-field list empty.
-            strDF = m_DF.PropertyTemplate.Name
 
             For i = 0 To templates.DataFields.Count - 1
                 PropTemplate = templates.DataFields.Item(i)
                 col.Add(PropTemplate.Name)
             Next
+            strDF = m_DF.PropertyTemplate.Name
 
             frm.m_SelectedTemplateColl.Add(strDF, "Data Fields")
 
@@ -186,13 +182,12 @@ Public Class ActivityPropertyTemplates
         Dim PropTemplate As K2Studio.PropertyTemplate
 
         Try
-            ' Read before the loop, so a failure here leaves the XML-field list empty.
-            strXML = m_XMLFields.PropertyTemplate.Name
 
             For i = 0 To templates.XmlFields.Count - 1
                 PropTemplate = templates.XmlFields.Item(i)
                 col.Add(PropTemplate.Name)
             Next
+            strXML = m_XMLFields.PropertyTemplate.Name
 
             ' This key must stay identical to the one read in SaveXMLTemplate.
             frm.m_SelectedTemplateColl.Add(strXML, "XML Fields")
@@ -212,14 +207,12 @@ Public Class ActivityPropertyTemplates
         Dim PropTemplate As K2Studio.PropertyTemplate
 
         Try
-            ' If m_SRule is Nothing this read throws, and the section gets no current choice and
-            ' an empty list.
-            strStartRule = m_SRule.PropertyTemplate.Name
 
             For i = 0 To templates.StartRule.Count - 1
                 PropTemplate = templates.StartRule.Item(i)
                 col.Add(PropTemplate.Name)
             Next
+            strStartRule = m_SRule.PropertyTemplate.Name
 
             frm.m_SelectedTemplateColl.Add(strStartRule, "Start Rule")
         Catch
@@ -237,14 +230,12 @@ Public Class ActivityPropertyTemplates
         Dim PropTemplate As K2Studio.PropertyTemplate
 
         Try
-            ' If m_PRule is Nothing this read throws, leaving the section with no current choice
-            ' and an empty list.
-            strPrecRule = m_PRule.PropertyTemplate.Name
 
             For i = 0 To templates.PrecRule.Count - 1
                 PropTemplate = templates.PrecRule.Item(i)
                 col.Add(PropTemplate.Name)
             Next
+            strPrecRule = m_PRule.PropertyTemplate.Name
 
             frm.m_SelectedTemplateColl.Add(strPrecRule, "Preceding Rule")
 
@@ -262,14 +253,12 @@ Public Class ActivityPropertyTemplates
         Dim PropTemplate As K2Studio.PropertyTemplate
 
         Try
-            ' If m_DestRule is Nothing this read throws, leaving the section with no current
-            ' choice and an empty list.
-            strDestRule = m_DestRule.PropertyTemplate.Name
 
             For i = 0 To templates.DestRule.Count - 1
                 PropTemplate = templates.DestRule.Item(i)
                 col.Add(PropTemplate.Name)
             Next
+            strDestRule = m_DestRule.PropertyTemplate.Name
 
             frm.m_SelectedTemplateColl.Add(strDestRule, "Destination Rule")
 
@@ -288,14 +277,12 @@ Public Class ActivityPropertyTemplates
         Dim PropTemplate As K2Studio.PropertyTemplate
 
         Try
-            ' If m_SucRule is Nothing this read throws, leaving the section with no current choice
-            ' and an empty list.
-            strSucRule = m_SucRule.PropertyTemplate.Name
 
             For i = 0 To templates.SucRule.Count - 1
                 PropTemplate = templates.SucRule.Item(i)
                 col.Add(PropTemplate.Name)
             Next
+            strSucRule = m_SucRule.PropertyTemplate.Name
 
             frm.m_SelectedTemplateColl.Add(strSucRule, "Succeeding Rule")
 
@@ -314,14 +301,12 @@ Public Class ActivityPropertyTemplates
         Dim PropTemplate As K2Studio.PropertyTemplate
 
         Try
-            ' If m_Exception is Nothing this read throws, leaving the section with no current
-            ' choice and an empty list.
-            strExc = m_Exception.PropertyTemplate.Name
 
             For i = 0 To templates.Exception.Count - 1
                 PropTemplate = templates.Exception.Item(i)
                 col.Add(PropTemplate.Name)
             Next
+            strExc = m_Exception.PropertyTemplate.Name
 
             frm.m_SelectedTemplateColl.Add(strExc, "Exceptions")
 

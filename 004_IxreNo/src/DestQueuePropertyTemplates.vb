@@ -32,12 +32,12 @@ Public Class DestQueuePropertyTemplates
         Dim DQTemplate As K2Studio.PropertyTemplate
 
         Try
-            name = m_DQ.PropertyTemplate.Name
             Dim i As Integer
             For i = 0 To CType(templates.DestinationQueue, K2Studio.IPropertyTemplates).Count - 1
                 DQTemplate = CType(templates.DestinationQueue, K2Studio.IPropertyTemplates).Item(i)
                 DQ.Add(CType(DQTemplate, K2Studio.IPropertyTemplate).Name)
             Next
+            name = m_DQ.PropertyTemplate.Name
             frm.m_SelectedTemplateColl.Add(name, "Dest. Queue General")
         Catch ex As Exception
             MsgBox(ex.Message)

@@ -51,12 +51,12 @@ Public Class EscalationPropertyTemplates
         ' partial.
         Try
             Dim name As String
-            name = m_ES.PropertyTemplate.Name
             Dim i As Integer
             For i = 0 To CType(templates.Escalation, K2Studio.IPropertyTemplates).Count - 1
                 EsTemplate = CType(templates.Escalation, K2Studio.IPropertyTemplates).Item(i)
                 Esc.Add(CType(EsTemplate, K2Studio.IPropertyTemplate).Name)
             Next
+            name = m_ES.PropertyTemplate.Name
             frm.m_SelectedTemplateColl.Add(name, "Escalation General")
         Catch
         End Try
@@ -70,12 +70,12 @@ Public Class EscalationPropertyTemplates
 
         Try
             Dim name As String
-            name = m_EsRule.PropertyTemplate.Name
             Dim i As Integer
             For i = 0 To CType(templates.EscRule, K2Studio.IPropertyTemplates).Count - 1
                 EsRuleTemplate = CType(templates.EscRule, K2Studio.IPropertyTemplates).Item(i)
                 Esrule.Add(CType(EsRuleTemplate, K2Studio.IPropertyTemplate).Name)
             Next
+            name = m_EsRule.PropertyTemplate.Name
             frm.m_SelectedTemplateColl.Add(name, "Escalation Rule")
         Catch
         End Try
@@ -89,12 +89,12 @@ Public Class EscalationPropertyTemplates
 
         Try
             Dim name As String
-            name = m_EsAct.PropertyTemplate.Name
             Dim i As Integer
             For i = 0 To CType(templates.EscAction, K2Studio.IPropertyTemplates).Count - 1
                 EsActTemplate = CType(templates.EscAction, K2Studio.IPropertyTemplates).Item(i)
                 EsAct.Add(CType(EsActTemplate, K2Studio.IPropertyTemplate).Name)
             Next
+            name = m_EsAct.PropertyTemplate.Name
             frm.m_SelectedTemplateColl.Add(name, "Escalation Action")
         Catch
         End Try

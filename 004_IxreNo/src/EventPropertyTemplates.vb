@@ -41,16 +41,16 @@ Public Class EventPropertyTemplates
 
         Dim EveTemplate As K2Studio.PropertyTemplate
 
-        ' If the current template can't be read, the rest of this block is skipped. No
-        ' preselection is stored, and the list may be empty or partial.
+        ' The current template is read after the list. If it can't be read, no preselection is
+        ' stored, but the list is kept.
         Try
             Dim name As String
-            name = m_Event.PropertyTemplate.Name
             Dim i As Integer
             For i = 0 To CType(templates.Event, K2Studio.IPropertyTemplates).Count - 1
                 EveTemplate = CType(templates.Event, K2Studio.IPropertyTemplates).Item(i)
                 Eve.Add(CType(EveTemplate, K2Studio.IPropertyTemplate).Name)
             Next
+            name = m_Event.PropertyTemplate.Name
             frm.m_SelectedTemplateColl.Add(name, "Event General")
         Catch
         End Try
@@ -65,12 +65,12 @@ Public Class EventPropertyTemplates
 
         Try
             Dim name As String
-            name = m_CodeItem.PropertyTemplate.Name
             Dim i As Integer
             For i = 0 To CType(templates.EventCodeItem, K2Studio.IPropertyTemplates).Count - 1
                 CiTemplate = CType(templates.EventCodeItem, K2Studio.IPropertyTemplates).Item(i)
                 CodeItem.Add(CType(CiTemplate, K2Studio.IPropertyTemplate).Name)
             Next
+            name = m_CodeItem.PropertyTemplate.Name
             frm.m_SelectedTemplateColl.Add(name, "Event Code Item")
         Catch
         End Try
@@ -84,12 +84,12 @@ Public Class EventPropertyTemplates
 
         Try
             Dim name As String
-            name = m_Exception.PropertyTemplate.Name
             Dim i As Integer
             For i = 0 To CType(templates.Exception, K2Studio.IPropertyTemplates).Count - 1
                 ExTemplate = CType(templates.Exception, K2Studio.IPropertyTemplates).Item(i)
                 ExcItem.Add(CType(ExTemplate, K2Studio.IPropertyTemplate).Name)
             Next
+            name = m_Exception.PropertyTemplate.Name
             frm.m_SelectedTemplateColl.Add(name, "Exceptions")
         Catch
         End Try
