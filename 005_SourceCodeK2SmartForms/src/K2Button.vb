@@ -198,7 +198,7 @@ Public Class K2Button
                 End If
 
             Case K2Enum.K2ButtonAfterClickAction.Redirect
-                If (Type = K2Enum.K2ButtonType.FinishButton) Or (Type = K2Enum.K2ButtonType.PlanButton) Then
+                If ((Type = K2Enum.K2ButtonType.FinishButton) Or (Type = K2Enum.K2ButtonType.PlanButton)) AndAlso Not RedirectURL Is Nothing Then
                     Page.Response.Redirect(RedirectURL)
                 End If
         End Select

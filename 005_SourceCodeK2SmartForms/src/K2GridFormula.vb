@@ -626,8 +626,10 @@ Public Class K2GotoButton
                 ' closepage=true.
                 Page.Response.Redirect(Page.Request.Path & "?closepage=true")
             Case K2Enum.K2ButtonAfterClickAction.Redirect
-                If Not RedirectURL.ToUpper.StartsWith("HTTP://") AndAlso Not RedirectURL.ToUpper.StartsWith("HTTPS://") Then RedirectURL = "http://" & RedirectURL
-                Page.Response.Redirect(RedirectURL)
+                If Not RedirectURL Is Nothing Then
+                    If Not RedirectURL.ToUpper.StartsWith("HTTP://") AndAlso Not RedirectURL.ToUpper.StartsWith("HTTPS://") Then RedirectURL = "http://" & RedirectURL
+                    Page.Response.Redirect(RedirectURL)
+                End If
         End Select
     End Sub
 

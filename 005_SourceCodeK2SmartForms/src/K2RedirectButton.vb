@@ -111,8 +111,10 @@ Imports System.Drawing.Design
                 ' closepage=true.
                 Me.Page.Response.Redirect(Me.Page.Request.Path + "?closepage=true")
             Case K2Enum.K2ButtonAfterClickAction.Redirect
-                If Me.RedirectURL.StartsWith("http://") = False AndAlso Me.RedirectURL.StartsWith("https://") = False Then Me.RedirectURL = "http://" + Me.RedirectURL
-                Me.Page.Response.Redirect(Me.RedirectURL)
+                If Not Me.RedirectURL Is Nothing Then
+                    If Me.RedirectURL.StartsWith("http://") = False AndAlso Me.RedirectURL.StartsWith("https://") = False Then Me.RedirectURL = "http://" + Me.RedirectURL
+                    Me.Page.Response.Redirect(Me.RedirectURL)
+                End If
 
         End Select
     End Sub
