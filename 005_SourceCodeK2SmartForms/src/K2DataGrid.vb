@@ -719,8 +719,10 @@ Public Class K2DataGrid
                                     ' value. Other control types are ignored.
                                     For Each xmlobj In DG.Cells(cellcount).Controls
                                         Select Case xmlobj.GetType.Name.ToUpper
-                                            Case "TEXTBOX", "LABEL"
+                                            Case "TEXTBOX"
                                                 ColumnNode.InnerText = xmlobj.Text
+                                            Case "LABEL"
+                                                ColumnNode.InnerText = System.Web.HttpUtility.HtmlDecode(xmlobj.Text)
                                             Case "CHECKBOX"
                                                 ColumnNode.InnerText = xmlobj.Checked.ToString
                                             Case "DROPDOWNLIST"
@@ -996,6 +998,7 @@ Public Class K2DataGrid
                                                     If strout.ToUpper = "&NBSP;" Then
                                                         strout = ""
                                                     End If
+                                                    If ctl.GetType.Name.ToUpper() = "LABEL" Then strout = System.Web.HttpUtility.HtmlEncode(strout)
                                                     ctl.Text = strout
 
                                                 Case "CHECKBOX"
