@@ -2016,9 +2016,11 @@ Public Class K2DocAttachment
                         ' Empty parts are skipped, so they add no extra slash.
                         strFileFullUrl = strServerSlash & strSiteSlash & strSolutionSlash & strFolderSlash & strDocName & ""
 
-                        strFileFullUrl = strFileFullUrl.ToUpper().Replace("HTTP://", "")
+                        Dim sScheme As String = "http://"
+                        If strFileFullUrl.ToLower.StartsWith("https://") Then sScheme = "https://"
+                        strFileFullUrl = strFileFullUrl.ToUpper().Replace("HTTPS://", "").Replace("HTTP://", "")
                         strFileFullUrl = strFileFullUrl.Replace("//", "/")
-                        strFileFullUrl = "http://" & strFileFullUrl.ToLower()
+                        strFileFullUrl = sScheme & strFileFullUrl.ToLower()
 
                         ' Entries without a docname get no row and do not advance i. That keeps
                         ' the i-th document row at table row i, which ROWINDEX and the control IDs
