@@ -282,13 +282,17 @@ Public Class frmXMLSchemaBrowser
                 xsds2 = xsdct.Particle
                 Dim xsde2 As XmlSchemaElement
                 For Each xsdObj In xsds2.Items
-                    xsde2 = xsdObj
-                    If Not xsde2.Name = "" Then
-                        TempNode = oTreeNode.Nodes.Add(xsde2.Name)
+                    If TypeOf xsdObj Is XmlSchemaElement Then
+                        xsde2 = xsdObj
+                        If Not xsde2.Name = "" Then
+                            TempNode = oTreeNode.Nodes.Add(xsde2.Name)
+                        Else
+                            TempNode = oTreeNode.Nodes.Add(xsde2.RefName.Name)
+                        End If
+                        TempNode.ImageIndex = 5
+                        TempNode.SelectedImageIndex = 5
+                        ReadXSDElement(xsde2, TempNode)
                     End If
-                    TempNode.ImageIndex = 5
-                    TempNode.SelectedImageIndex = 5
-                    ReadXSDElement(xsde2, TempNode)
                 Next
             End If
         End If
