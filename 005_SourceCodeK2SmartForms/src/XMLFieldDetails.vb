@@ -199,6 +199,7 @@ Public Class XMLFieldDetails
                 chkHiddenField.Checked = oXMLField.Hidden
                 chkDataOnDemand.Checked = oXMLField.OnDemand
                 txtXSLTDefinition.Text = oXMLField.Xsl.Trim
+                txtMetaData.Text = oXMLField.MetaData
 
                 ' The tree is built from the stored schema text. On OK the schema is rebuilt from
                 ' this tree, so the tree is what finally gets saved.
