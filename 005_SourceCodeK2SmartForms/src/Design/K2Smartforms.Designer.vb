@@ -311,6 +311,7 @@ Namespace Design
                     EditorService = CType(Provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
                     If EditorService IsNot Nothing Then
                         Using PropertyBindingsDialog As New frmSPSSitePropertyBindings
+                        _K2Page = Nothing
                         For Each lComponent As Object In Context.Container.Components
                             If TypeOf lComponent Is K2SmartForm Then
                                 _K2Page = lComponent

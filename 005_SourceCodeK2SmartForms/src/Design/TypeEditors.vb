@@ -184,6 +184,7 @@ Friend Class K2ProcessTypeEditor
 							FolioString = ProcessFrom.Value
 						End If
 					End If
+					ProcessFrom.Dispose()
 				End If
 			Finally
 				EditorService = Nothing
@@ -235,6 +236,7 @@ Friend Class K2ActivityTypeEditor
 							ValueString = ActivitiesList.Activity
 						End If
 					End If
+					ActivitiesList.Dispose()
 				End If
 			Finally
 				EditorService = Nothing
@@ -299,6 +301,7 @@ Friend Class K2DataFieldTypeEditor
 								FolioString = FolioFrom.Value
 							End If
 						End If
+						FolioFrom.Dispose()
 
                     Else
                         Dim FolioFrom As New frmData
@@ -329,6 +332,7 @@ Friend Class K2DataFieldTypeEditor
                                 FolioString = FolioFrom.Value
                             End If
                         End If
+                        FolioFrom.Dispose()
                     End If
 				End If
 			Finally
@@ -401,6 +405,7 @@ Friend Class K2PropertyBindingsTypeEditor
                             FolioString = FolioFrom.Value
                         End If
                     End If
+                    FolioFrom.Dispose()
                 End If
             Finally
                 EditorService = Nothing
