@@ -145,7 +145,11 @@ Module CommonFunctions
                     If InStr(ProcessName, "\") > 0 Then
                         slist = ProcessName.Split("\")
                         For iCounter = 0 To slist.Length - 2
-                            oProcessFolder = oProcessFolder.ProcessFolders.Item(slist(iCounter))
+                            Try
+                                oProcessFolder = oProcessFolder.ProcessFolders.Item(slist(iCounter))
+                            Catch
+                                Return Nothing
+                            End Try
                         Next
                         LoadProcesses(oProcessFolder)
                         ProcessName = slist(slist.Length - 1)

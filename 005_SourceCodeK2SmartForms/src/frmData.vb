@@ -672,7 +672,7 @@ Public Class frmData
                 End Select
 
                 If bEnable Then
-                    Me.mnuPopup.Show(Me, New System.Drawing.Point(e.X, e.Y))
+                    Me.mnuPopup.Show(Me.tvData, New System.Drawing.Point(e.X, e.Y))
                 End If
             End If
         End If
@@ -698,6 +698,7 @@ Public Class frmData
                             Me.LoadDataFields()
                             Me.LoadProperties()
                         End If
+                        f.Dispose()
                     End If
 
                 Case "Activity", "Activity.DataFields"
@@ -716,6 +717,7 @@ Public Class frmData
                             Me.LoadProperties()
 
                         End If
+                        f.Dispose()
                     End If
             End Select
         Catch ex As Exception
@@ -744,6 +746,7 @@ Public Class frmData
                         Me.LoadProperties()
 
                     End If
+                    f.Dispose()
 
                 Case "Activity", "Activity.XMLFields"
                     iAct = CommonFunctions.GetActivity(Me._page.Solution, Me._page.Project, Me._page.Process, Me._page.Activity)
@@ -756,6 +759,7 @@ Public Class frmData
                         Me.LoadDataFields()
                         Me.LoadProperties()
                     End If
+                    f.Dispose()
             End Select
         Catch ex As Exception
             MsgBox(ex.Message)

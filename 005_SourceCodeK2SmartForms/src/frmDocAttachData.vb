@@ -100,9 +100,13 @@ Partial Public Class frmDocAttachData
 					' against the loaded list.
 					If InStr(sProcName, "\") > 0 Then
 						Dim Folders() As String = sProcName.Split(CType("\", Char))
-						For iloop = 0 To Folders.Length - 2
-							oProcessFolder = oProcessFolder.ProcessFolders.Item(Folders(iloop))
-						Next
+						Try
+							For iloop = 0 To Folders.Length - 2
+								oProcessFolder = oProcessFolder.ProcessFolders.Item(Folders(iloop))
+							Next
+						Catch
+							Exit Sub
+						End Try
 						CommonFunctions.LoadProcesses(oProcessFolder)
 						sProcName = Folders(Folders.Length - 1)
 					Else
@@ -370,19 +374,19 @@ Partial Public Class frmDocAttachData
             If Not tvData.SelectedNode Is Nothing Then
                 If tvData.SelectedNode.Tag = "Process" Then
                     mnuAddXMLDataField.Visible = True
-                    mnuPopup.Show(Me, New Point(e.X, e.Y))
+                    mnuPopup.Show(tvData, New Point(e.X, e.Y))
 
                 ElseIf tvData.SelectedNode.Tag = "Activity" Then
                     mnuAddXMLDataField.Visible = True
-                    mnuPopup.Show(Me, New Point(e.X, e.Y))
+                    mnuPopup.Show(tvData, New Point(e.X, e.Y))
 
                 ElseIf tvData.SelectedNode.Tag = "Process.XMLFields" Then
                     mnuAddXMLDataField.Visible = True
-                    mnuPopup.Show(Me, New Point(e.X, e.Y))
+                    mnuPopup.Show(tvData, New Point(e.X, e.Y))
 
                 ElseIf tvData.SelectedNode.Tag = "Activity.XMLFields" Then
                     mnuAddXMLDataField.Visible = True
-                    mnuPopup.Show(Me, New Point(e.X, e.Y))
+                    mnuPopup.Show(tvData, New Point(e.X, e.Y))
 
                 Else
                     Exit Sub
@@ -406,6 +410,7 @@ Partial Public Class frmDocAttachData
                         LoadDataFields()
                         LoadProperties()
                     End If
+                    XMLFieldDetails.Dispose()
                 Case "Activity", "Activity.XMLFields"
                     Dim oAct As K2Studio.Activity = CommonFunctions.GetActivity(_page.Solution, _page.Project, _page.Process, _page.Activity)
                     Dim XMLFieldDetails As New XMLFieldDetails(oAct, True, "")
@@ -414,6 +419,7 @@ Partial Public Class frmDocAttachData
                         LoadDataFields()
                         LoadProperties()
                     End If
+                    XMLFieldDetails.Dispose()
             End Select
         Catch ex As Exception
             MsgBox(ex.Message())

@@ -241,9 +241,13 @@ Partial Public Class frmPropertyBindings
                     If InStr(sProcess, "\") > 0 Then
                         sProcessPath = sProcess.Split("\")
 
-                        For iCounter = 0 To sProcessPath.Length - 2
-                            oProcessFolder = oProcessFolder.ProcessFolders.Item(sProcessPath(iCounter))
-                        Next
+                        Try
+                            For iCounter = 0 To sProcessPath.Length - 2
+                                oProcessFolder = oProcessFolder.ProcessFolders.Item(sProcessPath(iCounter))
+                            Next
+                        Catch
+                            Exit Sub
+                        End Try
 
                         CommonFunctions.LoadProcesses(oProcessFolder)
 
@@ -592,6 +596,7 @@ Partial Public Class frmPropertyBindings
                             Me.LoadDataFields()
                             Me.LoadProperties()
                         End If
+                        fDetails.Dispose()
                     End If
                 Case "Activity", "Activity.DataFields"
                     'display add activity data field
@@ -604,6 +609,7 @@ Partial Public Class frmPropertyBindings
                             Me.LoadDataFields()
                             Me.LoadProperties()
                         End If
+                        fDetails.Dispose()
                     End If
             End Select
         Catch ex As Exception
@@ -626,6 +632,7 @@ Partial Public Class frmPropertyBindings
                         Me.LoadDataFields()
                         Me.LoadProperties()
                     End If
+                    fDetails.Dispose()
                 Case "Activity", "Activity.XMLFields"
                     'display add activity XML field
                     oActivity = CommonFunctions.GetActivity(_page.Solution, _page.Project, _page.Process, _page.Activity)
@@ -636,6 +643,7 @@ Partial Public Class frmPropertyBindings
                         Me.LoadDataFields()
                         Me.LoadProperties()
                     End If
+                    fDetails.Dispose()
             End Select
         Catch ex As Exception
             MsgBox(ex.Message)

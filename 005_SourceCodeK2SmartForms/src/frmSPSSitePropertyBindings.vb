@@ -414,9 +414,13 @@ Public Class frmSPSSitePropertyBindings
 			' and Orders, then looks for process "Approve".
 			If InStr(sProcess, "\") > 0 Then
 				sProcessPath = sProcess.Split("\"c)
-				For iCnt = 0 To sProcessPath.Length - 2
-					oProcessFolder = oProcessFolder.ProcessFolders.Item(sProcessPath(iCnt))
-				Next
+				Try
+					For iCnt = 0 To sProcessPath.Length - 2
+						oProcessFolder = oProcessFolder.ProcessFolders.Item(sProcessPath(iCnt))
+					Next
+				Catch
+					Exit Sub
+				End Try
 				CommonFunctions.LoadProcesses(oProcessFolder)
 				sProcess = sProcessPath(sProcessPath.Length - 1)
 			Else
@@ -954,7 +958,7 @@ Public Class frmSPSSitePropertyBindings
                     Exit Sub
             End Select
             If bShowMenu Then
-                Me.mnuPopup.Show(Me, New System.Drawing.Point(e.X, e.Y))
+                Me.mnuPopup.Show(Me.tvData, New System.Drawing.Point(e.X, e.Y))
             End If
         End If
     End Sub
@@ -988,8 +992,10 @@ Public Class frmSPSSitePropertyBindings
                         Me.LoadDataFields()
                         Me.LoadProperties()
                     Else
+                        oDialog.Dispose()
                         Exit Sub
                     End If
+                    oDialog.Dispose()
                 Case "Activity", "Activity.DataFields"
                     oActivity = CommonFunctions.GetActivity(Me._page.Solution, _
                                                             Me._page.Project, _
@@ -1007,8 +1013,10 @@ Public Class frmSPSSitePropertyBindings
                         Me.LoadDataFields()
                         Me.LoadProperties()
                     Else
+                        oDialog.Dispose()
                         Exit Sub
                     End If
+                    oDialog.Dispose()
             End Select
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -1035,8 +1043,10 @@ Public Class frmSPSSitePropertyBindings
                         Me.LoadDataFields()
                         Me.LoadProperties()
                     Else
+                        oDialog.Dispose()
                         Exit Sub
                     End If
+                    oDialog.Dispose()
                 Case "Activity", "Activity.XMLFields"
                     oActivity = CommonFunctions.GetActivity(Me._page.Solution, _
                                                             Me._page.Project, _
@@ -1049,8 +1059,10 @@ Public Class frmSPSSitePropertyBindings
                         Me.LoadDataFields()
                         Me.LoadProperties()
                     Else
+                        oDialog.Dispose()
                         Exit Sub
                     End If
+                    oDialog.Dispose()
             End Select
         Catch ex As Exception
             MsgBox(ex.Message)

@@ -119,9 +119,13 @@ Public Class frmSelectGotoActivities
                     ' "Proc" there. A plain name is searched in the project's root folder.
                     If InStr(ProcessName, "\") > 0 Then
                         arrProcessFolderPath = ProcessName.Split("\")
-                        For i = 0 To arrProcessFolderPath.Length - 2
-                            processFolder = processFolder.ProcessFolders.Item(arrProcessFolderPath(i))
-                        Next
+                        Try
+                            For i = 0 To arrProcessFolderPath.Length - 2
+                                processFolder = processFolder.ProcessFolders.Item(arrProcessFolderPath(i))
+                            Next
+                        Catch
+                            Exit Sub
+                        End Try
                         CommonFunctions.LoadProcesses(processFolder)
                         ProcessName = arrProcessFolderPath(arrProcessFolderPath.Length - 1)
 
