@@ -186,6 +186,25 @@ Public Class PageTests
     End Sub
 
     <Fact>
+    Public Sub ClientEventPage_UntickCancelled_KeepsClientCodeEditable()
+        Dim oApp As K2Studio.Application = Host.CreateApplication()
+        Dim bEdit, bGenerate As Boolean
+        Call New TemplateTests.Driver() _
+            .On("PropSheet", Sub(f) UserClick(ShowPage(f, "Event Item"), "chkScript")) _
+            .On("K2.net Studio", Sub(f) TemplateTests.Press(f, "Cancel")) _
+            .On("PropSheet", Sub(f)
+                                 Dim oPage As Control = ShowPage(f, "Event Item")
+                                 bEdit = Ctl(Of Button)(oPage, "cmdEditClientScript").Enabled
+                                 bGenerate = Ctl(Of Button)(oPage, "cmdGenCode").Enabled
+                                 Ctl(Of Button)(f, "Cancel_cmd").PerformClick()
+                             End Sub) _
+            .Run(Sheet(oApp, "Event", "ClientEvent"))
+
+        Assert.True(bEdit)
+        Assert.False(bGenerate)
+    End Sub
+
+    <Fact>
     Public Sub ClientEventPage_ExchangeWithoutMapiReference_IsRefused()
         Dim oApp As K2Studio.Application = Host.CreateApplication()
         Dim strMessage As String = ""
@@ -311,6 +330,27 @@ Public Class PageTests
         Assert.Equal("Please select at least one of following: Days, Hours, Minutes or Seconds for the Escalation Rule", strMessage)
         Assert.True(bOpen)
         Assert.Contains("Dim Hours as integer = 2", EscalationOf(oApp).Rule.Code)
+    End Sub
+
+    <Fact>
+    Public Sub EscalationRulePage_RepeatNotANumber_IsRefused()
+        Dim oApp As K2Studio.Application = Host.CreateApplication()
+        Dim strMessage As String = ""
+        Call MailEscalationWizard() _
+            .On("PropSheet", Sub(f)
+                                 Dim oPage As Control = ShowPage(f, "Escalation Rule")
+                                 UserClick(oPage, "chkRepeat1")
+                                 Ctl(Of ComboBox)(oPage, "cboRepeat1").Text = "x"
+                                 PressOK(f)
+                             End Sub) _
+            .On("K2.net Studio", Sub(f)
+                                     strMessage = TemplateTests.MessageText(f)
+                                     Answer(f)
+                                 End Sub) _
+            .On("PropSheet", Sub(f) Ctl(Of Button)(f, "Cancel_cmd").PerformClick()) _
+            .Run(Sheet(oApp, "Escalation", "EMailEscalation"))
+
+        Assert.Equal("Please enter numeric values for: Repeat", strMessage)
     End Sub
 
     <Fact>

@@ -93,6 +93,8 @@ Public Class SheetPageTests
                                     Click(f, "cmdAdd")
                                 End Sub) _
             .On("frmVariable", Variable("Amount", "Decimal", "txtNumeric", "12.5")) _
+            .On("PropSheet", Sub(f) Click(f, "cmdAdd")) _
+            .On("frmVariable", Variable("Precise", "Decimal", "txtNumeric", "1.2345678901234567891")) _
             .On("PropSheet", Sub(f)
                                  SelectRow(f, "lstData", "StringField")
                                  Click(f, "cmdEdit")
@@ -108,10 +110,12 @@ Public Class SheetPageTests
         With oProcess.DataFields
             Assert.Equal(K2Studio.EnumDataType.dtDecimal, .Item("Amount").Type)
             Assert.Equal(12.5, CDbl(.Item("Amount").Value))
+            ' A decimal keeps the digits a double would round away.
+            Assert.Equal(1.2345678901234567891D, .Item("Precise").Value)
             Assert.Equal("hello", .Item("StringField").Value)
             Assert.True(.Item("StringField").Hidden)
             Assert.Equal(K2Studio.EnumDataType.dtString, .Item("InvoiceString").Type)
-            Assert.Equal(10, .Count)
+            Assert.Equal(11, .Count)
         End With
     End Sub
 

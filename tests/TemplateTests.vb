@@ -194,6 +194,7 @@ Public Class TemplateTests
         Dim oApp As K2Studio.Application = Host.CreateApplication()
         SampleProjectUses(oApp, K2Studio.EnumLanguage.CSharp)
         Dim strSeen As New List(Of String)
+        Dim strEdited As String = "", strRowAfterEdit As String = ""
         Call IpcPages(New Driver) _
             .On("ucIPC3", Sub(f)
                               Click(f, "cmdAutoLink")
@@ -210,9 +211,22 @@ Public Class TemplateTests
                                  Click(f, "cmdNext")
                              End Sub) _
             .On("ucIPC3", Sub(f)
-                              strSeen.Add(CType(Find(f, "lvDataLink"), ListView).Items.Count.ToString)
+                              Dim oList As ListView = CType(Find(f, "lvDataLink"), ListView)
+                              strSeen.Add(oList.Items.Count.ToString)
+                              ' Sorted twice (descending), the second row is no longer the second link.
+                              For i As Integer = 1 To 2
+                                  GetType(ListView).GetMethod("OnColumnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oList, {New ColumnClickEventArgs(0)})
+                              Next
+                              oList.Items(1).Selected = True
+                              strEdited = oList.Items(1).SubItems(1).Text
+                              Click(f, "cmdEdit")
+                              strRowAfterEdit = oList.Items(1).SubItems(1).Text
                               Click(f, "cmdNext")
                           End Sub) _
+            .On("frmLinkData", Sub(f)
+                                   Type(f, "cboDirection", "Out")
+                                   Click(f, "cmdOK")
+                               End Sub) _
             .Run(Sub() EventVerbs.RunEvent(oApp, {"event", "IPCEvent", "--again"}))
 
         Assert.Equal({"SampleProject\Orders\Invoice", "ann", "9"}, strSeen.ToArray)
@@ -220,6 +234,8 @@ Public Class TemplateTests
         Assert.StartsWith("public void Main(ref IPCEventContext K2) {", strCode)
         Assert.Contains("iPort = ""6000"";", strCode)
         Assert.Contains("K2.BindField(IPCBindType.ProcXml, ""Order"", ""Order"", IPCBindDirection.InOut);", strCode)
+        Assert.Equal(strEdited, strRowAfterEdit)
+        Assert.Contains("""" & strEdited.Split(""""c)(1) & """, IPCBindDirection.Out);", strCode)
     End Sub
 
     <Fact>

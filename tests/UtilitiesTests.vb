@@ -7,6 +7,9 @@ Public Class UtilitiesTests
         Assert.Equal("""Hi "" & K2.ProcessInstance.Folio & "" there""", GeneralMod.GetK2Str("Hi [{K2.ProcessInstance.Folio}] there"))
         Assert.Equal("K2.ProcessInstance.DataFields(""Amount"").Value", GeneralMod.GetK2Str("[{K2.ProcessInstance.DataFields(""Amount"").Value}]"))
         Assert.Equal("""a"" & System.Environment.NewLine & ""b""", GeneralMod.GetK2Str("a" & vbCrLf & "b"))
+        ' A text that starts with a line break, or holds a + before a field, stays one literal.
+        Assert.Equal("System.Environment.NewLine & ""abc""", GeneralMod.GetK2Str(vbCrLf & "abc"))
+        Assert.Equal("""1+1 "" + K2.ProcessInstance.Folio", GeneralMod.GetK2StrCSharp("1+1 [{K2.ProcessInstance.Folio}]"))
         Assert.Equal("""Say \""\\"" + K2.StringTable[""Server""]", GeneralMod.GetK2StrCSharp("Say ""\[{K2.StringTable(""Server"")}]"))
     End Sub
 
