@@ -175,43 +175,43 @@ Public Class SMTPNotification
         Dim Valid As Boolean = False
 
         If txtFrom.Text.Trim.Length = 0 Then
-            MsgBox("Please enter the From Address", CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
+            MsgBox("Please enter the From Address", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "K2.net Studio")
             txtFrom.Focus()
             ' Exit Function here returns False, the default value of the Boolean result.
             Exit Function
         ElseIf K2FieldDoesContainSpaces(txtFrom.Text.Trim) = True Then
-            MsgBox("The ""From"" field may not contain any spaces", CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
+            MsgBox("The ""From"" field may not contain any spaces", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "K2.net Studio")
             txtFrom.Focus()
             Return False
         ElseIf optEmailAddress.Checked = True AndAlso _
             txtEmailAddress.Text.Trim.Length = 0 Then
-            MsgBox("Please enter the Email Address", CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
+            MsgBox("Please enter the Email Address", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "K2.net Studio")
             txtEmailAddress.Focus()
             Exit Function
         ElseIf chkUseDefaultMailServer.Checked = False AndAlso _
             txtMailServer.Text.Trim.Length = 0 Then
-            MsgBox("Please enter the SMTP Server", CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
+            MsgBox("Please enter the SMTP Server", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "K2.net Studio")
             txtMailServer.Focus()
             Return False
         ElseIf optFile.Checked = True And _
             optFile.Enabled = True AndAlso _
             txtAttachmentPath.Text.Length = 0 Then
-            MsgBox("Please select the Attachment File", CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
+            MsgBox("Please select the Attachment File", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "K2.net Studio")
             Exit Function
         ElseIf optProcessData.Checked = True And _
             optProcessData.Enabled = True AndAlso _
             txtProcessDataField.Text.Length = 0 Then
-            MsgBox("Please select the Process Field", CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
+            MsgBox("Please select the Process Field", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "K2.net Studio")
             Exit Function
         ElseIf optProcessData.Checked = True And _
            optProcessData.Enabled = True AndAlso _
            txtTempDirectory.Text.Length = 0 Then
-            MsgBox("Please select the Temp Directory", CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
+            MsgBox("Please select the Temp Directory", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "K2.net Studio")
             Exit Function
         ElseIf optProcessData.Checked = True And _
             optProcessData.Enabled = True AndAlso _
             txtFileName.Text.Length = 0 Then
-            MsgBox("Please Enter the File Name", CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
+            MsgBox("Please Enter the File Name", MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "K2.net Studio")
             txtFileName.Focus()
             Exit Function
 
@@ -463,7 +463,7 @@ Public Class SMTPNotification
             oDataBrowser.Dispose()
 
         Catch ex As Exception
-            MsgBox(ex.Message, CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
+            MsgBox(ex.Message, MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "K2.net Studio")
         End Try
     End Sub
 
@@ -480,7 +480,7 @@ Public Class SMTPNotification
             oDataBrowser.Dispose()
 
         Catch ex As Exception
-            MsgBox(ex.Message, CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
+            MsgBox(ex.Message, MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "K2.net Studio")
         End Try
     End Sub
 
@@ -497,7 +497,7 @@ Public Class SMTPNotification
             oDataBrowser.Dispose()
 
         Catch ex As Exception
-            MsgBox(ex.Message, CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
+            MsgBox(ex.Message, MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "K2.net Studio")
         End Try
     End Sub
 
@@ -527,7 +527,7 @@ Public Class SMTPNotification
             oDataBrowser.Dispose()
 
         Catch ex As Exception
-            MsgBox(ex.Message, CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
+            MsgBox(ex.Message, MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "K2.net Studio")
         End Try
 
     End Sub
@@ -545,7 +545,7 @@ Public Class SMTPNotification
             oDataBrowser.Dispose()
 
         Catch ex As Exception
-            MsgBox(ex.Message, CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
+            MsgBox(ex.Message, MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "K2.net Studio")
         End Try
     End Sub
 
@@ -562,7 +562,7 @@ Public Class SMTPNotification
             oDataBrowser.Dispose()
 
         Catch ex As Exception
-            MsgBox(ex.Message, CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
+            MsgBox(ex.Message, MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "K2.net Studio")
         End Try
     End Sub
 
@@ -579,7 +579,7 @@ Public Class SMTPNotification
             oDataBrowser.Dispose()
 
         Catch ex As Exception
-            MsgBox(ex.Message, CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
+            MsgBox(ex.Message, MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "K2.net Studio")
         End Try
     End Sub
 
@@ -596,7 +596,7 @@ Public Class SMTPNotification
             oDataBrowser.Dispose()
 
         Catch ex As Exception
-            MsgBox(ex.Message, CType(MsgBoxStyle.Information + MsgBoxStyle.OkOnly, Integer), "K2.net Studio")
+            MsgBox(ex.Message, MsgBoxStyle.Information + MsgBoxStyle.OkOnly, "K2.net Studio")
         End Try
     End Sub
 

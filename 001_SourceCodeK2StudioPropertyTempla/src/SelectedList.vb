@@ -83,7 +83,7 @@ Public Class SelectedList
                 ' delete stays in TempLib.
                 For Each fiA In di.GetFiles("*.*")
                     Try
-                        oArrayList.Add(CType(fiA, FileSystemInfo).FullName)
+                        oArrayList.Add(fiA.FullName)
                     Catch
 
                     End Try
@@ -141,7 +141,7 @@ Public Class SelectedList
                 ' not exist. Subfolders, TempLib among them, are left in place.
                 For Each fiA In di.GetFiles("*.*")
                     Try
-                        System.IO.File.Delete(CType(fiA, FileSystemInfo).FullName)
+                        System.IO.File.Delete(fiA.FullName)
                     Catch
                     End Try
                 Next
@@ -166,7 +166,7 @@ Public Class SelectedList
                 If Not blnCopyFailed Then
                     For Each fiA In di.GetFiles("*.*")
                         Try
-                            System.IO.File.Delete(CType(fiA, FileSystemInfo).FullName)
+                            System.IO.File.Delete(fiA.FullName)
                         Catch
 
                         End Try
