@@ -29,7 +29,7 @@ Public Class DataFieldControl
         oListViewItem.SubItems.Add(type)
 
         ' The type match ignores case, and value must not be Nothing because its Length is read.
-        If type.ToLower.ToString = "date" And value.Length > 0 Then
+        If type.ToLower = "date" And value.Length > 0 Then
             Try
                 ' Implicit conversion uses the current culture; a string it cannot read raises and
                 ' falls to the Catch.

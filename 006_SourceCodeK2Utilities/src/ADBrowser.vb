@@ -210,7 +210,7 @@ Public Class ADBrowser
                             HasChildren = True
                         Case Else
                             .Name = dse.Properties("name").Item(0).ToString
-                            ImageIndex = 0
+                            ImageIndex = INDEX_FOLDER
                             HasChildren = True
                     End Select
                 End With

@@ -302,7 +302,7 @@ Public Class DSHelper
 	Public Function GetManager(ByVal psDomainReference As String) As DirectoryEntry
 
 		Dim oRoot As DirectoryEntry = New DirectoryEntry(psDomainReference)
-		Dim sClass As String = oRoot.SchemaClassName.ToLower.ToString
+		Dim sClass As String = oRoot.SchemaClassName.ToLower
 		'Check if the Object to get the Manager from is a user
 		If sClass = "user" Then
 			If oRoot.Properties.Contains("manager") Then

@@ -364,7 +364,7 @@ Public Class DataFieldImportObject
                 For Each oItem In oListView.Items
                     oDataField = New DataFieldObject
                     With oDataField
-                        .Name = oItem.Text.ToString.Trim
+                        .Name = oItem.Text.Trim
                         .Type = GetK2DataType(oItem.SubItems(1).Text)
                         .Value = oItem.SubItems(2).Text
                         .MetaData = oItem.SubItems(3).Text
@@ -406,7 +406,7 @@ Public Class DataFieldImportObject
                 For Each oItem In oListView.Items
                     oXMLField = New XMLFieldObject
                     With oXMLField
-                        .Name = oItem.Text.ToString.Trim
+                        .Name = oItem.Text.Trim
                         .Schema = oItem.SubItems(1).Text
                         .MetaData = oItem.SubItems(2).Text
                         If oItem.SubItems(3).Text.Trim.ToUpper = "Y" Then

@@ -16,7 +16,7 @@ Public Class Resolver
         Dim loDirectoryEntry As DirectoryEntry
         loEntry = New DirectoryEntry(psDomainReference)
 
-        loSchemaClassName = loEntry.SchemaClassName.ToLower.ToString
+        loSchemaClassName = loEntry.SchemaClassName.ToLower
         If loSchemaClassName = "user" Then
             Dim lsParent As String
             lsParent = loEntry.Parent.Path
