@@ -85,7 +85,7 @@ Public Class ClientEventCodeItem
                 If MsgBox("All the Client Side Check options will be erased, do you want to continue ?", MsgBoxStyle.OKCancel, "K2.net Studio") = MsgBoxResult.OK Then
                     ' Resets the code to an empty Main stub in the project's language. Any
                     ' generated or hand-written body is lost.
-                    If oK2CodeItem.Parent.Project.Language = K2Studio.EnumLanguage.k2CS Then
+                    If oK2CodeItem.Parent.Project.Language = K2Studio.EnumLanguage.CSharp Then
                         oK2CodeItem.Code = "public void Main(ClientEventContext K2)" & vbCrLf
                         oK2CodeItem.Code &= "{" & vbCrLf
                         oK2CodeItem.Code &= "}" & vbCrLf
@@ -160,7 +160,7 @@ Public Class ClientEventCodeItem
         Else
             If bShowClientMessage And Not optCode.Checked Then
                 If MsgBox("All the Client Side Code will be erased, do you want to continue ?", MsgBoxStyle.OKCancel, "K2.net Studio") = MsgBoxResult.OK Then
-                    If oK2CodeItem.Parent.Project.Language = K2Studio.EnumLanguage.k2CS Then
+                    If oK2CodeItem.Parent.Project.Language = K2Studio.EnumLanguage.CSharp Then
                         oK2CodeItem.Code = "public void Main(ClientEventContext K2)" & vbCrLf
                         oK2CodeItem.Code &= "{" & vbCrLf
                         oK2CodeItem.Code &= "}" & vbCrLf
@@ -280,7 +280,7 @@ Public Class ClientEventCodeItem
         ' Default the code
         If oK2CodeItem.Code.Length = 0 Then
             ' An item with no code gets an empty Main stub in the project's language.
-            If oK2CodeItem.Parent.Project.Language = K2Studio.EnumLanguage.k2CS Then
+            If oK2CodeItem.Parent.Project.Language = K2Studio.EnumLanguage.CSharp Then
                 oK2CodeItem.Code = "public void Main(ClientEventContext K2)" & vbCrLf
                 oK2CodeItem.Code &= "{" & vbCrLf
                 oK2CodeItem.Code &= "}" & vbCrLf

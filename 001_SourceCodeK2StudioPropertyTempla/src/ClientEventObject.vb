@@ -104,7 +104,7 @@ Public Class ClientEventObject
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Overridable Function GenerateEventCode(ByVal oProject As Project) As String
-        If oProject.Language = EnumLanguage.LangCSharp Then
+        If oProject.Language = EnumLanguage.CSharp Then
             Return GenerateEventCodeCSharp(oProject)
         Else
             Return GenerateEventCodeVB(oProject)

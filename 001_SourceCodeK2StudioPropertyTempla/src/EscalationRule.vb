@@ -131,7 +131,7 @@ Public Class DefaultEscalationRuleObject
     ''' Only a C# project gets C# code. Every other language gets VB.
     ''' </summary>
     Public Function GenerateCode(ByVal oProject As K2Studio.Project) As String
-        If (oProject.Language = K2Studio.EnumLanguage.eSourceCodeLanguage_CSharp) Then
+        If (oProject.Language = K2Studio.EnumLanguage.CSharp) Then
             Return GenerateCodeCSharp()
         Else
             Return GenerateCodeVB()

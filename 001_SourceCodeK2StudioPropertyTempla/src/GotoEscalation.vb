@@ -110,8 +110,8 @@ Public Class GotoEscalationObject
 #End Region
 
     Public Function GenerateCode(ByVal oProject As K2Studio.Project) As String
-        ' Only elCharp gets C#. Every other language gets VB.
-        If oProject.Language = K2Studio.EnumLanguage.elCharp Then
+        ' Only CSharp gets C#. Every other language gets VB.
+        If oProject.Language = K2Studio.EnumLanguage.CSharp Then
             Return GenerateCodeCSharp()
         Else
             Return GenerateCodeVB()

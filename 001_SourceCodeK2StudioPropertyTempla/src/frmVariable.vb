@@ -312,9 +312,9 @@ Partial Public Class frmVariable
                 ' Real and Decimal kinds allow one decimal point and Int32 and Int64 allow none.
                 ' Any other kind leaves the key accepted.
                 Select Case GeneralMod.GetK2DataType(Me.cmbData.Text)
-                    Case K2Studio.EnumDataType.Real, K2Studio.EnumDataType.Decimal
+                    Case K2Studio.EnumDataType.dtDouble, K2Studio.EnumDataType.dtDecimal
                         If InStr(Me.txtNumeric.Text, ".") > 0 Then e.Handled = True
-                    Case K2Studio.EnumDataType.Int32, K2Studio.EnumDataType.Int64
+                    Case K2Studio.EnumDataType.dtInteger, K2Studio.EnumDataType.dtLong
                         e.Handled = True
                 End Select
             Case Else

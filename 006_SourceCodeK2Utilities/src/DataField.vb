@@ -417,19 +417,19 @@ Friend Class SelectData
     ''' </summary>
     Private Function GetDataType(ByVal iDataType As Integer) As String
         Select Case iDataType
-            Case CInt(K2Studio.EnumDataType.Bool)
+            Case CInt(K2Studio.EnumDataType.dtBoolean)
                 Return "boolean"
-            Case CInt(K2Studio.EnumDataType.DateTime)
+            Case CInt(K2Studio.EnumDataType.dtDate)
                 Return "date"
-            Case CInt(K2Studio.EnumDataType.Decimal)
+            Case CInt(K2Studio.EnumDataType.dtDecimal)
                 Return "decimal"
-            Case CInt(K2Studio.EnumDataType.Float)
+            Case CInt(K2Studio.EnumDataType.dtDouble)
                 Return "double"
-            Case CInt(K2Studio.EnumDataType.Int)
+            Case CInt(K2Studio.EnumDataType.dtInteger)
                 Return "integer"
-            Case CInt(K2Studio.EnumDataType.Long)
+            Case CInt(K2Studio.EnumDataType.dtLong)
                 Return "long"
-            Case CInt(K2Studio.EnumDataType.String)
+            Case CInt(K2Studio.EnumDataType.dtString)
                 Return "string"
             Case Else
                 Return ""

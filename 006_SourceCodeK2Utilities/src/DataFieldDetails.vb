@@ -71,11 +71,11 @@ Public Class DataFieldDetails
                     Me.cmbData.Text = GetK2DataTypeString(oDataField.Type)
 
                     Select Case oDataField.Type
-                        Case K2Studio.EnumDataType.Boolean
+                        Case K2Studio.EnumDataType.dtBoolean
                             ' CStr of a Boolean gives "True" or "False", matching the two items
                             ' exactly.
                             cboBoolean.SelectedIndex = cboBoolean.FindStringExact(CStr(oDataField.Value))
-                        Case K2Studio.EnumDataType.Date
+                        Case K2Studio.EnumDataType.dtDate
                             ' Builds an unpadded "#m/d/yyyy#" string, for example "#5/6/2003#".
                             ' Only the date part is compared and the time of day is ignored.
                             strDate = "#" & CDate(oDataField.Value).Month & "/" & CDate(oDataField.Value).Day & "/" & CDate(oDataField.Value).Year & "#"
@@ -92,17 +92,17 @@ Public Class DataFieldDetails
                                 DateTimePicker.Value = CDate(oDataField.Value)
                                 TimePicker.Value = CDate(oDataField.Value)
                             End If
-                        Case K2Studio.EnumDataType.Decimal
+                        Case K2Studio.EnumDataType.dtDecimal
                             txtNumeric.Text = CStr(oDataField.Value)
-                        Case K2Studio.EnumDataType.Double
+                        Case K2Studio.EnumDataType.dtDouble
                             txtNumeric.Text = CStr(oDataField.Value)
-                        Case K2Studio.EnumDataType.Integer
+                        Case K2Studio.EnumDataType.dtInteger
                             txtNumeric.Text = CStr(oDataField.Value)
-                        Case K2Studio.EnumDataType.Long
+                        Case K2Studio.EnumDataType.dtLong
                             txtNumeric.Text = CStr(oDataField.Value)
-                        Case K2Studio.EnumDataType.String
+                        Case K2Studio.EnumDataType.dtString
                             txtInitialValue.Text = CStr(oDataField.Value)
-                        Case K2Studio.EnumDataType.Binary
+                        Case K2Studio.EnumDataType.dtBinary
                             txtInitialValue.Text = ""
                     End Select
 
@@ -182,7 +182,7 @@ Public Class DataFieldDetails
                     oDataField.Name = strName
                     oDataField.Type = GetK2DataType(strData)
                     Select Case oDataField.Type
-                        Case K2Studio.EnumDataType.Date
+                        Case K2Studio.EnumDataType.dtDate
                             If strInitialValue.Length = 0 Then
                                 ' Writes the empty-date sentinel that PopulateForm recognises, so
                                 ' keep both places in step.
@@ -190,19 +190,19 @@ Public Class DataFieldDetails
                             Else
                                 oDataField.Value = CStr(strInitialValue)
                             End If
-                        Case K2Studio.EnumDataType.Boolean
+                        Case K2Studio.EnumDataType.dtBoolean
                             oDataField.Value = CBool(strInitialValue)
-                        Case K2Studio.EnumDataType.Decimal
+                        Case K2Studio.EnumDataType.dtDecimal
                             oDataField.Value = CDec(strInitialValue)
-                        Case K2Studio.EnumDataType.Double
+                        Case K2Studio.EnumDataType.dtDouble
                             oDataField.Value = CDbl(strInitialValue)
-                        Case K2Studio.EnumDataType.Integer
+                        Case K2Studio.EnumDataType.dtInteger
                             oDataField.Value = CInt(strInitialValue)
-                        Case K2Studio.EnumDataType.Long
+                        Case K2Studio.EnumDataType.dtLong
                             oDataField.Value = CLng(strInitialValue)
-                        Case K2Studio.EnumDataType.String
+                        Case K2Studio.EnumDataType.dtString
                             oDataField.Value = CStr(strInitialValue)
-                        Case K2Studio.EnumDataType.Binary
+                        Case K2Studio.EnumDataType.dtBinary
                         ' Binary fields keep whatever value they already had.
                         Case Else
                             oDataField.Value = strInitialValue

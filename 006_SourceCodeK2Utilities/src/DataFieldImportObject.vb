@@ -163,9 +163,9 @@ Public Class DataFieldImportObject
                     Dim oDataType As EnumDataType = oDataField.Value.Type
                     If Me.CopyInitialValues = True Then
                         Select Case oDataType
-                            Case EnumDataType.Binary
+                            Case EnumDataType.dtBinary
                                 oItem.SubItems.Add("")
-                            Case EnumDataType.DateTime
+                            Case EnumDataType.dtDate
                                 ' A value equal to this date is shown as an empty cell.
                                 If oDataField.Value.Value = "#12/30/1899#" Then
                                     oItem.SubItems.Add("")
@@ -186,11 +186,11 @@ Public Class DataFieldImportObject
                         ' Without copied values each type shows its default: False, empty text
                         ' or 0. A type not listed adds no value cell.
                         Select Case oDataType
-                            Case EnumDataType.Boolean
+                            Case EnumDataType.dtBoolean
                                 oItem.SubItems.Add("False")
-                            Case EnumDataType.DateTime, EnumDataType.String, EnumDataType.Binary
+                            Case EnumDataType.dtDate, EnumDataType.dtString, EnumDataType.dtBinary
                                 oItem.SubItems.Add("")
-                            Case EnumDataType.Decimal, EnumDataType.Double, EnumDataType.Integer, EnumDataType.Long
+                            Case EnumDataType.dtDecimal, EnumDataType.dtDouble, EnumDataType.dtInteger, EnumDataType.dtLong
                                 oItem.SubItems.Add(CStr(0))
                         End Select
                     End If

@@ -1847,21 +1847,21 @@ Public Module GeneralMod
 
     Public Function GetK2DataTypeString(ByVal DataType As K2Studio.EnumDataType) As String
         Select Case DataType
-            Case K2Studio.EnumDataType.edtBoolean
+            Case K2Studio.EnumDataType.dtBoolean
                 Return "Boolean"
-            Case K2Studio.EnumDataType.edtDate
+            Case K2Studio.EnumDataType.dtDate
                 Return "Date"
-            Case K2Studio.EnumDataType.edtDecimal
+            Case K2Studio.EnumDataType.dtDecimal
                 Return "Decimal"
-            Case K2Studio.EnumDataType.edtDouble
+            Case K2Studio.EnumDataType.dtDouble
                 Return "Double"
-            Case K2Studio.EnumDataType.edtInteger
+            Case K2Studio.EnumDataType.dtInteger
                 Return "Integer"
-            Case K2Studio.EnumDataType.edtLong
+            Case K2Studio.EnumDataType.dtLong
                 Return "Long"
-            Case K2Studio.EnumDataType.edtString
+            Case K2Studio.EnumDataType.dtString
                 Return "String"
-            Case K2Studio.EnumDataType.edtBinary
+            Case K2Studio.EnumDataType.dtBinary
                 Return "Binary"
             Case Else
                 Return "Undefined"
@@ -1875,21 +1875,21 @@ Public Module GeneralMod
     Public Function GetK2DataType(ByVal DataType As String) As K2Studio.EnumDataType
         Select Case DataType.Trim.ToUpper
             Case "BOOLEAN"
-                Return K2Studio.EnumDataType.edtBoolean
+                Return K2Studio.EnumDataType.dtBoolean
             Case "DATE"
-                Return K2Studio.EnumDataType.edtDate
+                Return K2Studio.EnumDataType.dtDate
             Case "DECIMAL"
-                Return K2Studio.EnumDataType.edtDecimal
+                Return K2Studio.EnumDataType.dtDecimal
             Case "DOUBLE"
-                Return K2Studio.EnumDataType.edtDouble
+                Return K2Studio.EnumDataType.dtDouble
             Case "INTEGER"
-                Return K2Studio.EnumDataType.edtInteger
+                Return K2Studio.EnumDataType.dtInteger
             Case "LONG"
-                Return K2Studio.EnumDataType.edtLong
+                Return K2Studio.EnumDataType.dtLong
             Case "STRING"
-                Return K2Studio.EnumDataType.edtString
+                Return K2Studio.EnumDataType.dtString
             Case "BINARY"
-                Return K2Studio.EnumDataType.edtBinary
+                Return K2Studio.EnumDataType.dtBinary
         End Select
     End Function
 

@@ -12,38 +12,11 @@ Namespace K2Studio
         dtLong = 6
         dtString = 7
         dtBinary = 8
-        edtBoolean = dtBoolean
-        edtDate = dtDate
-        edtDecimal = dtDecimal
-        edtDouble = dtDouble
-        edtInteger = dtInteger
-        edtLong = dtLong
-        edtString = dtString
-        edtBinary = dtBinary
-        [Boolean] = dtBoolean
-        [Date] = dtDate
-        [Decimal] = dtDecimal
-        [Double] = dtDouble
-        [Integer] = dtInteger
-        [Long] = dtLong
-        [String] = dtString
-        Binary = dtBinary
-        Bool = dtBoolean
-        DateTime = dtDate
-        Real = dtDouble
-        Float = dtDouble
-        Int = dtInteger
-        Int32 = dtInteger
-        Int64 = dtLong
     End Enum
 
     Public Enum EnumLanguage
         VB = 0
         CSharp = 1
-        elCharp = CSharp
-        k2CS = CSharp
-        eSourceCodeLanguage_CSharp = CSharp
-        LangCSharp = CSharp
     End Enum
 
     Public Enum EnumEvent
