@@ -1,4 +1,4 @@
-Imports sSG = SourceCode.K2PTI
+Imports K2PTI = SourceCode.K2PTI
 
 ''' <summary>
 ''' Builds and shows the property sheet for one process, with one page per object in a fixed order.
@@ -26,19 +26,19 @@ Public Class Process
         'add all nodes for the various types of objects (general, WorkingHours, etc)
         x.AddRootNode("Title")
 
-        'add the general process page (sSG.IPTProcessGeneral)
+        'add the general process page (K2PTI.IPTProcessGeneral)
         GetGeneralProcess()
 
-        'add the workinghours page (sSG.IPTWorkingHours)
+        'add the workinghours page (K2PTI.IPTWorkingHours)
         GetWorkingHours()
 
-        'add the datafields page (sSG.IPTDataFields)
+        'add the datafields page (K2PTI.IPTDataFields)
         GetDataFields()
 
         'add the XMLfields page
         GetXMLFields()
 
-        'add the Exceptions page (sSG.IPTExceptions)
+        'add the Exceptions page (K2PTI.IPTExceptions)
         GetExceptions()
 
         ' Modal. It returns only after the sheet is closed.
@@ -49,7 +49,7 @@ Public Class Process
     End Function
 
     Public Sub GetGeneralProcess()
-        Dim procGeneral As sSG.IPTProcessGeneral
+        Dim procGeneral As K2PTI.IPTProcessGeneral
 
 
         'instantiate the general sheet (procGeneral) with a SmartObject
@@ -77,7 +77,7 @@ Public Class Process
     End Sub
 
     Public Sub GetWorkingHours()
-        Dim ProcessWH As sSG.IPTWorkingHours
+        Dim ProcessWH As K2PTI.IPTWorkingHours
 
 
         ' This is read outside the Try, so a failure here is not caught and stops Execute.
@@ -101,7 +101,7 @@ Public Class Process
     End Sub
 
     Public Sub GetDataFields()
-        Dim dataFields As sSG.IPTDataFields
+        Dim dataFields As K2PTI.IPTDataFields
 
         m_data = m_Process.DataFields()
 
@@ -124,7 +124,7 @@ Public Class Process
     End Sub
 
     Public Sub GetXMLFields()
-        Dim xmlFields As sSG.IPTXMLFields
+        Dim xmlFields As K2PTI.IPTXMLFields
 
         m_XMLFields = m_Process.XmlFields()
 
@@ -147,7 +147,7 @@ Public Class Process
     End Sub
 
     Public Sub GetExceptions()
-        Dim procExceptions As sSG.IPTExceptions
+        Dim procExceptions As K2PTI.IPTExceptions
 
         m_exception = m_Process.Exception
 

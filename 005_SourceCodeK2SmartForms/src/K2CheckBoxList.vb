@@ -296,7 +296,7 @@ Public Class K2CheckboxList
         Dim TargetNode As System.Xml.XmlNode
         Dim SelectNodeName As System.Xml.XmlNode
 
-        Dim nsmigr As System.Xml.XmlNamespaceManager
+        Dim nsMgr As System.Xml.XmlNamespaceManager
 
         'Loads the Xml into the xmlbuilder-Document
         Dim sXml As String = CStr(Pg.XMLDocuments.Item(XMLIndex))
@@ -325,11 +325,11 @@ Public Class K2CheckboxList
             TargetNode = xDoc.SelectSingleNode(Nodeselection)
             SelectNodeName = xDoc.SelectSingleNode(Nodeselection & "/" & SibNode)
         Else
-            nsmigr = New System.Xml.XmlNamespaceManager(xDoc.NameTable)
+            nsMgr = New System.Xml.XmlNamespaceManager(xDoc.NameTable)
             ' Registers the document's own prefix so prefixed steps in Nodeselection resolve.
-            nsmigr.AddNamespace(TargetNamespaceDocPrefix, XmlTargetNamespace)
-            TargetNode = xDoc.SelectSingleNode(Nodeselection, nsmigr)
-            SelectNodeName = xDoc.SelectSingleNode(Nodeselection & "/" & SibNode, nsmigr)
+            nsMgr.AddNamespace(TargetNamespaceDocPrefix, XmlTargetNamespace)
+            TargetNode = xDoc.SelectSingleNode(Nodeselection, nsMgr)
+            SelectNodeName = xDoc.SelectSingleNode(Nodeselection & "/" & SibNode, nsMgr)
             ' In a namespaced document the last XPath step must carry a prefix such as "ns:Item",
             ' or index 1 throws.
             nodeName = Split(nodeName, ":")(1)

@@ -452,8 +452,8 @@ Public Class K2DataGrid
         ' OnDataBinding use the cell index as the column index, and AddBlankRow reads
         ' ColumnList(i) with the same i. The data columns must therefore stay first and in
         ' DataColumns order.
-        Dim OJE As ButtonColumn
-        Dim OJE2 As EditCommandColumn
+        Dim colDelete As ButtonColumn
+        Dim colEdit As EditCommandColumn
         Dim XmlDoc As New XmlDocument
 
         Columns.Clear()
@@ -467,25 +467,25 @@ Public Class K2DataGrid
             ' apart by button text, so these texts must match its Select Case. Empty Update and
             ' Cancel texts leave that column without buttons on a row in edit mode.
             If AllowAdd Then
-                OJE2 = New EditCommandColumn
-                Columns.Add(OJE2)
-                OJE2.EditText = "Add"
-                OJE2.UpdateText = ""
-                OJE2.CancelText = ""
+                colEdit = New EditCommandColumn
+                Columns.Add(colEdit)
+                colEdit.EditText = "Add"
+                colEdit.UpdateText = ""
+                colEdit.CancelText = ""
             End If
 
-            OJE2 = New EditCommandColumn
-            OJE2.EditText = "Edit"
-            OJE2.UpdateText = "Update"
-            OJE2.CancelText = "Cancel"
-            Columns.Add(OJE2)
+            colEdit = New EditCommandColumn
+            colEdit.EditText = "Edit"
+            colEdit.UpdateText = "Update"
+            colEdit.CancelText = "Cancel"
+            Columns.Add(colEdit)
         End If
 
         If AllowDelete Then
-            OJE = New ButtonColumn
-            Columns.Add(OJE)
-            OJE.Text = "Delete"
-            OJE.CommandName = "Delete"
+            colDelete = New ButtonColumn
+            Columns.Add(colDelete)
+            colDelete.Text = "Delete"
+            colDelete.CommandName = "Delete"
         End If
         ' Without this the DataTable bound in BuildDataRows would add its own columns.
         AutoGenerateColumns = False

@@ -261,7 +261,6 @@ Public Class K2Listbox
         Dim oItemCollection As New Collection
         Dim oItem As ListItem
         Dim xdDoc As New System.Xml.XmlDocument
-        Dim oVoiCollection As New Collection
 
         For Each oItem In Items
             If oItem.Selected Then

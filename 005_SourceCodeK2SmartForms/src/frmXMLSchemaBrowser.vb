@@ -47,7 +47,7 @@ Public Class frmXMLSchemaBrowser
 
 #Region " Methods "
     Private Sub GetK2Objects()
-        Dim KV As Collection
+        Dim colSolutions As Collection
         Dim SolutionName As String = ""
         Dim ProjectName As String = ""
         Dim ProcessName As String = ""
@@ -61,7 +61,7 @@ Public Class frmXMLSchemaBrowser
         Dim arrThePath As String()
         Dim ProcessItem As Object
 
-        KV = New Collection
+        colSolutions = New Collection
 
         With ParentPage
             SolutionName = IIf(Not .Solution Is Nothing, .Solution, "")
@@ -73,16 +73,16 @@ Public Class frmXMLSchemaBrowser
 
         ' The solutions are looked up by name as keys. A name that is not found throws, and the
         ' Catch below turns that into Nothing.
-        KV = K2StudioROT.GetRunningK2Studio()
+        colSolutions = K2StudioROT.GetRunningK2Studio()
 
-        If KV.Count > 0 Then
+        If colSolutions.Count > 0 Then
 
             'get the solution
             Try
                 If SolutionName = "" Then
                     Solution = Nothing
                 Else
-                    Solution = KV.Item(SolutionName)
+                    Solution = colSolutions.Item(SolutionName)
                 End If
             Catch
                 Solution = Nothing

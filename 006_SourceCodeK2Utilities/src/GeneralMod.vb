@@ -1339,16 +1339,16 @@ Public Module GeneralMod
             If bHasCredentials = True Then
                 'create Networkcredentials object with username and password and also create credentialcache object
                 Dim nwcBasic As System.Net.NetworkCredential
-                Dim bsiccrdntlCache As System.Net.CredentialCache
+                Dim basicCredentialCache As System.Net.CredentialCache
 
                 nwcBasic = New System.Net.NetworkCredential(strUsername, strPassword, strDomain)
 
-                bsiccrdntlCache = New System.Net.CredentialCache()
-                bsiccrdntlCache.Add(uSharePointSite, "BASIC", nwcBasic)
+                basicCredentialCache = New System.Net.CredentialCache()
+                basicCredentialCache.Add(uSharePointSite, "BASIC", nwcBasic)
 
                 ' This replaces the whole cache: the Negotiate and NTLM entries added above are
                 ' not kept when basic credentials are present.
-                objCredentialCache = bsiccrdntlCache
+                objCredentialCache = basicCredentialCache
 
             End If
         Catch
@@ -1769,7 +1769,7 @@ Public Module GeneralMod
         Dim CurrentString As String
         Dim sCount As Integer
         Dim kv As Collections.DictionaryEntry
-        Dim ssk As Specialized.StringDictionary
+        Dim dictServerValues As Specialized.StringDictionary
         Dim i As IEnumerator
         Dim Server As String
         Dim End1, Start As Integer
@@ -1805,14 +1805,14 @@ Public Module GeneralMod
                 Start = CurrentString.IndexOf("""") + 1
                 End1 = CurrentString.LastIndexOf("""")
                 CurrentString = CurrentString.Substring(Start, End1 - Start)
-                ssk = New Specialized.StringDictionary
-                GetStringTableVariables(K2Process, CurrentString, sCount, ssk)
+                dictServerValues = New Specialized.StringDictionary
+                GetStringTableVariables(K2Process, CurrentString, sCount, dictServerValues)
 
                 ' If exactly one server holds the variable, it is used; if none does, an error is
                 ' thrown. With several, the variable is accepted only if all hold the same value,
                 ' compared case-insensitively, and the first server found is named in the xPath.
                 If sCount = 1 Then
-                    For Each kv In ssk
+                    For Each kv In dictServerValues
                         ' Server receives the entry's value and key the export server's name.
                         Server = kv.Value
                         key = kv.Key
@@ -1824,7 +1824,7 @@ Public Module GeneralMod
 
                     Else
                         Dim bFirst As Boolean = False
-                        For Each kv In ssk
+                        For Each kv In dictServerValues
                             If bFirst = False Then
                                 bFirst = True
                                 Server = kv.Value
