@@ -222,7 +222,7 @@ Public Class RedirectRule
            ''' Main that runs each one and adds its recipients when IsSuccess is set.
            ''' </summary>
            Private Function GenCodeCS() As String
-               Dim iXMLC As Object = 0
+               Dim iDestIndex As Object = 0
                Dim bXMLUsed As Boolean = False
                Dim cb As New CCodeBuilder
                Dim oDest As CDestination
@@ -260,11 +260,11 @@ Public Class RedirectRule
                ' The counter restarts here, and the Main loop restarts it too. Both loops walk
                ' the same collection, so oDestN in Main always refers to the CDestN class built
                ' here.
-               iXMLC = 0
+               iDestIndex = 0
                For Each oDest In oDestinations
                    Dim sRuleCode As String = oDest.RulesCODE.Trim()
-                   iXMLC += 1
-                   Dim cboDestClass As New CCodeBuilderObject("private class CDest" & iXMLC.ToString() & " {", "}", "class")
+                   iDestIndex += 1
+                   Dim cboDestClass As New CCodeBuilderObject("private class CDest" & iDestIndex.ToString() & " {", "}", "class")
                    With cboDestClass.CodeLines
                        .Add("public bool IsSuccess = false;")
                        ' A destination with no rule code gets a Main that always sets IsSuccess,
@@ -292,12 +292,12 @@ Public Class RedirectRule
                    ' The VB generator can pass RulesAllTrue unchanged because VB accepts
                    ' True/False as written.
                    .Add("bool bAllTrue = {0};", RulesAllTrue.ToString().ToLower())
-                   iXMLC = 0
+                   iDestIndex = 0
                    For Each oDest In oDestinations
-                       iXMLC += 1
-                       .Add("CDest{0} oDest{0} = new CDest{0}();", iXMLC)
-                       .Add("oDest{0}.Main(ref K2);", iXMLC)
-                       .Add("if (oDest{0}.IsSuccess == true) {", iXMLC)
+                       iDestIndex += 1
+                       .Add("CDest{0} oDest{0} = new CDest{0}();", iDestIndex)
+                       .Add("oDest{0}.Main(ref K2);", iDestIndex)
+                       .Add("if (oDest{0}.IsSuccess == true) {", iDestIndex)
                        Dim oB As CSendToBehaviour
                        For Each oB In oDest.SendToBehaviours
                            Dim oSTICount As Long = oB.SendToItems.Count
@@ -397,7 +397,7 @@ Public Class RedirectRule
            ''' other, or VB and C# processes will route differently.
            ''' </summary>
            Private Function GenCodeVB() As String
-               Dim iXMLC As Object = 0
+               Dim iDestIndex As Object = 0
                Dim bXMLUsed As Boolean = False
                Dim cb As New CCodeBuilder
                Dim oDest As CDestination
@@ -425,11 +425,11 @@ Public Class RedirectRule
                End With
 
                Dim cboDestClasses As New CCodeBuilderObject("'// Destination Classes", "", "codesnippet")
-               iXMLC = 0
+               iDestIndex = 0
                For Each oDest In oDestinations
                    Dim sRuleCode As String = oDest.RulesCODE.Trim()
-                   iXMLC += 1
-                   Dim cboDestClass As New CCodeBuilderObject("Private Class CDest" & iXMLC.ToString(), "End Class", "class")
+                   iDestIndex += 1
+                   Dim cboDestClass As New CCodeBuilderObject("Private Class CDest" & iDestIndex.ToString(), "End Class", "class")
                    With cboDestClass.CodeLines
                        .Add("Public IsSuccess As Boolean = False")
                        If sRuleCode.Length > 0 Then
@@ -450,12 +450,12 @@ Public Class RedirectRule
                    .Add("Dim oDEManager As System.DirectoryServices.DirectoryEntry")
                    .Add("Dim sManager As String")
                    .Add("Dim bAllTrue As Boolean = {0}", RulesAllTrue)
-                   iXMLC = 0
+                   iDestIndex = 0
                    For Each oDest In oDestinations
-                       iXMLC += 1
-                       .Add("Dim oDest{0} As New CDest{0}", iXMLC)
-                       .Add("oDest{0}.Main(K2)", iXMLC)
-                       .Add("If oDest{0}.IsSuccess Then", iXMLC)
+                       iDestIndex += 1
+                       .Add("Dim oDest{0} As New CDest{0}", iDestIndex)
+                       .Add("oDest{0}.Main(K2)", iDestIndex)
+                       .Add("If oDest{0}.IsSuccess Then", iDestIndex)
                        Dim oB As CSendToBehaviour
                        For Each oB In oDest.SendToBehaviours
                            Dim oSTICount As Long = oB.SendToItems.Count

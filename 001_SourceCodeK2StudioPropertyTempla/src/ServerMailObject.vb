@@ -157,15 +157,15 @@ Public Function GenerateVBCode() As String
     End If
     strBuilder.Append(CodeLineItem("Dim oXMLDoc As New System.Xml.XMLDocument()", 2))
     strBuilder.Append(CodeLineItem("Dim oNode As System.Xml.XMLNode", 2))
-    Dim xCount As New Collection
+    Dim colCodeLines As New Collection
     ' With UseDefaultMailServer off, the MailServer text is expanded into an assignment.
     ' With it on, the server is looked up when the generated code runs.
     If Not (bDefaultMailServer) Then
-        xCount = GenerateXMLCodeVB(GetK2Str(strMailServer, K2Process),"objSender.SmtpServer = ",2)
+        colCodeLines = GenerateXMLCodeVB(GetK2Str(strMailServer, K2Process),"objSender.SmtpServer = ",2)
         ' Collection is 1-based, so the loop runs from 1 to Count. Each CodeLine carries
         ' its own indent, which is passed through CInt.
-        For i = 1 To xCount.Count
-            oItem = xCount.Item(i)
+        For i = 1 To colCodeLines.Count
+            oItem = colCodeLines.Item(i)
             strBuilder.Append(CodeLineItem(oItem.Code, CInt(oItem.Tabs)))
         Next
     Else
@@ -176,9 +176,9 @@ Public Function GenerateVBCode() As String
 
 
     ' The sender is always taken from FromAddress. No check for a blank sender is emitted.
-    xCount = GenerateXMLCodeVB(GetK2Str(strFrom, K2Process),"strFrom = ",2)
-    For i = 1 To xCount.Count
-        oItem = xCount.Item(i)
+    colCodeLines = GenerateXMLCodeVB(GetK2Str(strFrom, K2Process),"strFrom = ",2)
+    For i = 1 To colCodeLines.Count
+        oItem = colCodeLines.Item(i)
         strBuilder.Append(CodeLineItem(oItem.Code, CInt(oItem.Tabs)))
     Next
 
@@ -203,9 +203,9 @@ Public Function GenerateVBCode() As String
         ' Sends to the originator of the process instance.
         strBuilder.Append(CodeLineItem("strEmail = K2.ProcessInstance.Originator.Email", 2))
     Else
-        xCount = GenerateXMLCodeVB(GetK2Str(strEmail, K2Process), "strEmail = ", 2)
-        For i = 1 To xCount.Count
-            oItem = xCount.Item(i)
+        colCodeLines = GenerateXMLCodeVB(GetK2Str(strEmail, K2Process), "strEmail = ", 2)
+        For i = 1 To colCodeLines.Count
+            oItem = colCodeLines.Item(i)
             strBuilder.Append(CodeLineItem(oItem.Code, CInt(oItem.Tabs)))
         Next
     End If
@@ -215,25 +215,25 @@ Public Function GenerateVBCode() As String
     strBuilder.Append(CodeLineItem("If strEmail.Trim().Length = 0 then", 2))
     strBuilder.Append(CodeLineItem("Throw New System.Exception(""No Email Address was supplied, please rectify and try again."")", 3))
     strBuilder.Append(CodeLineItem("End If", 2))
-    xCount = GenerateXMLCodeVB(GetK2Str(strSubject, K2Process),"strSubject = ",2)
-    For i = 1 To xCount.Count
-        oItem = xCount.Item(i)
+    colCodeLines = GenerateXMLCodeVB(GetK2Str(strSubject, K2Process),"strSubject = ",2)
+    For i = 1 To colCodeLines.Count
+        oItem = colCodeLines.Item(i)
         strBuilder.Append(CodeLineItem(oItem.Code, CInt(oItem.Tabs)))
     Next
     ' Body is XML-decoded before code generation. XmlConvert.DecodeName turns _xHHHH_
     ' escapes back into characters, so the generated body holds the real text.
-    xCount = GenerateXMLCodeVB(GetK2Str(XmlConvert.DecodeName(strBody),K2Process),"strBody = ",2)
-    For i = 1 To xCount.Count
-        oItem = xCount.Item(i)
+    colCodeLines = GenerateXMLCodeVB(GetK2Str(XmlConvert.DecodeName(strBody),K2Process),"strBody = ",2)
+    For i = 1 To colCodeLines.Count
+        oItem = colCodeLines.Item(i)
         strBuilder.Append(CodeLineItem(oItem.Code, CInt(oItem.Tabs)))
     Next
     ' The attachment source is filled in only after the recipient check, so a blank
     ' recipient throws before any temporary file is made.
     If bAttachment Then
         If bFile Then
-            xCount = GenerateXMLCodeVB(GetK2Str(sAttachmentPath, K2Process), "strAttachmentPath = ", 2)
-            For i = 1 To xCount.Count
-                oItem = xCount.Item(i)
+            colCodeLines = GenerateXMLCodeVB(GetK2Str(sAttachmentPath, K2Process), "strAttachmentPath = ", 2)
+            For i = 1 To colCodeLines.Count
+                oItem = colCodeLines.Item(i)
                 strBuilder.Append(CodeLineItem(oItem.Code, CInt(oItem.Tabs)))
             Next
         ElseIf bDataField Then
@@ -243,9 +243,9 @@ Public Function GenerateVBCode() As String
             If InStr(strDataField, "/") = 0 Then
                 strBuilder.Append(CodeLineItem("strProcessField = " & GetK2Str(strDataField,K2Process), 3))
             Else
-                xCount = GenerateXMLCodeVB(GetK2Str(strDataField,K2Process),"strProcessField = ",3)
-                For i = 1 To xCount.Count
-                    oItem = xCount.Item(i)
+                colCodeLines = GenerateXMLCodeVB(GetK2Str(strDataField,K2Process),"strProcessField = ",3)
+                For i = 1 To colCodeLines.Count
+                    oItem = colCodeLines.Item(i)
                     strBuilder.Append(CodeLineItem(oItem.Code, CInt(oItem.Tabs)))
                 Next
             End If
@@ -261,15 +261,15 @@ Public Function GenerateVBCode() As String
 
             ' The temporary directory and the file name are both expanded like the other
             ' text values and passed straight to CreateTempFile.
-            xCount = GenerateXMLCodeVB(GetK2Str(strTempDir, K2Process), "strTempDirectory = ", 2)
-            For i = 1 To xCount.Count
-                oItem = xCount.Item(i)
+            colCodeLines = GenerateXMLCodeVB(GetK2Str(strTempDir, K2Process), "strTempDirectory = ", 2)
+            For i = 1 To colCodeLines.Count
+                oItem = colCodeLines.Item(i)
                 strBuilder.Append(CodeLineItem(oItem.Code, CInt(oItem.Tabs)))
             Next
 
-            xCount = GenerateXMLCodeVB(GetK2Str(strFileName, K2Process), "strFileName = ", 2)
-            For i = 1 To xCount.Count
-                oItem = xCount.Item(i)
+            colCodeLines = GenerateXMLCodeVB(GetK2Str(strFileName, K2Process), "strFileName = ", 2)
+            For i = 1 To colCodeLines.Count
+                oItem = colCodeLines.Item(i)
                 strBuilder.Append(CodeLineItem(oItem.Code, CInt(oItem.Tabs)))
             Next
         End If
@@ -399,12 +399,12 @@ Public Function GenerateCSharpCode() As String
     End If
     strBuilder.Append(CodeLineItem("System.Xml.XmlDocument oXMLDoc = new System.Xml.XmlDocument(); ",2))
     strBuilder.Append(CodeLineItem("System.Xml.XmlNode oNode = null;",2))
-    Dim xCount As New Collection
+    Dim colCodeLines As New Collection
     If Not (bDefaultMailServer) Then
         strBuilder.Append(CodeLineItem("object strMailServer = """";", 2))
-        xCount = GenerateXMLCodeCSharp(GetK2StrCSharp(strMailServer, K2Process),"strMailServer = ",2)
-        For i = 1 To xCount.Count
-            oItem = xCount.Item(i)
+        colCodeLines = GenerateXMLCodeCSharp(GetK2StrCSharp(strMailServer, K2Process),"strMailServer = ",2)
+        For i = 1 To colCodeLines.Count
+            oItem = colCodeLines.Item(i)
             strBuilder.Append(CodeLineItem(oItem.Code, CInt(oItem.Tabs)))
         Next
         ' The C# version goes through its own strMailServer local, then assigns the static
@@ -414,9 +414,9 @@ Public Function GenerateCSharpCode() As String
         strBuilder.Append(CodeLineItem("System.Web.Mail.SmtpMail.SmtpServer = SourceCode.K2Utilities.GeneralMod.GetDefaultSMTPServer();", 2))
     End If
 
-    xCount = GenerateXMLCodeCSharp(GetK2StrCSharp(strFrom, K2Process), "strFrom = ", 2)
-    For i = 1 To xCount.Count
-        oItem = xCount.Item(i)
+    colCodeLines = GenerateXMLCodeCSharp(GetK2StrCSharp(strFrom, K2Process), "strFrom = ", 2)
+    For i = 1 To colCodeLines.Count
+        oItem = colCodeLines.Item(i)
         strBuilder.Append(CodeLineItem(oItem.Code, CInt(oItem.Tabs)))
     Next
 
@@ -436,9 +436,9 @@ Public Function GenerateCSharpCode() As String
     ElseIf bOriginator Then
         strBuilder.Append(CodeLineItem("strEmail = K2.ProcessInstance.Originator.Email;", 2))
     Else
-        xCount = GenerateXMLCodeCSharp(GetK2StrCSharp(strEmail, K2Process), "strEmail = ", 2)
-        For i = 1 To xCount.Count
-            oItem = xCount.Item(i)
+        colCodeLines = GenerateXMLCodeCSharp(GetK2StrCSharp(strEmail, K2Process), "strEmail = ", 2)
+        For i = 1 To colCodeLines.Count
+            oItem = colCodeLines.Item(i)
             strBuilder.Append(CodeLineItem(oItem.Code, CInt(oItem.Tabs)))
         Next
     End If
@@ -448,22 +448,22 @@ Public Function GenerateCSharpCode() As String
     strBuilder.Append(CodeLineItem("throw new System.Exception(""No Email Address was supplied, please rectify and try again."");", 3))
     strBuilder.Append(CodeLineItem("}", 2))
 
-    xCount = GenerateXMLCodeCSharp(GetK2StrCSharp(strSubject, K2Process),"strSubject = ",2)
-    For i = 1 To xCount.Count
-        oItem = xCount.Item(i)
+    colCodeLines = GenerateXMLCodeCSharp(GetK2StrCSharp(strSubject, K2Process),"strSubject = ",2)
+    For i = 1 To colCodeLines.Count
+        oItem = colCodeLines.Item(i)
         strBuilder.Append(CodeLineItem(oItem.Code, CInt(oItem.Tabs)))
     Next
 
-    xCount = GenerateXMLCodeCSharp(GetK2StrCSharp(XmlConvert.DecodeName(strBody),K2Process),"strBody = ",2)
-    For i = 1 To xCount.Count
-        oItem = xCount.Item(i)
+    colCodeLines = GenerateXMLCodeCSharp(GetK2StrCSharp(XmlConvert.DecodeName(strBody),K2Process),"strBody = ",2)
+    For i = 1 To colCodeLines.Count
+        oItem = colCodeLines.Item(i)
         strBuilder.Append(CodeLineItem(oItem.Code, CInt(oItem.Tabs)))
     Next
     If bAttachment Then
         If bFile Then
-            xCount = GenerateXMLCodeCSharp(GetK2StrCSharp(strAttachmentPath, K2Process), "strAttachmentPath = ", 2)
-            For i = 1 To xCount.Count
-                oItem = xCount.Item(i)
+            colCodeLines = GenerateXMLCodeCSharp(GetK2StrCSharp(strAttachmentPath, K2Process), "strAttachmentPath = ", 2)
+            For i = 1 To colCodeLines.Count
+                oItem = colCodeLines.Item(i)
                 strBuilder.Append(CodeLineItem(oItem.Code, CInt(oItem.Tabs)))
             Next
         ElseIf bDataField Then
@@ -474,9 +474,9 @@ Public Function GenerateCSharpCode() As String
             Else
                 ' The generated lines land inside the try block opened above, so a failed
                 ' read falls to the catch that sets "".
-                xCount = GenerateXMLCodeCSharp(GetK2StrCSharp(strDataField, K2Process), "strProcessField = ", 2)
-                For i = 1 To xCount.Count
-                    oItem = xCount.Item(i)
+                colCodeLines = GenerateXMLCodeCSharp(GetK2StrCSharp(strDataField, K2Process), "strProcessField = ", 2)
+                For i = 1 To colCodeLines.Count
+                    oItem = colCodeLines.Item(i)
                     strBuilder.Append(CodeLineItem(oItem.Code, CInt(oItem.Tabs)))
                 Next
             End If
@@ -491,15 +491,15 @@ Public Function GenerateCSharpCode() As String
             strBuilder.Append(CodeLineItem("}", 2))
 
 
-            xCount = GenerateXMLCodeCSharp(GetK2StrCSharp(strTempDir, K2Process), "strTempDirectory = ", 2)
-            For i = 1 To xCount.Count
-                oItem = xCount.Item(i)
+            colCodeLines = GenerateXMLCodeCSharp(GetK2StrCSharp(strTempDir, K2Process), "strTempDirectory = ", 2)
+            For i = 1 To colCodeLines.Count
+                oItem = colCodeLines.Item(i)
                 strBuilder.Append(CodeLineItem(oItem.Code, CInt(oItem.Tabs)))
             Next
 
-            xCount = GenerateXMLCodeCSharp(GetK2StrCSharp(strFileName, K2Process), "strFileName = ", 2)
-            For i = 1 To xCount.Count
-                oItem = xCount.Item(i)
+            colCodeLines = GenerateXMLCodeCSharp(GetK2StrCSharp(strFileName, K2Process), "strFileName = ", 2)
+            For i = 1 To colCodeLines.Count
+                oItem = colCodeLines.Item(i)
                 strBuilder.Append(CodeLineItem(oItem.Code, CInt(oItem.Tabs)))
             Next
         End If

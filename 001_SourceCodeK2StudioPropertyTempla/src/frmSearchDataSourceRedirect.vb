@@ -257,21 +257,21 @@ Partial Public Class frmSearchDataSourceRedirect
           dsSearcher.FindHowDesc = cboFindDesc.SelectedIndex
           dsSearcher.FindHowEmail = cboFindEmail.SelectedIndex
 
-          Dim lostrDSE As DirectoryServices.SearchResult
+          Dim loResult As DirectoryServices.SearchResult
           Dim loSRCUsersD As DirectoryServices.SearchResultCollection
 
           loSRCUsersD = dsSearcher.FindUsers(lsName, lsDesc, lsEmail)
 
           Try
-          For Each lostrDSE In loSRCUsersD
+          For Each loResult In loSRCUsersD
 
-            With lvResults.Items.Add(GetProp(lostrDSE, "samAccountName"))
+            With lvResults.Items.Add(GetProp(loResult, "samAccountName"))
               .SubItems.Add(dsSearcher.ObjectCategory)
-              .SubItems.Add(GetProp(lostrDSE, "description"))
-              .SubItems.Add(GetProp(lostrDSE, "mail"))
+              .SubItems.Add(GetProp(loResult, "description"))
+              .SubItems.Add(GetProp(loResult, "mail"))
               ' The entry path is kept so that whoever reads the checked items after OK can find
               ' the directory object.
-              .Tag = lostrDSE.Path
+              .Tag = loResult.Path
               .Checked = True
             End With
 
@@ -295,18 +295,18 @@ Partial Public Class frmSearchDataSourceRedirect
           dsSearcher.FindHowDesc = cboFindDesc.SelectedIndex
           dsSearcher.FindHowEmail = cboFindEmail.SelectedIndex
 
-          Dim lostrDSE As DirectoryServices.SearchResult
+          Dim loResult As DirectoryServices.SearchResult
           Dim loSRCUsersD As DirectoryServices.SearchResultCollection
 
           loSRCUsersD = dsSearcher.FindUsers(lsName, lsDesc, lsEmail)
 
           Try
-          For Each lostrDSE In loSRCUsersD
-            With lvResults.Items.Add(GetProp(lostrDSE, "name"))
+          For Each loResult In loSRCUsersD
+            With lvResults.Items.Add(GetProp(loResult, "name"))
               .SubItems.Add(dsSearcher.ObjectCategory)
-              .SubItems.Add(GetProp(lostrDSE, "description"))
-              .SubItems.Add(GetProp(lostrDSE, "mail"))
-              .Tag = lostrDSE.Path
+              .SubItems.Add(GetProp(loResult, "description"))
+              .SubItems.Add(GetProp(loResult, "mail"))
+              .Tag = loResult.Path
               .Checked = True
             End With
             Application.DoEvents()

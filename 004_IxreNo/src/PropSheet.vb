@@ -75,7 +75,7 @@ Public Class PropSheet
         If tn.Parent Is Nothing Then Exit Sub
 
         Dim ucc As Object
-        Dim idx As System.Windows.Forms.UserControl
+        Dim ucPage As System.Windows.Forms.UserControl
         If Not i_MselectedNode Is Nothing Then
             i_MselectedNode.ImageIndex = 0
             i_MselectedNode.SelectedImageIndex = 0
@@ -92,9 +92,9 @@ Public Class PropSheet
         i_MselectedNode.SelectedImageIndex = 2
 
         ' ucc is passed ByRef and comes back holding the node's Tag.
-        idx = SelectNode(ucc)
+        ucPage = SelectNode(ucc)
 
-        idx.Visible = True
+        ucPage.Visible = True
     End Sub
 
     Private Function GetNothingControl() As NothingControl
@@ -107,7 +107,7 @@ Public Class PropSheet
     Function SelectNode(ByRef obj As Object) As System.Windows.Forms.UserControl
         Dim OtherControl As NothingControl = GetNothingControl()
         Dim oTag As Object
-        Dim ucTreeNode As UserControl
+        Dim ucPage As UserControl
 
         If Not K2Tree.SelectedNode Is Nothing Then
             oTag = K2Tree.SelectedNode.Tag
@@ -116,21 +116,21 @@ Public Class PropSheet
             ' A node without a Tag, or a Tag whose GetControl returns Nothing, shows a
             ' NothingControl.
             If oTag Is Nothing Then
-                ucTreeNode = OtherControl
-                Panel1.Controls.Add(ucTreeNode)
+                ucPage = OtherControl
+                Panel1.Controls.Add(ucPage)
             Else
-                ucTreeNode = CType(oTag.GetControl(), System.Windows.Forms.UserControl)
-                If Not ucTreeNode Is Nothing Then
-                    Panel1.Controls.Add(ucTreeNode)
+                ucPage = CType(oTag.GetControl(), System.Windows.Forms.UserControl)
+                If Not ucPage Is Nothing Then
+                    Panel1.Controls.Add(ucPage)
                 Else
-                    ucTreeNode = OtherControl
+                    ucPage = OtherControl
                     Panel1.Controls.Add(OtherControl)
                 End If
             End If
 
         End If
 
-        SelectNode = ucTreeNode
+        SelectNode = ucPage
 
     End Function
 

@@ -43,11 +43,11 @@ Public Class frmPropTemplates
         cmbType.Sorted = True
         PropTree.ExpandAll()
 
-        Dim i As System.Windows.Forms.TreeNode
-        i = PropTree.Nodes.Item(0)
+        Dim rootNode As System.Windows.Forms.TreeNode
+        rootNode = PropTree.Nodes.Item(0)
         ' Root first, then its first child: AfterSelect ignores the root and sets i_MselectedNode
         ' from the child, which setParentNodeImage and the loading below rely on.
-        PropTree.SelectedNode = i
+        PropTree.SelectedNode = rootNode
         Me.m_PrevIndex = 0
         If PropTree.SelectedNode.FirstNode IsNot Nothing Then ' Checks if the 1st node has any child node
             PropTree.SelectedNode = PropTree.SelectedNode.FirstNode ' Sets the 1st child node as selected node  
@@ -754,7 +754,7 @@ Public Class frmPropTemplates
     End Sub
 
     Private Sub txtName_Leave(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtName.Leave
-        Dim dblItem As New Object
+        Dim oItem As New Object
         Dim tempColl, tempColl2 As New Collection
         Me.b_busy = True
         Me.b_collUpdated = True
@@ -784,18 +784,18 @@ Public Class frmPropTemplates
     ''' message.
     ''' </summary>
     Private Function IsDuplicate() As Boolean
-        Dim dblItem As New Object
+        Dim oItem As New Object
         Dim tempColl As New Collection
         Dim i As Integer
-        For Each dblItem In Me.lstTemplates.Items
+        For Each oItem In Me.lstTemplates.Items
             For i = 1 To tempColl.Count
-                If tempColl.Item(i) = dblItem Then
+                If tempColl.Item(i) = oItem Then
                     MsgBox("Template with this name already exists. Please select another name", MsgBoxStyle.Information, "K2.net Studio")
                     Me.txtName.Focus()
                     Return True
                 End If
             Next
-            tempColl.Add(dblItem)
+            tempColl.Add(oItem)
         Next
         Return False
     End Function

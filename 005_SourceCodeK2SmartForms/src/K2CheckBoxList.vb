@@ -150,14 +150,14 @@ Public Class K2CheckboxList
                             Pg.XMLDocuments.Add(Values)
                         End If
 
-                        Dim IsSchema As String = pid.XmlFields(FieldName).Schema
+                        Dim sSchema As String = pid.XmlFields(FieldName).Schema
                         Dim MT As String = pid.XmlFields(FieldName).MetaData
                         Dim MetaType As String = CommonFunctions.CheckMetaType(MT)
                         ' An empty stored value is replaced by the field metadata, or by an empty
                         ' document built from the schema when there is no metadata.
                         If Values = "" Then
                             If MT.Trim.Length = 0 Then
-                                Pg.XMLDocuments(XMLIndex) = CommonFunctions.BuildEmptyXML(IsSchema)
+                                Pg.XMLDocuments(XMLIndex) = CommonFunctions.BuildEmptyXML(sSchema)
                             Else
                                 Pg.XMLDocuments(XMLIndex) = MT
                             End If
@@ -184,12 +184,12 @@ Public Class K2CheckboxList
                             Pg.XMLDocuments.Add(Values)
                         End If
 
-                        Dim IsSchema As String = Aid.XmlFields(FieldName).Schema
+                        Dim sSchema As String = Aid.XmlFields(FieldName).Schema
                         Dim MT As String = Aid.XmlFields(FieldName).MetaData
                         Dim MetaType As String = CommonFunctions.CheckMetaType(MT)
                         If Values = "" Then
                             If MT.Trim.Length = 0 Then
-                                Pg.XMLDocuments(XMLIndex) = CommonFunctions.BuildEmptyXML(IsSchema)
+                                Pg.XMLDocuments(XMLIndex) = CommonFunctions.BuildEmptyXML(sSchema)
                             Else
                                 Pg.XMLDocuments(XMLIndex) = MT
                             End If
@@ -294,7 +294,7 @@ Public Class K2CheckboxList
         Dim NodeMode As String
 
         Dim TargetNode As System.Xml.XmlNode
-        Dim SelectNodeName As System.Xml.XmlNode
+        Dim SiblingNode As System.Xml.XmlNode
 
         Dim nsMgr As System.Xml.XmlNamespaceManager
 
@@ -323,20 +323,20 @@ Public Class K2CheckboxList
 
         If XmlTargetNamespace = "" Then
             TargetNode = xDoc.SelectSingleNode(Nodeselection)
-            SelectNodeName = xDoc.SelectSingleNode(Nodeselection & "/" & SibNode)
+            SiblingNode = xDoc.SelectSingleNode(Nodeselection & "/" & SibNode)
         Else
             nsMgr = New System.Xml.XmlNamespaceManager(xDoc.NameTable)
             ' Registers the document's own prefix so prefixed steps in Nodeselection resolve.
             nsMgr.AddNamespace(TargetNamespaceDocPrefix, XmlTargetNamespace)
             TargetNode = xDoc.SelectSingleNode(Nodeselection, nsMgr)
-            SelectNodeName = xDoc.SelectSingleNode(Nodeselection & "/" & SibNode, nsMgr)
+            SiblingNode = xDoc.SelectSingleNode(Nodeselection & "/" & SibNode, nsMgr)
             ' In a namespaced document the last XPath step must carry a prefix such as "ns:Item",
             ' or index 1 throws.
             nodeName = Split(nodeName, ":")(1)
         End If
 
         'In case the sibling node does not already exist (i.e. No other child nodes of the current Node have been populated yet)
-        If SelectNodeName Is Nothing Then
+        If SiblingNode Is Nothing Then
             ' With no sibling to anchor on, new elements are appended.
             NodeMode = "INSERT"
         End If
@@ -395,9 +395,9 @@ Public Class K2CheckboxList
                 'inserts the new node
                 Select Case NodeMode.ToUpper
                     Case "INSERTBEFORE"
-                        TargetNode.InsertBefore(BoundNode, SelectNodeName)
+                        TargetNode.InsertBefore(BoundNode, SiblingNode)
                     Case "INSERTAFTER"
-                        TargetNode.InsertAfter(BoundNode, SelectNodeName)
+                        TargetNode.InsertAfter(BoundNode, SiblingNode)
                     Case Else
                         TargetNode.AppendChild(BoundNode)
                 End Select

@@ -132,14 +132,14 @@ Public Class K2Checkbox
                             Pg.XMLDocuments.Add(Values)
                         End If
 
-                        Dim IsSchema As String = pid.XmlFields(FieldName).Schema
+                        Dim sSchema As String = pid.XmlFields(FieldName).Schema
                         Dim MT As String = pid.XmlFields(FieldName).MetaData
                         Dim MetaType As String = CommonFunctions.CheckMetaType(MT)
                         ' An empty stored value is replaced by the metadata, or by an empty
                         ' document built from the schema.
                         If Values = "" Then
                             If MT.Trim.Length = 0 Then
-                                Pg.XMLDocuments(XMLIndex) = CommonFunctions.BuildEmptyXML(IsSchema)
+                                Pg.XMLDocuments(XMLIndex) = CommonFunctions.BuildEmptyXML(sSchema)
                             Else
                                 Pg.XMLDocuments(XMLIndex) = MT
                             End If
@@ -160,12 +160,12 @@ Public Class K2Checkbox
                             Pg.XMLDocuments.Add(Values)
                         End If
 
-                        Dim IsSchema As String = Aid.XmlFields(FieldName).Schema
+                        Dim sSchema As String = Aid.XmlFields(FieldName).Schema
                         Dim MT As String = Aid.XmlFields(FieldName).MetaData
                         Dim MetaType As String = CommonFunctions.CheckMetaType(MT)
                         If Values = "" Then
                             If MT.Trim.Length = 0 Then
-                                Pg.XMLDocuments(XMLIndex) = CommonFunctions.BuildEmptyXML(IsSchema)
+                                Pg.XMLDocuments(XMLIndex) = CommonFunctions.BuildEmptyXML(sSchema)
                             Else
                                 Pg.XMLDocuments(XMLIndex) = MT
                             End If

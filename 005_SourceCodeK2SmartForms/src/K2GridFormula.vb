@@ -143,7 +143,7 @@ Public Class K2GridFormula
     Public Sub Bind(ByVal Data As Collection)
 
         Dim fieldName As String
-        Dim fieldRootNode As String
+        Dim sFieldName As String
         Dim objValue As Object = "0"
         Dim objData As Object
         Dim oAD As SourceCode.K2ROM.ActivityInstanceDestination
@@ -174,22 +174,22 @@ Public Class K2GridFormula
         If DataField.Trim.Length > 0 Then
 
             fieldName = DataField.Split(":")(0).Trim
-            fieldRootNode = DataField.Split(":")(1).Trim
+            sFieldName = DataField.Split(":")(1).Trim
 
             ' The kind is matched without regard to case. The name after the colon is used as
             ' written.
             Select Case fieldName.ToUpper
                 Case "PROCDATA"
                     If Not oPI Is Nothing Then
-                        objValue = oPI.DataFields(fieldRootNode).Value
+                        objValue = oPI.DataFields(sFieldName).Value
                     End If
                 Case "ACTDATA"
                     If Not oAD Is Nothing Then
-                        objValue = oAD.DataFields(fieldRootNode).Value
+                        objValue = oAD.DataFields(sFieldName).Value
                     End If
                 Case "PROCXML"
                     If Not oPI Is Nothing Then
-                        xmlDoc = oPI.XmlFields(fieldRootNode).Value
+                        xmlDoc = oPI.XmlFields(sFieldName).Value
                         If xmlDoc Is Nothing Then xmlDoc = ""
 
                         ' XMLIndex is a position in XMLDocIndex that is also used on
@@ -204,8 +204,8 @@ Public Class K2GridFormula
                         End If
 
                         'get meta type (none, collection, array)
-                        xmlSchema = oPI.XmlFields(fieldRootNode).Schema
-                        metaData = oPI.XmlFields(fieldRootNode).MetaData
+                        xmlSchema = oPI.XmlFields(sFieldName).Schema
+                        metaData = oPI.XmlFields(sFieldName).MetaData
                         xmlMetaType = CommonFunctions.CheckMetaType(metaData)
 
                         ' An empty stored document is replaced by the metadata, or, when there
@@ -222,7 +222,7 @@ Public Class K2GridFormula
                     End If
                 Case "ACTXML"
                     If Not oAD Is Nothing Then
-                        xmlDoc = oAD.XmlFields(fieldRootNode).Value
+                        xmlDoc = oAD.XmlFields(sFieldName).Value
                         If xmlDoc Is Nothing Then xmlDoc = ""
 
                         If SmartF.XMLDocIndex.Contains(DataField.Trim) Then
@@ -232,8 +232,8 @@ Public Class K2GridFormula
                             SmartF.XMLDocuments.Add(xmlDoc)
                         End If
                         'get meta type (none, collection, array)
-                        xmlSchema = oAD.XmlFields(fieldRootNode).Schema
-                        metaData = oAD.XmlFields(fieldRootNode).MetaData
+                        xmlSchema = oAD.XmlFields(sFieldName).Schema
+                        metaData = oAD.XmlFields(sFieldName).MetaData
                         xmlMetaType = CommonFunctions.CheckMetaType(metaData)
 
                         If xmlDoc = "" Then
@@ -246,7 +246,7 @@ Public Class K2GridFormula
                         objValue = CommonFunctions.GetSingleValueFromXML(SmartF.XMLDocuments(XMLIndex), Me.DataXPath, Me.XmlTargetNamespace)
                     End If
                 Case "PROC"
-                    Select Case fieldRootNode
+                    Select Case sFieldName
                         ' Only Folio is read here. The name match is case-sensitive, and any
                         ' other name leaves the value at "0".
                         Case "Folio"

@@ -5,11 +5,11 @@ Public Class AddReference
     Public Function GetExecutingAssemblyPath() As String
         Dim strPath As String
         Dim intCount As Integer
-        Dim blnExePath As String
+        Dim strExePath As String
         Try
 
-            blnExePath = System.Reflection.Assembly.GetExecutingAssembly.Location
-            Dim strFilePath() As String = blnExePath.Split(New Char() {"\"c, "/"c})
+            strExePath = System.Reflection.Assembly.GetExecutingAssembly.Location
+            Dim strFilePath() As String = strExePath.Split(New Char() {"\"c, "/"c})
             ' The upper bound stops one short, so the last segment (the file name) is always
             ' dropped, as is any folder segment ending in DLL. For example,
             ' C:\Tools\Lib\Foo.dll gives C:\Tools\Lib.

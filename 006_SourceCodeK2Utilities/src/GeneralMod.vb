@@ -1770,10 +1770,9 @@ Public Module GeneralMod
         Dim sCount As Integer
         Dim kv As Collections.DictionaryEntry
         Dim dictServerValues As Specialized.StringDictionary
-        Dim i As IEnumerator
-        Dim Server As String
+        Dim sEntryValue As String
         Dim End1, Start As Integer
-        Dim key, ServerKey As String
+        Dim sServerName As String
 
         If (AssignItem.Length <= 2) Then
             Value = Display
@@ -1813,9 +1812,8 @@ Public Module GeneralMod
                 ' compared case-insensitively, and the first server found is named in the xPath.
                 If sCount = 1 Then
                     For Each kv In dictServerValues
-                        ' Server receives the entry's value and key the export server's name.
-                        Server = kv.Value
-                        key = kv.Key
+                        sEntryValue = kv.Value
+                        sServerName = kv.Key
                         Exit For
                     Next
                 Else
@@ -1827,20 +1825,20 @@ Public Module GeneralMod
                         For Each kv In dictServerValues
                             If bFirst = False Then
                                 bFirst = True
-                                Server = kv.Value
-                                key = kv.Key
+                                sEntryValue = kv.Value
+                                sServerName = kv.Key
                             End If
-                            If (Server.ToLower <> kv.Value.ToLower) Then
+                            If (sEntryValue.ToLower <> kv.Value.ToLower) Then
                                 Throw New Exception("Unable to resolve string table variable." & vbCrLf & "Please reselect a string table variable.")
                             End If
                         Next
                     End If
                 End If
-                ' key comes from the StringDictionary, which stores its keys in lower case, so the
+                ' sServerName comes from the StringDictionary, which stores its keys in lower case, so the
                 ' server part of the path is lower-cased. For example, server "Dev" and variable
                 ' SiteUrl give "StringTable/dev/SiteUrl".
-                xPath = "StringTable/" & key & "/" & CurrentString
-                Value = Server
+                xPath = "StringTable/" & sServerName & "/" & CurrentString
+                Value = sEntryValue
             End Try
         End If
     End Function
