@@ -1,4 +1,4 @@
-' Job W6: the smart-form design-time editors, called the way the property grid calls them, over the form
+' The smart-form design-time editors, called the way the property grid calls them, over the form
 ' designer stand-in's sample page.
 <Collection("WinForms")>
 Public Class DesignTests

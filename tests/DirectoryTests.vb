@@ -1,4 +1,4 @@
-' Job S19: the directory controls against the directory stand-in (stubs/Directory, started by .ci/run).
+' The directory controls against the directory stand-in (stubs/Directory, started by .ci/run).
 Public Class DirectoryTests
 
     Private Const BASE As String = "DC=corp,DC=example"

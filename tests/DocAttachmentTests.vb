@@ -1,4 +1,4 @@
-' Document attachments (job W5): K2DocAttachment on the example's client page against the document
+' Document attachments: K2DocAttachment on the example's client page against the document
 ' library stand-in (stubs/DocumentLibrary, served by the same host at _vti_bin/K2SpsList.asmx),
 ' driven as a browser posts the page (the whole form as multipart/form-data, with the file), and
 ' the library folder and the workflow store read back.

@@ -1,4 +1,4 @@
-' Job S20: the 006 library classes that no part calls, used as a caller would use them.
+' The 006 library classes that no part calls, used as a caller would use them.
 <Collection("WinForms")>
 Public Class LibraryTests
 

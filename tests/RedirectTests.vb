@@ -1,4 +1,4 @@
-' Job S8: the redirect escalation. The wizard through the template's Execute as the host's verb runs
+' The redirect escalation. The wizard through the template's Execute as the host's verb runs
 ' it, and the action page through the Escalation property sheet; destinations are found in the
 ' directory stand-in (stubs/Directory) and the destination code and settings XML are checked.
 Public Class RedirectTests

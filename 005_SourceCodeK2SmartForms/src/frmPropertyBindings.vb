@@ -204,7 +204,6 @@ Partial Public Class frmPropertyBindings
         Dim oSolution As K2Studio.Solution, oProject As K2Studio.Project, oProcessFolder As K2Studio.ProcessFolder
         Dim colK2Studios As New Collection, tnProcess As TreeNode, tnActivity As TreeNode
 
-        'BUG 4894
         With Me.ParentPage
             sSolution = IIf(Not .Solution Is Nothing, .Solution, "")
             sProject = IIf(Not .Project Is Nothing, .Project, "")
