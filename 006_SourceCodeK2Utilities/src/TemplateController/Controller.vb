@@ -255,15 +255,7 @@ Namespace TemplateController
                 m_CurrentIndex += 1
                 If m_CurrentIndex >= m_TemplateItems.Count Then
                     m_CurrentIndex = m_TemplateItems.Count - 1
-                    m_FinishButtonClicked = True
-                    Try
-                        RaiseEvent ClickFinish()
-                        m_ContainerForm.Close()
-                        Exit Function
-                    Catch ex As Exception
-                        m_FinishButtonClicked = False
-                        MsgBox(ex.Message, MsgBoxStyle.Information + MsgBoxStyle.OKOnly, "K2.net Studio")
-                    End Try
+                    If Finish() Then Exit Function
                 Else
                     Try
                         RaiseEvent ClickNext(PreviousIndex)
@@ -284,15 +276,7 @@ Namespace TemplateController
                         m_CurrentIndex += 1
                         If m_CurrentIndex >= m_TemplateItems.Count Then
                             m_CurrentIndex = PreviousIndex
-                            m_FinishButtonClicked = True
-                            Try
-                                RaiseEvent ClickFinish()
-                                m_ContainerForm.Close()
-                                Exit Function
-                            Catch ex As Exception
-                                m_FinishButtonClicked = False
-                                MsgBox(ex.Message, MsgBoxStyle.Information + MsgBoxStyle.OKOnly, "K2.net Studio")
-                            End Try
+                            If Finish() Then Exit Function
                             SkipMe = False
                         End If
                     Else
@@ -325,6 +309,23 @@ Namespace TemplateController
                 m_ContainerForm.Cursor = Cursors.Default
             End Try
         End Function 'ExecuteNext
+
+        ''' <summary>
+        ''' Raises ClickFinish and closes the form. An error from the handler is shown, the form stays
+        ''' open and False is returned.
+        ''' </summary>
+        Private Function Finish() As Boolean
+            m_FinishButtonClicked = True
+            Try
+                RaiseEvent ClickFinish()
+                m_ContainerForm.Close()
+                Return True
+            Catch ex As Exception
+                m_FinishButtonClicked = False
+                MsgBox(ex.Message, MsgBoxStyle.Information + MsgBoxStyle.OKOnly, "K2.net Studio")
+                Return False
+            End Try
+        End Function
 
         Public Function SetTemplatePostion()
             Try
