@@ -151,6 +151,7 @@ Public Class frmPropTemplates
 
         If Me.b_duplicateOrEmptyText Then
             e.Cancel = True
+            Exit Sub
         End If
 
         If Not i_MselectedNode Is Nothing Then
@@ -265,7 +266,7 @@ Public Class frmPropTemplates
     ''' <summary>
     ''' Returns as many leading space-separated words of str as txt has. Example: txt "Dest. Queue
     ''' General" has 3 words, so str "Dest. Queue General Template1" gives "Dest. Queue General".
-    ''' Throws when str has fewer words than txt; callers catch it.
+    ''' When str has fewer words than txt, all of str is returned, which matches no such node.
     ''' </summary>
     Private Function SplitStrings(ByVal str As String, ByVal txt As String) As String
         Dim s_digit As String
@@ -283,7 +284,7 @@ Public Class frmPropTemplates
             End Try
         Next
 
-        For j = 0 To count - 1 ' Loop for total no of segments in the node text
+        For j = 0 To Math.Min(count, str.Split(" ").Length) - 1 ' Loop for total no of segments in the node text
             s_final = s_final & " " & str.Split(" ")(j)
         Next
         s_final = s_final.Trim()
@@ -299,7 +300,8 @@ Public Class frmPropTemplates
         Dim index As Integer = 0
         ' Looks for the first gap in the TemplateN numbers, in list order. Example: Template1,
         ' Template2, Template4 stops at 4 with index 2, so Template3 is added; with no gap the
-        ' number after the last is used.
+        ' number after the last is used. A number the list already holds, as when a removal left
+        ' the list out of order, moves on to the next free one.
         For Each ob As Object In Me.lstTemplates.Items
             Dim str2 As String
             Dim str3 As String
@@ -323,6 +325,9 @@ Public Class frmPropTemplates
         ' blank fields.
         Me.b_busy = True
         i_count = index + 1
+        Do While Me.lstTemplates.Items.Contains("Template" & CStr(i_count))
+            i_count = i_count + 1
+        Loop
         ' Count before Add is the index the new item gets.
         index = Me.lstTemplates.Items.Count
         Me.lstTemplates.Items.Add("Template" & CStr(i_count))
@@ -498,6 +503,8 @@ Public Class frmPropTemplates
     End Function
 
     Private Sub cmdOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdOK.Click
+        ' A blank or repeated name keeps the dialog open, as it keeps the tree on its node.
+        If IsDuplicate() Or IsEmpty() Then Exit Sub
         'Save contents of controls before close
         If Me.b_collUpdated = False Then 'Make sure name changes are saved
             UpdateCollection()
@@ -518,6 +525,11 @@ Public Class frmPropTemplates
         End If
         If Me.b_busy Then
             m_PrevIndex = i_index
+        ElseIf IsDuplicate() Or IsEmpty() Then
+            ' The item with the blank or repeated name stays selected, so nothing is saved under it.
+            Me.b_busy = True
+            lstTemplates.SelectedIndex = m_PrevIndex
+            Me.b_busy = False
         Else
             ' Saves the fields under the name at m_PrevIndex, then loads the newly selected
             ' template; m_PrevIndex is moved only afterwards for that reason.
@@ -759,6 +771,7 @@ Public Class frmPropTemplates
         Me.b_busy = True
         Me.b_collUpdated = True
         If IsDuplicate() Or IsEmpty() Then
+            Me.b_busy = False
             Exit Sub
         Else
             Me.txtName.Text = CStr(Me.lstTemplates.SelectedItem)
