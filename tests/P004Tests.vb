@@ -70,6 +70,8 @@ Public Class P004Tests
     <Fact>
     Public Sub Strings_EntryAddedForAllServers_IsWrittenToEveryServer()
         Dim oProject As K2Studio.Project = NewApplication().Solution.Projects(0)
+        ' Production already has the entry, which is replaced.
+        oProject.ExportServers("Production").StringTable.Add("AdminEmail", "old@localhost")
         Dim oDriver As New TemplateTests.Driver
         oDriver.On("frmStringSheet", Sub(f) Click(f, "cmdAdd")) _
             .On("frmStrTableEntry", Sub(f)
@@ -110,6 +112,65 @@ Public Class P004Tests
             Assert.Equal("<General />", .Data)
         End With
         Assert.Equal(2, oApp.PropertyTemplates.DataFields.Count)
+    End Sub
+
+    <Fact>
+    Public Sub Templates_KindListsItsTemplatesAndNamesStayDistinct()
+        Dim oApp As K2Studio.Application = NewApplication()
+        ' Its key has fewer words than the node Dest. Queue General.
+        oApp.PropertyTemplates.Exception.Add("Trap")
+        Dim oListed As New List(Of String), oAdded As New List(Of String), oKept As New List(Of String)
+        Dim iStayed As Integer
+        Dim Items As Func(Of Form, IEnumerable(Of String)) = Function(f) CType(Find(f, "lstTemplates"), ListBox).Items.Cast(Of String)()
+        Dim oDriver As New TemplateTests.Driver
+        oDriver.On("frmPropTemplates", Sub(f)
+                                           Dim oTree As TreeView = CType(Find(f, "PropTree"), TreeView)
+                                           oTree.SelectedNode = oTree.Nodes(0).Nodes(6)
+                                           Click(f, "cmdAdd")
+                                           Click(f, "cmdAdd")
+                                           oTree.SelectedNode = oTree.Nodes(0).Nodes(0)
+                                           oTree.SelectedNode = oTree.Nodes(0).Nodes(6)
+                                           oListed.AddRange(Items(f))
+                                           CType(Find(f, "lstTemplates"), ListBox).SelectedIndex = 0
+                                           Click(f, "cmdRemove")
+                                       End Sub) _
+            .On("K2.net Studio", Sub(f) TemplateTests.Press(f, "OK")) _
+            .On("frmPropTemplates", Sub(f)
+                                           Click(f, "cmdAdd")
+                                           Click(f, "cmdAdd")
+                                           oAdded.AddRange(Items(f))
+                                           Type(f, "txtName", "Template2")
+                                           Click(f, "cmdOK")
+                                       End Sub) _
+            .On("K2.net Studio", Sub(f) TemplateTests.Press(f, "OK")) _
+            .On("frmPropTemplates", Sub(f)
+                                           ' With the repeated name, neither the list nor the tree moves on.
+                                           Raise(Find(f, "txtName"), "OnLeave", EventArgs.Empty)
+                                           CType(Find(f, "lstTemplates"), ListBox).SelectedIndex = 1
+                                           iStayed = CType(Find(f, "lstTemplates"), ListBox).SelectedIndex
+                                           Dim oTree As TreeView = CType(Find(f, "PropTree"), TreeView)
+                                           Raise(oTree, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+                                           oTree.SelectedNode = oTree.Nodes(0).Nodes(0)
+                                           oKept.AddRange(Items(f))
+                                           CType(Find(f, "lstTemplates"), ListBox).SelectedIndex = 2
+                                           Type(f, "txtName", "Template3")
+                                           Click(f, "cmdOK")
+                                       End Sub) _
+            .On("K2.net Studio", Sub(f) TemplateTests.Press(f, "OK")) _
+            .On("K2.net Studio", Sub(f) TemplateTests.Press(f, "OK")) _
+            .On("K2.net Studio", Sub(f) TemplateTests.Press(f, "OK"))
+        oDriver.Run(Sub() Call New IxreNo.PropTemplates().Execute(oApp.PropertyTemplates))
+
+        Assert.Equal({"Template1", "Template2"}, oListed.ToArray)
+        Assert.Equal({"Template2", "Template1", "Template3"}, oAdded.ToArray)
+        Assert.Equal(2, iStayed)
+        Assert.Equal({"Template2", "Template1", "Template2"}, oKept.ToArray)
+        Assert.Equal({"Template1", "Template2", "Template3"}, oApp.PropertyTemplates.DestinationQueue.Cast(Of K2Studio.PropertyTemplate).Select(Function(t) t.Name).OrderBy(Function(s) s).ToArray)
+    End Sub
+
+    ' Calls a control's protected event method, as a user's focus change or click does.
+    Private Shared Sub Raise(ByVal oControl As Control, ByVal strMethod As String, ByVal oArgs As EventArgs)
+        GetType(Control).GetMethod(strMethod, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {oArgs.GetType}, Nothing).Invoke(oControl, {oArgs})
     End Sub
 
     <Fact>

@@ -172,15 +172,15 @@ Public Class frmStringSheet
             If Not IsNothing(oExportServer) Then
                 frmNewStrTableEntry.oExportServer = oExportServer
 
-                ' With the checkbox ticked, the new entry is added to every server under the same
-                ' lowercase key.
+                ' With the checkbox ticked, the new entry is set on every server under the same
+                ' lowercase key, replacing a server's entry of that name.
                 If frmNewStrTableEntry.ShowDialog() = DialogResult.OK Then
                     'If user hits Ok then ensure the updates are done for all servers
                     If frmNewStrTableEntry.chkUpdateEntry.Checked Then
                         'Add the new entry for all servers
                         oExportServer = Nothing
                         For Each oExportServer In oExportServers.ExportServers.Values
-                            oExportServer.StringTableEntries.Add(frmNewStrTableEntry.txtName.Text.Trim.ToLower, New StringTableEntry(frmNewStrTableEntry.txtName.Text.Trim, frmNewStrTableEntry.txtReplace.Text.Trim))
+                            oExportServer.StringTableEntries(frmNewStrTableEntry.txtName.Text.Trim.ToLower) = New StringTableEntry(frmNewStrTableEntry.txtName.Text.Trim, frmNewStrTableEntry.txtReplace.Text.Trim)
                         Next oExportServer
                     Else
                         oExportServer.StringTableEntries.Add(frmNewStrTableEntry.txtName.Text.Trim.ToLower, New StringTableEntry(frmNewStrTableEntry.txtName.Text.Trim, frmNewStrTableEntry.txtReplace.Text.Trim))
