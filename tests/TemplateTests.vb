@@ -385,6 +385,7 @@ Public Class TemplateTests
         Dim oApp As K2Studio.Application = Host.CreateApplication()
         Dim oSeen As New List(Of String)
         Dim strFirstAction As String = ""
+        Dim strShown As String = ""
         Call New Driver() _
             .On("GotoEscalationWelcome", Welcome("Reroute")) _
             .On("WizardEscalationRuleItem", Rule("1", oSeen)) _
@@ -400,6 +401,7 @@ Public Class TemplateTests
                                          End Sub) _
             .On("WizardEscalationRuleItem", Rule("1", oSeen)) _
             .On("GotoEscalationItemWizard", Sub(f)
+                                                strShown = Find(f, "cboActivity").Text
                                                 Check(f, "optExpireActivity")
                                                 NextPage(f)
                                             End Sub) _
@@ -410,6 +412,7 @@ Public Class TemplateTests
         Assert.Equal({"", "1"}, oSeen.ToArray)
         Assert.Equal("Reroute", oEscalation.Name)
         Assert.Contains("Review", strFirstAction)
+        Assert.Equal("Review", strShown)
         Assert.DoesNotContain("Review", oEscalation.Action.Code)
         Assert.NotEqual(strFirstAction, oEscalation.Action.Code)
         Assert.Contains("Dim Hours as integer = 1", oEscalation.Rule.Code)

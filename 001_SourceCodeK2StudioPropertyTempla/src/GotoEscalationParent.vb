@@ -36,6 +36,8 @@ Public Class GotoEscalationParent
             ' The activity name must be set before the goto item is initialized, so that item
             ' starts with it.
             oGotoEscalationObject.ActivityName = oActivity.Name
+            ' Saved settings, when there are any, replace that default.
+            oGotoEscalationObject.XML = oEscalation.Action.PropertyTemplate.Data
             ' The rule page needs its default rule object before PopulateForm runs.
             oEscalationRuleItem.oDefaultRule = oDefaultRuleObject
             oEscalationRuleItem.PopulateForm()
