@@ -121,11 +121,19 @@ Public Class RedirectTests
                                  GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oTree, {New KeyEventArgs(Keys.Delete)})
                                  oTree.SelectedNode = oTree.Nodes(0)
                                  TemplateTests.Click(f, "cmdAddDest")
-                                 TemplateTests.Click(f, "OK_cmd")
+                                 ' From Others, the dialog's list sends Alice to Approvers.
+                                 oTree.SelectedNode = oTree.Nodes(1)
+                                 TemplateTests.Click(f, "cmdAddDest")
                              End Sub) _
             .On("K2.net Studio", Sub(f) TemplateTests.Press(f, "Yes")) _
             .On("frmSearchDataSource", Search(0, "Name", "jsmith", 3)) _
             .On("frmSelectSTB", SendTo("Approvers", "Send To Manager Of")) _
+            .On("frmSearchDataSource", Search(0, "Name", "aadmin", 3)) _
+            .On("frmSelectSTB", Sub(f)
+                                    TemplateTests.Type(f, "cboDestinations", "Approvers")
+                                    TemplateTests.Click(f, "cmdYes")
+                                End Sub) _
+            .On("PropSheet", Sub(f) TemplateTests.Click(f, "OK_cmd")) _
             .Run(Sub() Call New IxreNo.Escalation().Execute(oEscalation))
 
         Dim strCode As String = oEscalation.Action.Code
@@ -133,6 +141,8 @@ Public Class RedirectTests
         Assert.DoesNotContain("jdoe", strCode)
         Assert.DoesNotContain("jdoe", oEscalation.Action.PropertyTemplate.Data)
         Assert.Contains("Private Class CDest2", strCode)
+        Assert.Contains("K2.Destinations.Add(DestinationType.User, ""CORP\aadmin"")", strCode)
+        Assert.Contains("Others", oEscalation.Action.PropertyTemplate.Data)
     End Sub
 
 End Class

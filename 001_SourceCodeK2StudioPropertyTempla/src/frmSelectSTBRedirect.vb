@@ -74,9 +74,10 @@ Public Class frmSelectSTBRedirect
             Next
         End If
         ' Setting SelectedIndex raises SelectedIndexChanged, which copies the name into
-        ' txtLocationName. sOriginalName is captured afterwards for the rename check on OK.
+        ' txtLocationName and into sOriginalName, the name the rename check on OK compares with.
         If Me.cboDestinations.Items.Count > 0 Then
-            Me.cboDestinations.SelectedIndex = iIndex
+            ' The list is sorted, so a name added later can move the given one from iIndex.
+            Me.cboDestinations.SelectedIndex = Me.cboDestinations.FindStringExact(If(Me.oDestination Is Nothing, Me.oDestinationQ.Name, Me.oDestination.Name))
             If Me.cboSTB.Items.Count > 0 Then
                 Me.cboSTB.SelectedIndex = 0
             End If
@@ -144,6 +145,7 @@ Public Class frmSelectSTBRedirect
 
     Private Sub cboDestinations_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboDestinations.SelectedIndexChanged
         Me.txtLocationName.Text = Me.cboDestinations.Text
+        Me.sOriginalName = Me.cboDestinations.Text
     End Sub
 
     Private Sub txtLocationName_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtLocationName.Enter
