@@ -60,6 +60,15 @@ Public Class UtilitiesTests
         Assert.Throws(Of Schema.XmlSchemaValidationException)(Sub() oDoc.Validate(Nothing))
     End Sub
 
+    <Fact>
+    Public Sub SchemaInferredFromASampleWithTwoNamespacesIsOneDocument()
+        Dim oObject As New XMLObject
+        oObject.DetermineXSDString("", "<o:Order xmlns:o=""urn:orders"" xmlns:p=""urn:parties""><p:Customer>Ann</p:Customer></o:Order>")
+        Dim oSchema As New XmlDocument
+        oSchema.LoadXml(oObject.K2XMLSchema)
+        Assert.Equal("urn:orders", oSchema.DocumentElement.GetAttribute("targetNamespace"))
+    End Sub
+
     Private Class Page
         Inherits UserControl
         Implements ITemplateItem

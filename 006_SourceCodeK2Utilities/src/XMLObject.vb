@@ -1201,9 +1201,9 @@ LoadComplexIncludes:
 #End Region
 
     ''' <summary>
-    ''' Infers a schema from XML text, or from a file when strXMLString is empty. Each schema in the
-    ''' inferred collection is written with its own declaration, and the texts are concatenated. An
-    ''' empty collection returns Nothing.
+    ''' Infers a schema from XML text, or from a file when strXMLString is empty. Only the schema of
+    ''' the root element's namespace is written, with its declaration; elements of other namespaces
+    ''' are inferred again where the tree loads their refs. An empty collection returns Nothing.
     ''' </summary>
     Public Function CreateXSDString(ByVal strFileName As String, Optional ByVal strXMLString As String = "") As String
         ' Only an empty string selects the file branch. Whitespace takes the string branch here,
@@ -1225,6 +1225,7 @@ LoadComplexIncludes:
             xsdInference = New Microsoft.XsdInference.Infer
             xsdCollection = xsdInference.InferSchema(xTextReader)
             For Each s In xsdCollection
+                If s.TargetNamespace <> xMLDoc.DocumentElement.NamespaceURI Then Continue For
                 ' DoEvents lets the window repaint during inference, so event handlers can run
                 ' before this returns.
                 System.Windows.Forms.Application.DoEvents()
@@ -1259,6 +1260,7 @@ LoadComplexIncludes:
             xsdInference = New Microsoft.XsdInference.Infer
             xsdCollection = xsdInference.InferSchema(xTextReader)
             For Each s In xsdCollection
+                If s.TargetNamespace <> oMainXMLDoc.DocumentElement.NamespaceURI Then Continue For
                 System.Windows.Forms.Application.DoEvents()
                 item = New System.IO.StringWriter
                 s.Write(item)
