@@ -268,10 +268,10 @@ Public Class K2Calendar
                     Return SelectedDate.ToShortDateString
 
                 Case "PROCXML", "ACTXML"
-                    ' Needs XMLIndex from an earlier Bind. Writes the long date form into the
-                    ' shared document and returns the whole document, which includes values
-                    ' written by other controls bound to it.
-                    WebPage.XMLDocuments(XMLIndex) = SetSingleValueToXML(WebPage.XMLDocuments(XMLIndex), DataXPath, XmlTargetNamespace, SelectedDate.ToLongDateString)
+                    ' Needs XMLIndex from an earlier Bind. Writes the XML date form (yyyy-MM-dd)
+                    ' into the shared document and returns the whole document, which includes
+                    ' values written by other controls bound to it.
+                    WebPage.XMLDocuments(XMLIndex) = SetSingleValueToXML(WebPage.XMLDocuments(XMLIndex), DataXPath, XmlTargetNamespace, System.Xml.XmlConvert.ToString(SelectedDate, "yyyy-MM-dd"))
                     Return WebPage.XMLDocuments(XMLIndex)
 
             End Select
