@@ -120,16 +120,21 @@ Public Class DocAttachmentTests
     ' A new order's client page, with the add panel open at the folder Reports of site demo
     ' (browsed as a user does: Portal Sites, the site's plus sign, the folder's plus sign, the folder).
     Private Function OpenAtReports(ByRef sFolio As String) As DocBrowser
+        Return OpenAddPanel(sFolio, "Client.aspx").Tree("s", "Portal Sites").Tree("e", "demo").Tree("e", "Shared Documents").Tree("s", "Reports")
+    End Function
+
+    ' A new order's client page of that name, with the add panel open.
+    Private Function OpenAddPanel(ByRef sFolio As String, ByVal sPage As String) As DocBrowser
         sFolio = "D-" & Guid.NewGuid.ToString("N").Substring(0, 8)
         Dim oPlan As WebTests.Browser = New WebTests.Browser(_site).Open("Plan.aspx")
         oPlan.PostBack(oPlan.GridLink(1, "Edit"))
         oPlan.PostBack(oPlan.GridLink(1, "Update"), "grdLines$ctl01$ctl00", "Bolts", "grdLines$ctl01$ctl01", "1")
         oPlan.Post("txtFolio", sFolio, "btnPlan", "Start")
         Dim sSerial As String = _site.Store.SelectSingleNode("/K2ROMStore/ProcessInstance[@folio='" & sFolio & "']/WorklistItem/@serialNumber").Value
-        Dim oBrowser As DocBrowser = New DocBrowser(_site).Open("Client.aspx?sn=" & sSerial)
+        Dim oBrowser As DocBrowser = New DocBrowser(_site).Open(sPage & "?sn=" & sSerial)
         oBrowser.Click("AddImageButton")
         Assert.True(oBrowser.Panel("add"))
-        Return oBrowser.Tree("s", "Portal Sites").Tree("e", "demo").Tree("e", "Shared Documents").Tree("s", "Reports")
+        Return oBrowser
     End Function
 
     Private Function SavedDocuments(ByVal sFolio As String) As XmlDocument
@@ -141,7 +146,7 @@ Public Class DocAttachmentTests
     <Fact>
     Public Sub AttachCheckOutCheckInAndRemoveADocument()
         Dim sFolio As String = Nothing
-        Dim sName As String = "Report " & Guid.NewGuid.ToString("N").Substring(0, 6) & ".txt"
+        Dim sName As String = "R&D Report " & Guid.NewGuid.ToString("N").Substring(0, 6) & ".txt"
         Dim sFile As String = IO.Path.Combine(_library, "sites/demo/Shared Documents/Reports", sName)
         Dim oBrowser As DocBrowser = OpenAtReports(sFolio)
 
@@ -160,7 +165,7 @@ Public Class DocAttachmentTests
 
         oBrowser.Click("CheckInImage_1")
         Assert.True(oBrowser.Panel("checkin"))
-        Assert.Contains("Check In Document: " & sName, oBrowser.Html)
+        Assert.Contains("Check In Document: " & WebUtility.HtmlEncode(sName) & "<", oBrowser.Html)
         oBrowser.Click("CheckInFileOKButton", Control & "CheckInFileComments", "looked at")
         Assert.Equal("", oBrowser.ErrorShown)
         Assert.Contains("Document is checked in", oBrowser.Html)
@@ -178,6 +183,7 @@ Public Class DocAttachmentTests
 
         oBrowser.Click("RemoveImage_1")
         Assert.True(oBrowser.Panel("remove"))
+        Assert.Contains("the document, " & WebUtility.HtmlEncode(sName) & ", from", oBrowser.Html)
         oBrowser.Click("RemoveOKButton", Regex.Match(oBrowser.Html, "name=""([^""]*)"" /><label[^>]*>Remove Physical Files").Groups(1).Value, "on")
         Assert.Empty(oBrowser.Documents)
         Assert.False(IO.File.Exists(sFile))
@@ -204,6 +210,33 @@ Public Class DocAttachmentTests
         Assert.Equal("The document " & _site.BaseUrl & "sites/demo/Shared Documents/Reports/" & sName & " is checked out to alice.", oBrowser.ErrorShown)
         Assert.Empty(oBrowser.Documents)
         Assert.Equal("alice's", IO.File.ReadAllText(IO.Path.Combine(sFolder, sName)))
+    End Sub
+
+    <Fact>
+    Public Sub UploadedXmlKeepsACharacterSplitBetweenReadChunks()
+        Dim sFolio As String = Nothing
+        Dim sName As String = "Order " & Guid.NewGuid.ToString("N").Substring(0, 6) & ".xml"
+        Dim sXml As String = "<Order>" & New String("a"c, 247) & ChrW(233) & "</Order>"
+        Dim oBrowser As DocBrowser = OpenAtReports(sFolio)
+
+        oBrowser.Post(sName, Text.Encoding.UTF8.GetBytes(sXml), Control & "AddFileOKButton", "Add")
+        Assert.Equal("", oBrowser.ErrorShown)
+        Assert.Equal(sXml, IO.File.ReadAllText(IO.Path.Combine(_library, "sites/demo/Shared Documents/Reports", sName)))
+    End Sub
+
+    ' The client page with its library set to a nested folder, which the add panel starts at.
+    <Fact>
+    Public Sub UploadGoesIntoTheNestedLibraryFolderThePageNames()
+        Dim sFolio As String = Nothing
+        Dim sName As String = "Filed " & Guid.NewGuid.ToString("N").Substring(0, 6) & ".txt"
+        Dim sPage As String = IO.Path.Combine(IO.Path.GetDirectoryName(IO.Path.GetDirectoryName(_site.StorePath)), "ClientLibrary.aspx")
+        IO.File.WriteAllText(sPage, IO.File.ReadAllText(IO.Path.Combine(IO.Path.GetDirectoryName(sPage), "Client.aspx")).Replace("id=""docAttachments""", "DocumentLibrary=""sites/demo/Shared Documents/Reports"" id=""docAttachments"""))
+        Try
+            OpenAddPanel(sFolio, "ClientLibrary.aspx").Post(sName, Text.Encoding.ASCII.GetBytes("filed"), Control & "AddFileOKButton", "Add")
+            Assert.Equal("filed", IO.File.ReadAllText(IO.Path.Combine(_library, "sites/demo/Shared Documents/Reports", sName)))
+        Finally
+            IO.File.Delete(sPage)
+        End Try
     End Sub
 
     <Fact>

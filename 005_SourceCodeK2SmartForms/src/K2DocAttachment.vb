@@ -614,7 +614,7 @@ Public Class K2DocAttachment
                     ' question.
                     If RemoveIndex > 0 Then
                         Dim docname As String = _FileListTable.Rows(RemoveIndex).Attributes("docname")
-                        .Text = "Are you sure you want to remove the document, " & docname & ", from the current process?"
+                        .Text = "Are you sure you want to remove the document, " & HttpUtility.HtmlEncode(docname) & ", from the current process?"
                     Else
                         .Text = "Are you sure you want to remove the selected document from the current process?"
                     End If
@@ -646,7 +646,7 @@ Public Class K2DocAttachment
                     ' failure gives the plain title.
                     If CheckInIndex > 0 Then
                         Dim docname As String = _FileListTable.Rows(CheckInIndex).Attributes("docname")
-                        .Text = "Check In Document: " & docname
+                        .Text = "Check In Document: " & HttpUtility.HtmlEncode(docname)
                     Else
                         .Text = "Check In Document"
                     End If
@@ -927,7 +927,7 @@ Public Class K2DocAttachment
             Try
                 If RemoveIndex > 0 Then
                     Dim docname As String = _FileListTable.Rows(RemoveIndex).Attributes("docname")
-                    .Text = "Are you sure you want to remove the document, " & docname & ", from the current process?"
+                    .Text = "Are you sure you want to remove the document, " & HttpUtility.HtmlEncode(docname) & ", from the current process?"
                 Else
                     .Text = "Are you sure you want to remove the selected document from the current process?"
                 End If
@@ -1015,7 +1015,7 @@ Public Class K2DocAttachment
             Try
                 If CheckInIndex > 0 Then
                     Dim docname As String = _FileListTable.Rows(CheckInIndex).Attributes("docname")
-                    .Text = "Check In Document: " & docname
+                    .Text = "Check In Document: " & HttpUtility.HtmlEncode(docname)
                 Else
                     .Text = "Check In Document"
                 End If
@@ -1262,10 +1262,13 @@ Public Class K2DocAttachment
                 Case "XML"
                     ' XML files are read as text in 255-byte chunks, decoded as UTF-8 and encoded
                     ' back to UTF-8 before upload. Every other type is sent as read.
+                    ' The decoder keeps the bytes of a character split between two chunks.
                     b = New Byte(255) {}
+                    Dim oDecoder As Text.Decoder = Text.Encoding.UTF8.GetDecoder
+                    Dim c(255) As Char
                     r = strm.Read(b, 0, 255)
                     While Not (0 = r)
-                        sb.Append(Text.Encoding.UTF8.GetString(b, 0, r))
+                        sb.Append(c, 0, oDecoder.GetChars(b, 0, r, c, 0))
                         r = strm.Read(b, 0, 255)
                     End While
                     strm.Close()
@@ -2648,10 +2651,10 @@ Public Class K2DocAttachment
             Select Case stype
                 Case "FOLDER"
                     foldertocreate = IIf(serverfolder.EndsWith("/"), Strings.Left(serverfolder, serverfolder.Length - 1), serverfolder)
-                    ' NodeData keeps only the last path segment as the folder. Example:
-                    ' "sites/hr/Docs/Reports/" is trimmed to "sites/hr/Docs/Reports" and gives
-                    ' "Reports".
-                    foldertocreate = foldertocreate.Substring(foldertocreate.LastIndexOf("/") + 1)
+                    ' NodeData keeps the folder's path within its site, as the sub-folder nodes
+                    ' do. Example: "sites/hr/Docs/Reports/" in site "sites/hr" is trimmed to
+                    ' "sites/hr/Docs/Reports" and gives "Docs/Reports".
+                    foldertocreate = foldertocreate.Substring(siteres.Length).TrimStart("/"c)
                     rootNode = BuildSiteTreeFolders(Tree, DocumentLibraryValue)
                     If Not rootNode Is Nothing Then
                         With rootNode
