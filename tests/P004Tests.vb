@@ -144,7 +144,8 @@ Public Class P004Tests
                                        End Sub) _
             .On("K2.net Studio", Sub(f) TemplateTests.Press(f, "OK")) _
             .On("frmPropTemplates", Sub(f)
-                                           ' With the repeated name, neither the list nor the tree moves on.
+                                           ' With the repeated name, neither Add, the list nor the tree moves on.
+                                           Click(f, "cmdAdd")
                                            Raise(Find(f, "txtName"), "OnLeave", EventArgs.Empty)
                                            CType(Find(f, "lstTemplates"), ListBox).SelectedIndex = 1
                                            iStayed = CType(Find(f, "lstTemplates"), ListBox).SelectedIndex
@@ -156,6 +157,7 @@ Public Class P004Tests
                                            Type(f, "txtName", "Template3")
                                            Click(f, "cmdOK")
                                        End Sub) _
+            .On("K2.net Studio", Sub(f) TemplateTests.Press(f, "OK")) _
             .On("K2.net Studio", Sub(f) TemplateTests.Press(f, "OK")) _
             .On("K2.net Studio", Sub(f) TemplateTests.Press(f, "OK")) _
             .On("K2.net Studio", Sub(f) TemplateTests.Press(f, "OK"))

@@ -10,6 +10,7 @@ Public Class TemplateTests
         Private WithEvents m_Timer As New Timer With {.Interval = 100}
         Private m_Waited As Integer
         Private m_Posted As Boolean
+        Private m_Pressed As Form
         Public Stuck As String
 
         Public Function [On](ByVal strName As String, ByVal oAction As Action(Of Form)) As Driver
@@ -57,11 +58,16 @@ Public Class TemplateTests
                               End Try
                           End Sub
             ElseIf Stuck IsNot Nothing Then
-                ' Close whatever is open so the test ends: answer boxes Yes/OK, cancel the rest.
-                oAction = Sub() If Not Press(oForm, "Yes") AndAlso Not Press(oForm, "OK") Then oForm.Close()
-            ElseIf m_Steps.Count > 0 Then
+                ' Close whatever is open so the test ends: answer boxes Yes/OK, cancel the rest, and
+                ' close a form that is still open after its OK.
+                oAction = Sub()
+                              If oForm Is m_Pressed OrElse (Not Press(oForm, "Yes") AndAlso Not Press(oForm, "OK")) Then oForm.Close()
+                              m_Pressed = oForm
+                          End Sub
+            Else
+                ' A form still open well after the last step ends the test as well.
                 m_Waited += 1
-                If m_Waited > 100 Then Stuck = "waiting for " & m_Steps.Peek.Key & ", found " & oForm.Name & " '" & oForm.Text & "'"
+                If m_Waited > 100 Then Stuck = If(m_Steps.Count > 0, "waiting for " & m_Steps.Peek.Key, "no step left") & ", found " & oForm.Name & " '" & oForm.Text & "'"
             End If
             If oAction Is Nothing Then Return
             ' Posted, not run here: Mono does not tick a timer again while its Tick handler waits

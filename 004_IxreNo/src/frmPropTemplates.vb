@@ -292,6 +292,8 @@ Public Class frmPropTemplates
     End Function
 
     Private Sub cmdAdd_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdAdd.Click
+        ' The fields are saved under the shown name first, so a repeated name must not be saved.
+        If IsDuplicate() Then Exit Sub
         ' b_change False stops txtName_TextChanged from renaming the list item while fields are
         ' saved.
         Me.b_change = False
@@ -347,6 +349,7 @@ Public Class frmPropTemplates
     Private Sub cmdRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdRemove.Click
         Dim tempColl As New Collection
 
+        If IsDuplicate() Then Exit Sub
         Me.b_change = False
         AddToCollection(False)
         Me.b_change = True
