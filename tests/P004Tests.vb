@@ -29,6 +29,7 @@ Public Class P004Tests
     Private Shared ReadOnly Find As Func(Of Form, String, Control) = AddressOf TemplateTests.Find
     Private Shared ReadOnly Click As Action(Of Form, String) = AddressOf TemplateTests.Click
     Private Shared ReadOnly Type As Action(Of Form, String, String) = AddressOf TemplateTests.Type
+    Private Shared ReadOnly Raise As Action(Of Control, String, EventArgs) = AddressOf TemplateTests.Raise
 
     <Fact>
     Public Sub Sheet_OK_SavesThePagesIntoTheProcess()
@@ -168,11 +169,6 @@ Public Class P004Tests
         Assert.Equal(2, iStayed)
         Assert.Equal({"Template2", "Template1", "Template2"}, oKept.ToArray)
         Assert.Equal({"Template1", "Template2", "Template3"}, oApp.PropertyTemplates.DestinationQueue.Cast(Of K2Studio.PropertyTemplate).Select(Function(t) t.Name).OrderBy(Function(s) s).ToArray)
-    End Sub
-
-    ' Calls a control's protected event method, as a user's focus change or click does.
-    Private Shared Sub Raise(ByVal oControl As Control, ByVal strMethod As String, ByVal oArgs As EventArgs)
-        GetType(Control).GetMethod(strMethod, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {oArgs.GetType}, Nothing).Invoke(oControl, {oArgs})
     End Sub
 
     <Fact>

@@ -15,7 +15,7 @@ Public Class PageTests
     Private Shared Sub UserClick(ByVal oParent As Control, ByVal strName As String)
         Dim oControl As Control = Ctl(Of Control)(oParent, strName)
         Assert.True(oControl.Enabled AndAlso oControl.Visible, strName & " is disabled or hidden")
-        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oControl, {EventArgs.Empty})
+        TemplateTests.Raise(oControl, "OnClick", EventArgs.Empty)
     End Sub
 
     ' Selects an item of a combo or list box by its text.

@@ -118,7 +118,7 @@ Public Class RedirectTests
                                  Dim oTree As TreeView = Tree(f)
                                  ' Jane leaves through the tree's own Delete key.
                                  oTree.SelectedNode = oTree.Nodes(0).Nodes(0).Nodes(0)
-                                 GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oTree, {New KeyEventArgs(Keys.Delete)})
+                                 TemplateTests.Raise(oTree, "OnKeyDown", New KeyEventArgs(Keys.Delete))
                                  oTree.SelectedNode = oTree.Nodes(0)
                                  TemplateTests.Click(f, "cmdAddDest")
                                  ' From Others, the dialog's list sends Alice to Approvers.

@@ -32,7 +32,7 @@ Public Class SheetPageTests
         Next
         Assert.Equal(1, oList.SelectedItems.Count)
         ' The click on the row, which some pages wait for to enable their buttons.
-        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oList, {EventArgs.Empty})
+        TemplateTests.Raise(oList, "OnClick", EventArgs.Empty)
     End Sub
 
     Private Shared Sub TickNode(ByVal oForm As Form, ByVal strTree As String, ByVal strNode As String)

@@ -107,6 +107,11 @@ Public Class TemplateTests
         CType(Find(oForm, strName), Button).PerformClick()
     End Sub
 
+    ' Calls a control's protected event method, as a user's focus change, click or key does.
+    Friend Shared Sub Raise(ByVal oControl As Control, ByVal strMethod As String, ByVal oArgs As EventArgs)
+        GetType(Control).GetMethod(strMethod, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {oArgs.GetType}, Nothing).Invoke(oControl, {oArgs})
+    End Sub
+
     ' The text of a message box (Mono's box draws it, it has no label).
     Friend Shared Function MessageText(ByVal oBox As Form) As String
         Return CStr(oBox.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(oBox))
