@@ -46,6 +46,9 @@ Public Class TemplateTests
             Dim oForm As Form = TopForm()
             If oForm Is Nothing Then Return
             If m_Posted Then Return
+            ' A form showing the wait cursor is still at work in a handler that pumps messages
+            ' (DoEvents); its next step waits until the handler is done.
+            If oForm.Cursor.Equals(Cursors.WaitCursor) Then Return
             Dim oAction As MethodInvoker = Nothing
             If Stuck Is Nothing AndAlso m_Steps.Count > 0 AndAlso IsStep(oForm, m_Steps.Peek.Key) Then
                 m_Waited = 0
